@@ -1,0 +1,10 @@
+namespace belnetor.MDE.Shared.Customizing
+{
+    /// <summary>
+    /// Hook points. Each value keys its own handler list, selected by the context's ListId.
+    /// </summary>
+    public enum DCMDefinitionList
+    {
+        SollBelegLoad,
+    }
+}

@@ -1,0 +1,350 @@
+namespace belnetor.MDE.Device.App
+{
+    class UpdateMDE
+    {
+        public static bool RunMDEInstelroLixE;
+
+        private DBManager _dbManager;
+
+        private bool _istMdeFuerDieserGeraeteDefeniert;
+
+        private short _cabMajor;
+
+        private short _cabMinor;
+
+        private short _cabBuild;
+
+        private short _cabRevision;
+
+        public UpdateMDE(DBManager dbManager)
+        {
+            this._dbManager = dbManager;
+            UpdateMDE.RunMDEInstelroLixE = false;
+        }
+
+        public void Init()
+        {
+            if (Konfigurator.PlatformDetector.GetPlatform() != Konfigurator.Platform.WindowsCE && Konfigurator.PlatformDetector.GetPlatform() != Konfigurator.Platform.Windows)
+            {
+                return;
+            }
+            bool flag1 = false;
+            bool flag2 = false;
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor;
+            flag1 = this.istMdeFuerDieserGeraeteDefeniert();
+            if (flag1)
+            {
+                bool flag = this.istDiefenierteVersionRichtig();
+                if (!flag)
+                {
+                    flag2 = this.istVersionExist();
+                }
+            }
+            else
+            {
+                flag2 = this.istAndereVersionExist();
+            }
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default;
+            if (!flag2)
+            {
+                return;
+            }
+            System.Windows.Forms.MessageBox.Show("Neue MDE-Version verfügbar - automatische Installation wird gestartet.\nBitte starten Sie danach die MDE-Software erneut.", "Contoso MDE", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk, System.Windows.Forms.MessageBoxDefaultButton.Button1);
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor;
+            if (flag1)
+            {
+                this.downloadCABFuerDieserGeraet("mde_belege.cab");
+            }
+            else
+            {
+                this.downloadCAB("mde_belege.cab");
+                this.copyFile2FlashDisk("mde_belege.cab");
+            }
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default;
+            if (!UpdateMDE.RunMDEInstelroLixE)
+            {
+                return;
+            }
+            System.Windows.Forms.Application.Exit();
+        }
+
+        private bool istDiefenierteVersionRichtig()
+        {
+            bool flag = true;
+            System.Reflection.AssemblyName name = System.Reflection.Assembly.GetExecutingAssembly().GetName();
+            if ((int)this._cabMajor != (int)name.Version.Major)
+            {
+                flag = false;
+            }
+            if ((int)this._cabMinor != (int)name.Version.Minor)
+            {
+                flag = false;
+            }
+            if ((int)this._cabBuild != (int)name.Version.Build)
+            {
+                flag = false;
+            }
+            if ((int)this._cabRevision != (int)name.Version.Revision)
+            {
+                flag = false;
+            }
+            return flag;
+        }
+
+        private bool istMdeFuerDieserGeraeteDefeniert()
+        {
+            bool flag = false;
+            System.Reflection.AssemblyName name = System.Reflection.Assembly.GetExecutingAssembly().GetName();
+            string sqlSelect = "SELECT * FROM abaMdeGeraete WHERE MachineID = " + Tools.Str2Sql(this._dbManager.Konfiguration.MachineID) + " AND AppName = " + Tools.Str2Sql(name.Name);
+            System.Data.DataTable dataTableFromPublisher = this._dbManager.GetDataTableFromPublisher(sqlSelect, "abaMdeGeraete");
+            if (dataTableFromPublisher == null)
+            {
+                return flag;
+            }
+            if (dataTableFromPublisher.Rows.Count == 0)
+            {
+                return flag;
+            }
+            if (!dataTableFromPublisher.Columns.Contains("CabRevision"))
+            {
+                return flag;
+            }
+            string a = dataTableFromPublisher.Rows[0].IsNull("CabRevision") ? "*" : (string)dataTableFromPublisher.Rows[0]["CabRevision"];
+            if (a == "*")
+            {
+                return flag;
+            }
+            if (a == "0")
+            {
+                return flag;
+            }
+            short result = 0;
+            try
+            {
+                result = short.Parse(a);
+            }
+            catch
+            {
+                result = (short)0;
+            }
+            if (result == (short)0)
+            {
+                return flag;
+            }
+            short num = dataTableFromPublisher.Rows[0].IsNull("CabMajor") ? (short)0 : (short)dataTableFromPublisher.Rows[0]["CabMajor"];
+            short num2 = dataTableFromPublisher.Rows[0].IsNull("CabMinor") ? (short)0 : (short)dataTableFromPublisher.Rows[0]["CabMinor"];
+            short num3 = dataTableFromPublisher.Rows[0].IsNull("CabBuild") ? (short)0 : (short)dataTableFromPublisher.Rows[0]["CabBuild"];
+            if (num == (short)0 && num2 == (short)0 && num3 == (short)0)
+            {
+                return flag;
+            }
+            if ((int)num == (int)name.Version.Major && (int)num2 == (int)name.Version.Minor && (int)num3 == (int)name.Version.Build && (int)result == (int)name.Version.Revision)
+            {
+                flag = true;
+            }
+            this._cabMajor = num;
+            this._cabMinor = num2;
+            this._cabBuild = num3;
+            this._cabRevision = result;
+            this._istMdeFuerDieserGeraeteDefeniert = flag;
+            return flag;
+        }
+
+
+        private bool istVersionExist()
+        {
+            bool flag = false;
+            string sql = " IF EXISTS (SELECT dbo.sysobjects.name AS Name FROM dbo.sysobjects WHERE (dbo.sysobjects.name = 'abaMdeGeraeteSetup')) BEGIN SELECT TOP(1) ID FROM abaMdeGeraeteSetup WHERE  CabMajor = " + (int)this._cabMajor + " AND CabMinor = " + (int)this._cabMinor + " AND CabBuild = " + (int)this._cabBuild + " AND CabRevision = " + (int)this._cabRevision + " END ELSE SELECT NULL;";
+            System.Data.DataTable dataTableFromPublisher = this._dbManager.GetDataTableFromPublisher(sql, "abaMdeGeraeteSetup");
+            if (dataTableFromPublisher != null && dataTableFromPublisher.Rows.Count > 0 && dataTableFromPublisher.Rows[0].Table.Columns.Contains("ID"))
+            {
+                flag = true;
+            }
+            return flag;
+        }
+
+        private bool istAndereVersionExist()
+        {
+            bool flag = false;
+            System.Reflection.AssemblyName name = System.Reflection.Assembly.GetExecutingAssembly().GetName();
+            string sql = " IF EXISTS (SELECT dbo.sysobjects.name AS Name FROM dbo.sysobjects WHERE (dbo.sysobjects.name = 'abaMdeGeraeteSetup')) BEGIN SELECT TOP(1) ID, CabMajor, CabMinor, CabBuild, CabRevision, GueltigBis FROM abaMdeGeraeteSetup WHERE  (GueltigVon <= CONVERT(DATE, GETDATE()) AND (GueltigBis >= CONVERT(DATE, GETDATE())) OR GueltigBis IS NULL) ORDER BY GueltigBis DESC, CabMajor, CabMinor, CabBuild, CabRevision DESC END ELSE SELECT NULL;";
+            System.Data.DataTable dataTableFromPublisher = this._dbManager.GetDataTableFromPublisher(sql, "abaMdeGeraeteSetup");
+            if (dataTableFromPublisher != null && dataTableFromPublisher.Rows.Count > 0 && dataTableFromPublisher.Rows[0].Table.Columns.Contains("ID"))
+            {
+                System.Data.DataRow row = dataTableFromPublisher.Rows[0];
+                short num1 = row.IsNull("CabMajor") ? (short)0 : (short)row["CabMajor"];
+                short num2 = row.IsNull("CabMinor") ? (short)0 : (short)row["CabMinor"];
+                short num3 = row.IsNull("CabBuild") ? (short)0 : (short)row["CabBuild"];
+                short num4 = row.IsNull("CabRevision") ? (short)0 : (short)row["CabRevision"];
+                if (dataTableFromPublisher.Rows[0].IsNull("GueltigBis"))
+                {
+                    if (num1 > name.Version.Major || num2 > name.Version.Minor || num3 > name.Version.Build || num4 > name.Version.Revision)
+                    {
+                        flag = true;
+                    }
+                }
+                else if ((int)num1 != (int)name.Version.Major || (int)num2 != (int)name.Version.Minor || (int)num3 != (int)name.Version.Build || (int)num4 != (int)name.Version.Revision)
+                {
+                    flag = true;
+                }
+            }
+            return flag;
+        }
+
+        private void copyFile2FlashDisk(string fileName)
+        {
+            if (!System.IO.File.Exists(fileName))
+            {
+                return;
+            }
+            if (!System.IO.Directory.Exists("\\FlashDisk"))
+            {
+                return;
+            }
+            if (!System.IO.Directory.Exists("\\FlashDisk\\CAB"))
+            {
+                System.IO.Directory.CreateDirectory("\\FlashDisk\\CAB");
+            }
+            foreach (string file in System.IO.Directory.GetFiles("\\FlashDisk\\CAB"))
+            {
+                string lower = file.ToLower();
+                if (lower.IndexOf("belege") != -1 && System.IO.File.Exists(lower))
+                {
+                    System.IO.File.Delete(lower);
+                }
+            }
+            string str = System.IO.Path.Combine("\\FlashDisk\\CAB", fileName);
+            System.IO.File.Copy(fileName, str);
+        }
+
+        private void downloadCAB(string fileName)
+        {
+            System.Reflection.AssemblyName name = System.Reflection.Assembly.GetExecutingAssembly().GetName();
+            string sqlSelect = "SELECT TOP(1) CabFile FROM abaMdeGeraeteSetup WHERE  (GueltigVon <= CONVERT(DATE, GETDATE()) AND (GueltigBis >= CONVERT(DATE, GETDATE())) OR GueltigBis IS NULL) ORDER BY GueltigBis DESC, CabRevision DESC";
+            System.Data.DataTable dataTableFromPublisher = null;
+            dataTableFromPublisher = this._dbManager.GetDataTableFromPublisher(sqlSelect, "abaMdeGeraeteSetup");
+            if (dataTableFromPublisher == null)
+            {
+                return;
+            }
+            if (dataTableFromPublisher.Rows.Count == 0)
+            {
+                return;
+            }
+            if (dataTableFromPublisher.Rows[0].IsNull("CabFile"))
+            {
+                return;
+            }
+            byte[] bytes = (byte[])dataTableFromPublisher.Rows[0]["CabFile"];
+            this.writeFile(fileName, bytes);
+            UpdateMDE.RunMDEInstelroLixE = true;
+        }
+
+        private void downloadCABFuerDieserGeraet(string fileName)
+        {
+            string sqlSelect = "SELECT TOP(1) CabFile FROM abaMdeGeraeteSetup WHERE  CabMajor = " + (int)this._cabMajor + " AND CabMinor = " + (int)this._cabMinor + " AND CabBuild = " + (int)this._cabBuild + " AND CabRevision = " + (int)this._cabRevision + " ORDER BY ID DESC";
+            System.Data.DataTable dataTableFromPublisher = null;
+            dataTableFromPublisher = this._dbManager.GetDataTableFromPublisher(sqlSelect, "abaMdeGeraeteSetup");
+            if (dataTableFromPublisher == null)
+            {
+                return;
+            }
+            if (dataTableFromPublisher.Rows.Count == 0)
+            {
+                return;
+            }
+            if (dataTableFromPublisher.Rows[0].IsNull("CabFile"))
+            {
+                return;
+            }
+            byte[] bytes = (byte[])dataTableFromPublisher.Rows[0]["CabFile"];
+            this.writeFile(fileName, bytes);
+            UpdateMDE.RunMDEInstelroLixE = true;
+        }
+
+        private bool writeFile(string fileName, byte[] bytes)
+        {
+            string Directory = "\\";
+            if (!Directory.EndsWith("\\"))
+            {
+                Directory = Directory + "\\";
+            }
+            string filename = System.IO.Path.Combine(Directory, fileName);
+            if (System.IO.File.Exists(filename))
+            {
+                System.IO.File.Delete(filename);
+            }
+            bool flag = true;
+            try
+            {
+                using (System.IO.FileStream fileStream = new System.IO.FileStream(filename, System.IO.FileMode.CreateNew, System.IO.FileAccess.Write))
+                {
+                    fileStream.Write(bytes, 0, bytes.Length);
+                    fileStream.Close();
+                }
+            }
+            catch
+            {
+                flag = false;
+            }
+            return flag;
+        }
+
+        public static void RunInstaller(string cabFileNameAndPath)
+        {
+            if (!System.IO.File.Exists(cabFileNameAndPath))
+            {
+                return;
+            }
+            string CurrentDirectory = Konfigurator.GetCurrentDirectory();
+            if (!CurrentDirectory.EndsWith("\\"))
+            {
+                CurrentDirectory = CurrentDirectory + "\\";
+            }
+            string str2 = CurrentDirectory + "MDE Install.exe";
+            if (!System.IO.File.Exists(str2))
+            {
+                return;
+            }
+            belnetor.MDE.Device.App.InstallCAB.execute(str2);
+        }
+    }
+    public class SortWrapper
+    {
+        internal System.Windows.Forms.ListViewItem sortItem;
+        internal int sortColumn;
+
+        public SortWrapper(System.Windows.Forms.ListViewItem Item, int iColumn)
+        {
+            this.sortItem = Item;
+            this.sortColumn = iColumn;
+        }
+
+        public string Text
+        {
+            get
+            {
+                return this.sortItem.SubItems[this.sortColumn].Text;
+            }
+        }
+
+        public class SortComparer : System.Collections.IComparer
+        {
+            private bool ascending;
+
+            public SortComparer(bool asc)
+            {
+                this.ascending = asc;
+            }
+
+            public int Compare(object x, object y)
+            {
+                SortWrapper sortWrapper1 = (SortWrapper)x;
+                SortWrapper sortWrapper2 = (SortWrapper)y;
+                string Text1 = sortWrapper1.sortItem.SubItems[sortWrapper1.sortColumn].Text;
+                string Text2 = sortWrapper2.sortItem.SubItems[sortWrapper2.sortColumn].Text;
+                return Text1.CompareTo(Text2) * (this.ascending ? 1 : -1);
+            }
+        }
+    }
+}
