@@ -6,5 +6,7 @@ namespace belnetor.MDE.Shared.Customizing
     public enum DCMDefinitionList
     {
         SollBelegLoad,
+        NONE,
+        Belege_Sperren_SollBeleg,
     }
 }
