@@ -34,6 +34,53 @@ Public Class COMFileInfo
     Private dtBuild As Date
 
     ''' <summary>
+    ''' Reads the version resource, the PE header (image base, link time) and the type library that
+    ''' HKCR\TypeLib registers for this file.
+    ''' </summary>
+    Public Sub New(ByVal sFileName As String)
+        sFile = My.Computer.FileSystem.GetFileInfo(sFileName).FullName
+        dtLastChange = IO.File.GetLastWriteTime(sFile)
+
+        Dim fvi As FileVersionInfo = FileVersionInfo.GetVersionInfo(sFile)
+        sVersion = fvi.FileVersion
+        sDescription = fvi.FileDescription
+        sCompany = fvi.CompanyName
+
+        Dim abFile() As Byte = IO.File.ReadAllBytes(sFile)
+        Dim iPE As Integer = BitConverter.ToInt32(abFile, &H3C)
+        dtBuild = New Date(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc).AddSeconds(BitConverter.ToUInt32(abFile, iPE + 8)).ToLocalTime
+        ' The optional header starts 24 bytes after "PE"; its magic tells PE32 (&H10B) from PE32+.
+        If BitConverter.ToUInt16(abFile, iPE + 24) = &H20B Then
+            sBaseAdd = "0x" & BitConverter.ToUInt64(abFile, iPE + 48).ToString("X16")
+        Else
+            sBaseAdd = "0x" & BitConverter.ToUInt32(abFile, iPE + 52).ToString("X8")
+        End If
+
+        ' VS_FIXEDFILEINFO starts with the signature &HFEEF04BD; flags mask, flags and OS follow at +24, +28, +32.
+        For i As Integer = 0 To abFile.Length - 36 Step 4
+            If BitConverter.ToUInt32(abFile, i) = &HFEEF04BDUI Then
+                sFlags = CType(BitConverter.ToInt32(abFile, i + 28) And BitConverter.ToInt32(abFile, i + 24), VS_FF).ToString
+                sBuildFor = CType(BitConverter.ToInt32(abFile, i + 32), VS_OS).ToString
+                Exit For
+            End If
+        Next
+
+        Dim rkTypeLib As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("TypeLib")
+        If rkTypeLib Is Nothing Then Exit Sub
+        For Each sTlbGuid As String In rkTypeLib.GetSubKeyNames
+            For Each sTlbVersion As String In rkTypeLib.OpenSubKey(sTlbGuid).GetSubKeyNames
+                For Each sPlatform As String In New String() {"0\win32", "0\win64"}
+                    Dim rkPath As Microsoft.Win32.RegistryKey = rkTypeLib.OpenSubKey(sTlbGuid & "\" & sTlbVersion & "\" & sPlatform)
+                    If rkPath IsNot Nothing AndAlso String.Compare(CStr(rkPath.GetValue("")), sFile, True) = 0 Then
+                        sGUID = sTlbGuid
+                        sGblVersion = sTlbVersion
+                    End If
+                Next
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
     ''' File-Attribut
     ''' </summary>
     ''' <value></value>

@@ -232,10 +232,10 @@ Public Class ConsoleAutoDel
                     Continue For
                 End If
                 If regObj.GetValueNames.Contains(searchValue) Then
-                    If regObj.GetValue(searchValue).ToString = guid Then
+                    If String.Compare(regObj.GetValue(searchValue).ToString, guid, True) = 0 Then
                         regLABEL = reg.OpenSubKey(String.Format("{0}", sTypeLibGUID))
                         Dim RegistrySubKey As New RegistrySubKey   'DataObject erstellen
-                        RegistrySubKey.Key = regObj.Name.Replace("\" + searchNode, "")
+                        RegistrySubKey.Key = Replace(regObj.Name, "\" + searchNode, "", Compare:=CompareMethod.Text)
                         RegistrySubKey.GUID = sTypeLibGUID.ToString
                         RegistrySubKey.Id = RegSubKeyCol.Count
                         sb.AppendLine(regObj.Name)

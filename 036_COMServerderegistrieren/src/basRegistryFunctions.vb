@@ -116,13 +116,13 @@ Module basRegistryFunctions
                 ' is set.
                 If regObj.GetValueNames.Contains(searchValue) Then
                     ' The whole string must match, so the GUID's braces and format must agree with
-                    ' the TypeLib key name.
-                    If regObj.GetValue(searchValue).ToString = guid Then
+                    ' the TypeLib key name; case is ignored, as registry key names ignore it.
+                    If String.Compare(regObj.GetValue(searchValue).ToString, guid, True) = 0 Then
                         regLABEL = reg.OpenSubKey(String.Format("{0}", sTypeLibGUID))
                         Dim RegistrySubKey As New RegistrySubKey   'DataObject erstellen
                         ' Example: "HKEY_CLASSES_ROOT\CLSID\{X}\TypeLib" becomes
                         ' "HKEY_CLASSES_ROOT\CLSID\{X}".
-                        RegistrySubKey.Key = regObj.Name.Replace("\" + searchNode, "")
+                        RegistrySubKey.Key = Replace(regObj.Name, "\" + searchNode, "", Compare:=CompareMethod.Text)
                         RegistrySubKey.GUID = sTypeLibGUID.ToString
                         RegistrySubKey.Id = RegSubKeyCol.Count
                         sb.AppendLine(regObj.Name)

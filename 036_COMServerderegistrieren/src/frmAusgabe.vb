@@ -333,6 +333,7 @@ Public Class frmAusgabe
                 Dim Item = New ListViewItem(fctTypeLibEntry.ToString)
 
                 ListViewTypeLib.Items.Add(Item)
+                Item.Tag = fctTypeLibEntry
                 Item.SubItems.Add(fctTypeLibEntry.File)
 
                 ' New items start unchecked, so only the True branch changes state and raises
@@ -530,7 +531,7 @@ Public Class frmAusgabe
 
         'Für alle gelöschten TL eine Messagebox ausgeben
         For Each oCheckedItem In ListViewTypeLib.CheckedItems
-            fct = oCheckedItem
+            fct = oCheckedItem.Tag
             sTypeLibs = String.Format("{0};", fct.File)
             abaMessage(abaReplace(My.Resources.m014, sTypeLibs.Remove(sTypeLibs.Length - 1)), "", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 

@@ -47,6 +47,19 @@ Public Class frmRegister
     End Sub
 
 
+    ''' <summary>
+    ''' The register dialog was opened from the disabled main window, which is enabled again here;
+    ''' a closed info form is dropped so the next Explorer call opens a new one.
+    ''' </summary>
+    Private Sub frmRegister_FormClosed(sender As Object, e As FormClosedEventArgs)
+        If bInfo Then
+            My.Application.frmInfo = Nothing
+        ElseIf My.Application.frmAusgabe IsNot Nothing Then
+            My.Application.frmAusgabe.Enabled = True
+        End If
+    End Sub
+
+
     Private Sub cmdCancel_Click(sender As Object, e As EventArgs) Handles cmdCancel.Click
         Me.Close()
     End Sub

@@ -21,7 +21,8 @@ Namespace My
             basFunctions.checkForPermanentContextmenu()
 
             If e.CommandLine.Count = 0 Then
-                Me.frmAusgabe = New frmAusgabe()
+                ' The default instance is the one whose menu items checkForPermanentContextmenu set.
+                Me.frmAusgabe = My.Forms.frmAusgabe
                 My.Application.MainForm = Me.frmAusgabe
             ElseIf e.CommandLine.Count > 0 Then
                 Dim sArgument As String = e.CommandLine(0)
@@ -32,10 +33,11 @@ Namespace My
                     ' value that itself contains "=" keeps just its final part.
                     basGlobalDefs.abaFilter = sArgument.Substring(sArgument.LastIndexOf("=") + 1, sArgument.Length - sArgument.LastIndexOf("=") - 1)
                     If e.CommandLine.Count = 1 Then
-                        Me.frmAusgabe = New frmAusgabe()
+                        Me.frmAusgabe = My.Forms.frmAusgabe
                         ' Only the interactive window gets the filter wrapped in wildcards ("abc"
                         ' becomes "*abc*"); the /AutoDel run below receives it unwrapped.
                         basGlobalDefs.abaFilter = String.Format("*{0}*", basGlobalDefs.abaFilter)
+                        Me.frmAusgabe.sFilter = basGlobalDefs.abaFilter
                         My.Application.MainForm = Me.frmAusgabe
                     ElseIf e.CommandLine(1) = "/AutoDel" Then
                         Dim autoDel As New ConsoleAutoDel()
