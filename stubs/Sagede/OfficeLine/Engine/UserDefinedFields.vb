@@ -22,15 +22,24 @@ Namespace Sagede.OfficeLine.Engine
             End Get
         End Property
 
-        ''' <summary>The field of that name (case ignored), or Nothing.</summary>
+        Private Function Find(name As String) As UserDefinedField
+            Return _fields.FirstOrDefault(Function(f) String.Equals(f.Name, name, StringComparison.OrdinalIgnoreCase))
+        End Function
+
+        ''' <summary>The field of that name (case ignored); a name not held yet is added with no value.</summary>
         Default Public ReadOnly Property Item(name As String) As UserDefinedField
             Get
-                Return _fields.FirstOrDefault(Function(f) String.Equals(f.Name, name, StringComparison.OrdinalIgnoreCase))
+                Dim field = Find(name)
+                If field Is Nothing Then
+                    field = New UserDefinedField(name, Nothing)
+                    _fields.Add(field)
+                End If
+                Return field
             End Get
         End Property
 
         Public Function Contains(name As String) As Boolean
-            Return Item(name) IsNot Nothing
+            Return Find(name) IsNot Nothing
         End Function
 
         Public Sub Add(field As UserDefinedField)
