@@ -14,6 +14,7 @@ using System.Data.SqlClient;
 using System.Collections.Generic;
 using Ionic.Zip;
 using System.Text;
+using Log = belnetor.MDE.SqlCeTools.Log;
 
 namespace belnetor.MDE.BelegeServices
 {

@@ -7,6 +7,7 @@ namespace belnetor.MDE.BelegeServices
     [ServiceContract]
     public interface IBelegService
     {
+        [OperationContract]
         [WebGet(UriTemplate = "opensollbelegkoepfe?mandant={mandantId}&machine={machineId}&browserId={browserId}")]
         List<SollBelegkopf> ListOpenSollBelegkoepfe(string mandantId, string machineID, string browserId);
     }
