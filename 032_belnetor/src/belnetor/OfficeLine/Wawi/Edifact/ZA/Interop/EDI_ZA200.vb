@@ -398,7 +398,7 @@ Namespace belnetor.OfficeLine.Wawi.Edifact.ZA.Interop
             End Set
         End Property
 
-        Public Property UserProperties() As OLSysIInterop90.UserPropertyCollection Implements OLSysIInterop90._Stammdaten.UserProperties
+        Public Property UserProperties() As OLSysIInterop90.UserPropertyCollection Implements OLSysIInterop90._Stammdaten.UserProperties, zalbeDex._EDI_ZA200.UserProperties
             Get
                 ' Each read builds a new collection wrapper over the current user properties, so
                 ' two reads return distinct COM objects. Nothing passes through as Nothing.

@@ -534,7 +534,7 @@ Namespace belnetor.OfficeLine.Wawi.Edifact.BE.Interop
         ''' <summary>
         ''' The index is passed through unchanged, with the same numbering as Remove.
         ''' </summary>
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As seltaZo.EDI_BE120
+        Default Public ReadOnly Property Item(ByVal Index As Integer) As seltaZo.EDI_BE120 Implements seltaZo.EDI_BE120col.Item
             Get
                 ' Each access builds a fresh wrapper around the stored record. Writes through it
                 ' still change the record inside the collection.
@@ -1031,7 +1031,7 @@ Namespace belnetor.OfficeLine.Wawi.Edifact.BE.Interop
             End Get
         End Property
 
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As seltaZo.EDI_BE200
+        Default Public ReadOnly Property Item(ByVal Index As Integer) As seltaZo.EDI_BE200 Implements seltaZo.EDI_BE200col.Item
             Get
                 ' A new wrapper is created on every access, but it shares the record stored in the
                 ' list.
@@ -1341,7 +1341,7 @@ Namespace belnetor.OfficeLine.Wawi.Edifact.BE.Interop
             End Get
         End Property
 
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As seltaZo.EDI_BE205
+        Default Public ReadOnly Property Item(ByVal Index As Integer) As seltaZo.EDI_BE205 Implements seltaZo.EDI_BE205col.Item
             Get
                 ' Returns a fresh wrapper that shares the stored record.
                 Return New EDI_BE205(_realObject.Item(Index))

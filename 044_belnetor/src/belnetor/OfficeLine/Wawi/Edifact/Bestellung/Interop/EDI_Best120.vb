@@ -390,7 +390,7 @@ Namespace belnetor.OfficeLine.Wawi.Edifact.Bestellung.Interop
 		''' interface raise InvalidCastException, and Nothing raises NullReferenceException at
 		''' GetRealObject.
 		''' </summary>
-		Public Overloads Sub Add(ByRef IVx As selviMex.EDI_Best120)
+		Public Overloads Sub Add(ByRef IVx As selviMex.EDI_Best120) Implements selviMex.EDI_Best120col.Add
 			_realObject.Add(CType(IVx, EDI_Best120).GetRealObject)
 		End Sub
 

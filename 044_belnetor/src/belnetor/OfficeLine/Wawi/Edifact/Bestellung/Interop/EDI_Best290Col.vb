@@ -35,7 +35,7 @@ Namespace belnetor.OfficeLine.Wawi.Edifact.Bestellung.Interop
 		''' Accepts only this assembly's EDI_Best290 wrapper. Other implementations fail the cast,
 		''' and Nothing fails at GetRealObject.
 		''' </summary>
-		Public Overloads Sub Add(ByRef IVx As selviMex.EDI_Best290)
+		Public Overloads Sub Add(ByRef IVx As selviMex.EDI_Best290) Implements selviMex.EDI_Best290col.Add
 
 			_realObject.Add(CType(IVx, EDI_Best290).GetRealObject)
 		End Sub

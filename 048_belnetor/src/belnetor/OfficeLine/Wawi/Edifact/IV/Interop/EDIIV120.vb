@@ -367,7 +367,7 @@ Public Class EDI_IV120col
         End Get
     End Property
 
-    Public Overloads ReadOnly Property Item(ByVal Index As Integer) As selroDex.EDI_IV120
+    Public Overloads ReadOnly Property Item(ByVal Index As Integer) As selroDex.EDI_IV120 Implements selroDex.EDI_IV120col.Item
         Get
             ' Every access builds a new wrapper, but it shares the stored record. Setting
             ' properties on it therefore changes the list entry. The index is passed on unchanged.

@@ -344,7 +344,7 @@ Public Class EDI_IV200Col
         End Get
     End Property
 
-    Public Overloads ReadOnly Property Item(ByVal Index As Integer) As selroDex.EDI_IV200
+    Public Overloads ReadOnly Property Item(ByVal Index As Integer) As selroDex.EDI_IV200 Implements selroDex.EDI_IV200col.Item
         Get
             ' Each access builds a new wrapper around the stored position, so edits through it
             ' change the list entry.

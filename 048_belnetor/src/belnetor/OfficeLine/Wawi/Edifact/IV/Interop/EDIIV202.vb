@@ -216,7 +216,7 @@ Public Class EDI_IV225col
         End Get
     End Property
 
-    Public Overloads ReadOnly Property Item(ByVal Index As Integer) As selroDex.EDI_IV225
+    Public Overloads ReadOnly Property Item(ByVal Index As Integer) As selroDex.EDI_IV225 Implements selroDex.EDI_IV225col.Item
         Get
             ' Each access builds a new wrapper sharing the stored detail.
             Return New EDI_IV225(_realObject.Item(Index))

@@ -1,0 +1,24 @@
+''' <summary>
+''' Common part of the RI records: the user-defined fields the host attaches (UserProperties)
+''' and access to one of them by name. Each record clears its own values in Clear.
+''' </summary>
+Public MustInherit Class EdifactRecord
+
+    Public Property UserProperties As Sagede.OfficeLine.Engine.UserDefinedFieldCollection
+
+    Public MustOverride Sub Clear()
+
+    ''' <summary>
+    ''' Value of the user-defined field name; Nothing when no fields are attached.
+    ''' </summary>
+    Public Property UserDefinedProperty(ByVal name As String) As Object
+        Get
+            If UserProperties Is Nothing Then Return Nothing
+            Return UserProperties(name).Value
+        End Get
+        Set(ByVal value As Object)
+            UserProperties(name).Value = value
+        End Set
+    End Property
+
+End Class

@@ -1,0 +1,30 @@
+''' <summary>
+''' EDIFACT record EDI_IL300: holds the values the converter and the host exchange through its
+''' COM wrapper. Clear empties every value.
+''' </summary>
+Public Class EDI_IL300
+    Inherits EdifactRecord
+
+    Public Property IL_Belegezaehler As Short
+    Public Property IL_VERSION As String
+    Public Property IL_Bruttogewicht As Double
+    Public Property IL_BruttogewichtEinheit As String
+    Public Property IL_AnzahlPositionen As Integer
+    Public Property IL_Fehlernummer As Integer
+    Public Property IL_Fehlertext As String
+
+    Public Sub New()
+        Clear()
+    End Sub
+
+    Public Overrides Sub Clear()
+        IL_Belegezaehler = 0
+        IL_VERSION = ""
+        IL_Bruttogewicht = 0
+        IL_BruttogewichtEinheit = ""
+        IL_AnzahlPositionen = 0
+        IL_Fehlernummer = 0
+        IL_Fehlertext = ""
+    End Sub
+
+End Class
