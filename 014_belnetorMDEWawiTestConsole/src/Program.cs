@@ -7,7 +7,8 @@ namespace belnetor.MDE.Wawi.TestConsole
     {
         static void Main(string[] args)
         {
-            Assembly assembly = Assembly.LoadFrom(@"C:\Program Files\Sage\Office Line\5.1\Shared\belnetor.MDE.Wawi.dll");
+            // The first argument, when given, names the library to load in place of the installed copy.
+            Assembly assembly = Assembly.LoadFrom(args.Length > 0 ? args[0] : @"C:\Program Files\Sage\Office Line\5.1\Shared\belnetor.MDE.Wawi.dll");
 
             // CreateInstance returns null when the type name is not found, so the next call would
             // throw; the cast only succeeds if Preise resolves to the same loaded assembly.
