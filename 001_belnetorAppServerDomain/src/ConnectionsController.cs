@@ -2,7 +2,7 @@ using System;
 using System.Linq;
 using System.Web.Http;
 using belnetor.Shared.Data;
-using belnetor.Shared.Encryption;
+using belnetor.Shared.Tools.Encryption;
 
 namespace belnetor.App.Server.Domain
 {
@@ -18,7 +18,7 @@ namespace belnetor.App.Server.Domain
         }
         public static DataConnection ToDataConnection(this ConnectionDto val) {
             return new DataConnection {
-                Token = val.Token, Server = val.Server, Database = val.Database, User = val.User,
+                Name = val.Name, Token = val.Token, Server = val.Server, Database = val.Database, User = val.User,
                 ManId = val.ManId, OLDatabase = val.OLDatabase, OLUser = val.OLUser,
                 Password = val.Password, OLPassword = val.OLPassword, DmsUser=val.DmsUser, DmsPassword = val.DmsPassword
             };
