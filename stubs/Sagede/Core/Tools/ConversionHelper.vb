@@ -1,5 +1,6 @@
 ' Stand-in for the ERP host SDK's value conversions (Sagede.Core.Tools.ConversionHelper):
-' database and COM values (Nothing, DBNull, strings, numbers) to typed values.
+' database and COM values (Nothing, DBNull, strings, numbers) to typed values; what is empty or
+' cannot be read as the type gives the type's empty value.
 Imports System.Globalization
 
 Namespace Sagede.Core.Tools
@@ -13,7 +14,7 @@ Namespace Sagede.Core.Tools
         Public Shared Function ToInt32(value As Object) As Integer
             If IsEmpty(value) Then Return 0
             If TypeOf value Is Boolean Then Return If(CBool(value), -1, 0)
-            Return Convert.ToInt32(Convert.ToDecimal(value, CultureInfo.CurrentCulture))
+            Return Convert.ToInt32(ToDecimal(value))
         End Function
 
         Public Shared Function ToInt16(value As Object) As Short
@@ -23,6 +24,12 @@ Namespace Sagede.Core.Tools
         Public Shared Function ToDecimal(value As Object) As Decimal
             If IsEmpty(value) Then Return 0D
             If TypeOf value Is Boolean Then Return If(CBool(value), -1D, 0D)
+            If TypeOf value Is String Then
+                Dim number As Decimal
+                If Decimal.TryParse(CStr(value), NumberStyles.Any, CultureInfo.CurrentCulture, number) Then Return number
+                If Decimal.TryParse(CStr(value), NumberStyles.Any, CultureInfo.InvariantCulture, number) Then Return number
+                Return 0D
+            End If
             Return Convert.ToDecimal(value, CultureInfo.CurrentCulture)
         End Function
 
@@ -48,7 +55,8 @@ Namespace Sagede.Core.Tools
             If TypeOf value Is String Then
                 Dim d As DateTime
                 If DateTime.TryParse(CStr(value), CultureInfo.CurrentCulture, DateTimeStyles.None, d) Then Return d
-                Return DateTime.Parse(CStr(value), CultureInfo.InvariantCulture)
+                If DateTime.TryParse(CStr(value), CultureInfo.InvariantCulture, DateTimeStyles.None, d) Then Return d
+                Return DateTime.MinValue
             End If
             Return Convert.ToDateTime(value, CultureInfo.CurrentCulture)
         End Function
