@@ -16,7 +16,8 @@ Public Class ComServerToolTests
 
     Shared Sub New()
         ' Mono keeps HKEY_CLASSES_ROOT/HKEY_LOCAL_MACHINE in files under this folder.
-        Dim store As String = IO.Path.Combine(IO.Path.GetTempPath(), "ComServer.Tests-registry-" & Process.GetCurrentProcess().Id)
+        Dim store As String = IO.Path.Combine(IO.Path.GetTempPath(), "ComServer.Tests-registry")
+        If IO.Directory.Exists(store) Then IO.Directory.Delete(store, True)
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", store)
     End Sub
 
