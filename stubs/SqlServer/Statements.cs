@@ -1,0 +1,284 @@
+// SQL Server stand-in: the T-SQL statements of Microsoft SQL Server that SQLite lacks or spells otherwise
+// (SELECT @v =, DECLARE/SET, EXEC, CREATE PROCEDURE/FUNCTION/TABLE/DATABASE, USE, RAISERROR) and the SELECT result typing.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using Mono.Data.Sqlite;
+
+namespace SqlServerStandIn
+{
+    public sealed class Arg { public string Name; public object Value; public bool Output; public string OutVar; }
+
+    public sealed partial class Session
+    {
+        void Select(List<Tok> t, IOutput o)
+        {
+            var seq = Tree(t);
+            int first = seq.FindIndex(n => n.Is("select"));
+            int start = first + 1;
+            while (start < seq.Count && (seq[start].Is("distinct") || seq[start].Is("all"))) start++;
+            if (start < seq.Count && seq[start].Is("top")) start += 2;
+            int end = seq.FindIndex(start, n => n.Is("from") || n.Is("into") || n.Is("where") || n.Is("union") || n.Is("order") || n.Is("group"));
+            if (end < 0) end = seq.Count;
+            var items = Args(seq.GetRange(start, end - start));
+
+            // SELECT ... INTO table FROM ...
+            if (end < seq.Count && seq[end].Is("into") && first == 0)
+            {
+                var target = seq[end + 1];
+                bool temp = target.T.Text.StartsWith("#");
+                seq.RemoveRange(end, 2);
+                NonQuery($"CREATE {(temp ? "TEMP " : "")}TABLE {Text(new List<Node> { target })} AS " + Text(Rewrite(seq)));
+                return;
+            }
+            // SELECT @a = expr, @b = expr FROM ...: assign from the last row
+            if (first == 0 && items[0].Count > 2 && items[0][0].T.Kind == K.Var && items[0][1].Is("="))
+            {
+                var names = items.Select(i => i[0].T.Text).ToList();
+                var exprs = items.Select(i => i.Skip(2).ToList()).ToList();
+                seq.RemoveRange(start, end - start);
+                seq.InsertRange(start, Join(exprs));
+                var res = Query(Text(Rewrite(seq)), null);
+                if (res.rows.Count > 0)
+                    for (int k = 0; k < names.Count; k++) vars[names[k]] = res.rows[res.rows.Count - 1][k];
+                rowcount = res.rows.Count;
+                return;
+            }
+            var hints = first == 0 ? items.Select(Hint).ToList() : null;
+            var r = Query(Text(Rewrite(seq)), hints);
+            rowcount = r.rows.Count;
+            if (r.cols.Count > 0) o.Rows(r.cols, r.rows);
+            o.Count(nocount ? -1 : r.rows.Count, true);
+        }
+
+        // The column type a select item has in SQL Server where SQLite cannot tell (no declared column behind it).
+        static Column Hint(List<Node> item)
+        {
+            if (item.Count == 0 || item[0].Is("*") || item.Count > 1 && item[item.Count - 1].Is("*")) return null;
+            var f = item[0].T;
+            if (item.Count < 2 || !item[1].Paren) return null;
+            switch (f.Text.ToLowerInvariant())
+            {
+                case "cast": case "try_cast":
+                {
+                    var kids = item[1].Kids; int k = kids.FindLastIndex(x => x.Is("as"));
+                    return TypeOf(null, TypeText(kids.Skip(k + 1).ToList()), new object[0]);
+                }
+                case "convert": case "try_convert": return TypeOf(null, TypeText(Args(item[1].Kids)[0]), new object[0]);
+                case "scope_identity": return new Column(null, ColType.Decimal);
+                case "count": return new Column(null, ColType.Int);
+                case "count_big": return new Column(null, ColType.BigInt);
+                case "getdate": case "getutcdate": case "sysdatetime": case "dateadd": return new Column(null, ColType.DateTime);
+                case "newid": return new Column(null, ColType.Guid);
+                default: return null;
+            }
+        }
+
+        void Dml(List<Tok> t, IOutput o)
+        {
+            var seq = Tree(t);
+            string w = t[0].Text.ToLowerInvariant();
+            if (w == "insert" && !seq[1].Is("into")) seq.Insert(1, Word("INTO"));
+            if (w == "delete" && !seq[1].Is("from")) seq.Insert(1, Word("FROM"));
+            // OUTPUT INSERTED.x -> RETURNING x
+            int outAt = seq.FindIndex(n => n.Is("output"));
+            List<Node> returning = null;
+            if (outAt > 0)
+            {
+                int outEnd = seq.FindIndex(outAt, n => n.Is("values") || n.Is("select") || n.Is("where") || n.Is("default"));
+                if (outEnd < 0) outEnd = seq.Count;
+                returning = seq.GetRange(outAt + 1, outEnd - outAt - 1).Where(n => !n.Is("inserted") && !n.Is("deleted") && !n.Is(".")).ToList();
+                seq.RemoveRange(outAt, outEnd - outAt);
+                var res = Query(Text(Rewrite(seq)) + " RETURNING " + Text(Rewrite(returning)), null);
+                o.Rows(res.cols, res.rows);
+                rowcount = res.rows.Count;
+                o.Count(nocount ? -1 : rowcount, true);
+                return;
+            }
+            rowcount = NonQuery(Text(Rewrite(seq)));
+            if (!nocount) o.Count(rowcount, false);
+        }
+
+        void Declare(List<Tok> t)
+        {
+            foreach (var d in Args(Tree(t.Skip(1).ToList())))
+            {
+                if (d.Count == 0) continue;
+                int eq = d.FindIndex(n => n.Is("="));
+                vars[d[0].T.Text] = eq > 0 ? Scalar("SELECT " + Text(Rewrite(d.Skip(eq + 1).ToList()))) : null;
+            }
+        }
+
+        void Set(List<Tok> t)
+        {
+            if (t[1].Kind != K.Var)
+            {
+                if (t[1].Is("nocount")) nocount = t[2].Is("on");
+                return; // DATEFORMAT, ANSI_*, XACT_ABORT, TRANSACTION ISOLATION LEVEL ...: SQLite has one behaviour
+            }
+            string name = t[1].Text, op = t[2].Text;
+            var expr = t.Skip(3).ToList();
+            if (op.Length == 2) { expr.Insert(0, new Tok(K.Op, op.Substring(0, 1))); expr.Insert(0, t[1]); }
+            vars[name] = Eval(expr);
+        }
+
+        // EXEC proc args | EXEC (@sql) | EXEC @ret = proc args; a batch may start with a bare procedure name (start 0).
+        void Exec(List<Tok> t, int start, IOutput o)
+        {
+            var seq = Tree(t.Skip(start).ToList());
+            if (seq[0].Paren) { RunBatch(Convert.ToString(Scalar("SELECT " + Text(Rewrite(seq[0].Kids))), Invariant), o); return; }
+            string retVar = null;
+            if (seq[0].T.Kind == K.Var && seq.Count > 1 && seq[1].Is("=")) { retVar = seq[0].T.Text; seq.RemoveRange(0, 2); }
+            if (seq[0].T.Kind == K.Var) { RunBatch(Convert.ToString(vars[seq[0].T.Text], Invariant), o); return; }
+            int k = 1;
+            var nameParts = new List<string> { seq[0].T.Text };
+            while (k + 1 < seq.Count && seq[k].Is(".")) { nameParts.Add(seq[k + 1].T.Text); k += 2; }
+            var args = new List<Arg>();
+            foreach (var a in Args(seq.Skip(k).ToList()))
+            {
+                if (a.Count == 0) continue;
+                var arg = new Arg();
+                var expr = a;
+                if (a.Count > 2 && a[0].T.Kind == K.Var && a[1].Is("=")) { arg.Name = a[0].T.Text; expr = a.Skip(2).ToList(); }
+                if (expr.Count > 1 && (expr[expr.Count - 1].Is("output") || expr[expr.Count - 1].Is("out")))
+                {
+                    arg.Output = true; arg.OutVar = expr[0].T.Text; expr = expr.Take(expr.Count - 1).ToList();
+                }
+                arg.Value = expr.Count == 1 && expr[0].Is("default") ? null : Scalar("SELECT " + Text(Rewrite(expr)));
+                args.Add(arg);
+            }
+            var ret = Call(string.Join(".", nameParts), args, o);
+            foreach (var a in args) if (a.Output) vars[a.OutVar] = a.Value;
+            if (retVar != null) vars[retVar] = ret;
+        }
+
+        // Runs sp_executesql or a stored procedure of the current database with its parameters bound.
+        object Call(string name, List<Arg> args, IOutput o)
+        {
+            string proc = ObjName(name);
+            var saved = vars;
+            try
+            {
+                if (proc.Equals("sp_executesql", StringComparison.OrdinalIgnoreCase))
+                {
+                    vars = new Dictionary<string, object>();
+                    foreach (var a in args.Skip(2)) vars[a.Name] = a.Value;
+                    var decl = args.Count > 1 ? Convert.ToString(args[1].Value, Invariant) : "";
+                    foreach (var d in Args(Tree(Lexer.Lex(decl ?? "")))) if (d.Count > 0 && !vars.ContainsKey(d[0].T.Text)) vars[d[0].T.Text] = null;
+                    RunBatch(Convert.ToString(args[0].Value, Invariant), o);
+                    foreach (var a in args.Skip(2)) if (a.Output) a.Value = vars[a.Name];
+                    return 0;
+                }
+                var def = Routine(proc);
+                if (def == null) throw new SqlError($"Could not find stored procedure '{name}'.", 2812);
+                vars = Bind(def.Value.parms, args, proc);
+                try { foreach (var s in Parser.Parse(Lexer.Lex(def.Value.body))) Exec(s, o); }
+                catch (ReturnSignal r) { return r.Value; }
+                finally
+                {
+                    var inner = vars;
+                    foreach (var p in Params(def.Value.parms).Where(p => p.output))
+                    {
+                        var a = args.FirstOrDefault(x => x.Name == p.name) ?? (args.IndexOf(args.FirstOrDefault(x => x.Name == null)) >= 0 ? null : null);
+                        int pos = Params(def.Value.parms).FindIndex(x => x.name == p.name);
+                        a = a ?? (pos < args.Count && args[pos].Name == null ? args[pos] : null);
+                        if (a != null) a.Value = inner[p.name];
+                    }
+                }
+                return 0;
+            }
+            finally { vars = saved; }
+        }
+
+        Dictionary<string, object> Bind(string parms, List<Arg> args, string proc)
+        {
+            var ps = Params(parms);
+            var v = new Dictionary<string, object>();
+            for (int k = 0; k < ps.Count; k++)
+            {
+                var a = args.FirstOrDefault(x => x.Name == ps[k].name) ?? (k < args.Count && args[k].Name == null ? args[k] : null);
+                if (a != null) v[ps[k].name] = a.Value;
+                else if (ps[k].def != null) v[ps[k].name] = Scalar("SELECT " + Text(Rewrite(ps[k].def)));
+                else if (ps[k].output) v[ps[k].name] = null;
+                else throw new SqlError($"Procedure or function '{proc}' expects parameter '{ps[k].name}', which was not supplied.", 201);
+            }
+            return v;
+        }
+
+        static List<(string name, List<Node> def, bool output)> Params(string parms) =>
+            Args(Tree(Lexer.Lex(parms))).Where(p => p.Count > 0 && p[0].T.Kind == K.Var).Select(p =>
+            {
+                int eq = p.FindIndex(n => n.Is("="));
+                bool output = p.Any(n => n.Is("output") || n.Is("out"));
+                var def = eq > 0 ? p.Skip(eq + 1).Where(n => !n.Is("output") && !n.Is("out") && !n.Is("readonly")).ToList() : null;
+                return (p[0].T.Text, def, output);
+            }).ToList();
+
+        public static string ObjName(string name)
+        {
+            var n = name.Replace("[", "").Replace("]", "");
+            int dot = n.LastIndexOf('.');
+            return dot >= 0 ? n.Substring(dot + 1) : n;
+        }
+
+        (string type, string parms, string body)? Routine(string name)
+        {
+            using (var cmd = Command("SELECT type, params, body FROM __procs WHERE name = @__name"))
+            {
+                cmd.Parameters.Add(new SqliteParameter("@__name", name));
+                using (var rd = cmd.ExecuteReader())
+                    return rd.Read() ? (rd.GetString(0), rd.GetString(1), rd.GetString(2)) : ((string, string, string)?)null;
+            }
+        }
+
+        bool IsUserFunction(string name) => Routine(ObjName(name))?.type == "FN";
+
+        void Use(string db)
+        {
+            if (!File.Exists(DbFile(db)) && !db.Equals("master", StringComparison.OrdinalIgnoreCase))
+                throw new SqlError($"Database '{db}' does not exist. Make sure that the name is entered correctly.", 911);
+            Conn(db);
+            Database = db;
+        }
+
+        void RaisError(List<Tok> t, IOutput o)
+        {
+            var seq = Tree(t.Skip(1).ToList());
+            var a = Args(seq[0].Paren ? seq[0].Kids : seq).Select(x => Scalar("SELECT " + Text(Rewrite(x)))).ToList();
+            string msg = Convert.ToString(a[0], Invariant);
+            int argi = 3;
+            msg = System.Text.RegularExpressions.Regex.Replace(msg, @"%[-+ 0#]*\d*[dsiuxX]", m => argi < a.Count ? Convert.ToString(a[argi++], Invariant) : m.Value);
+            int severity = a.Count > 1 ? Convert.ToInt32(a[1]) : 16;
+            if (severity > 10) throw new SqlError(msg, 50000, (byte)severity);
+            o.Message(msg);
+        }
+
+        // Attaches another database (three-part names) to the current connection; returns the schema name to use.
+        string Attach(string db)
+        {
+            if (db.Equals(Database, StringComparison.OrdinalIgnoreCase)) return "main";
+            string alias = db.ToLowerInvariant();
+            if (Scalar($"SELECT count(*) FROM pragma_database_list WHERE name = '{alias}'") is long n && n == 0)
+            {
+                if (!File.Exists(DbFile(db))) throw new SqlError($"Database '{db}' does not exist.", 911);
+                Run(Conn(), $"ATTACH DATABASE '{DbFile(db).Replace("'", "''")}' AS \"{alias}\"");
+            }
+            return alias;
+        }
+
+        void RefreshDatabases()
+        {
+            Run(Conn(), "DELETE FROM sys_databases");
+            var names = Directory.GetFiles(server.DataDir, "*.sqlite").Select(f => Path.GetFileNameWithoutExtension(f)).ToList();
+            foreach (var sys in new[] { "master", "tempdb", "model", "msdb" }) if (!names.Contains(sys)) names.Add(sys);
+            int id = 0;
+            foreach (var n in names.OrderBy(x => x == "master" ? 0 : 1))
+                using (var cmd = Command("INSERT INTO sys_databases (name, database_id) VALUES (@__n, @__i)"))
+                {
+                    cmd.Parameters.Add(new SqliteParameter("@__n", n)); cmd.Parameters.Add(new SqliteParameter("@__i", (long)++id));
+                    cmd.ExecuteNonQuery();
+                }
+        }
+    }
+}
