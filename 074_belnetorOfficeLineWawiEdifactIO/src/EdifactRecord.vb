@@ -4,12 +4,12 @@
 ''' </summary>
 Public MustInherit Class EdifactRecord
 
-    Public Property UserProperties As Sagede.OfficeLine.Engine.UserDefinedFieldCollection
+    Public Property UserProperties As New Sagede.OfficeLine.Engine.UserDefinedFieldCollection()
 
     Public MustOverride Sub Clear()
 
     ''' <summary>
-    ''' Value of the user-defined field name; Nothing when no fields are attached.
+    ''' Value of the user-defined field name; Nothing when the host detached the fields.
     ''' </summary>
     Public Property UserDefinedProperty(ByVal name As String) As Object
         Get

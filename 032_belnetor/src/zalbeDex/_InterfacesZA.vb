@@ -11,7 +11,6 @@ Namespace zalbeDex
 ''' </summary>
 <ComImport>
 <Guid("99C61261-B8B1-4B81-9F24-1CE68E516F93")>
-<TypeIdentifier>
 Public Interface _EDI_ZA200
 
     ''' <summary>
@@ -150,7 +149,6 @@ End Interface
 ''' </summary>
 <ComImport>
 <Guid("CF336423-D96C-4807-8848-2C727FE6ACE2")>
-<TypeIdentifier>
 Public Interface _EDI_ZA200Col
 
     <DispId(1610809345)>

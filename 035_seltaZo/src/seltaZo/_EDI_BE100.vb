@@ -6,10 +6,9 @@ Imports Sagede.OfficeLine.Interop
 
 Namespace seltaZo
 ''' <summary>
-''' Guid must equal the COM interface ID and TypeIdentifier makes this copy equivalent to the
-''' library's type; declaration order fixes vtable slots, so never reorder members.
+''' Guid must equal the COM interface ID; declaration order fixes vtable slots, so never reorder members.
 ''' </summary>
-<ComImport(), Guid("6D568DEE-7978-4DE4-AEB7-76D2F55DDAE0"), TypeIdentifier()> 
+<ComImport(), Guid("6D568DEE-7978-4DE4-AEB7-76D2F55DDAE0")> 
 Public Interface _EDI_BE100
 	<DispId(1610809354)> Sub Clear()
 	''' <summary>

@@ -9,7 +9,7 @@ Namespace seltaZo
 ''' As with _EDI_BE100, Guid and member order must match the COM definition; moving a member shifts
 ''' every later vtable slot.
 ''' </summary>
-<ComImport(), Guid("87913BB6-254D-4BA4-9B64-00616BC6CEB9"), TypeIdentifier()> 
+<ComImport(), Guid("87913BB6-254D-4BA4-9B64-00616BC6CEB9")> 
 Public Interface _EDI_BE105
 	<DispId(1610809358)> Sub Clear()
 	<DispId(1745027085)> Property DAT_QUALIFIER() As String

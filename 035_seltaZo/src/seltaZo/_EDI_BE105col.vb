@@ -5,7 +5,7 @@ Imports System.Runtime.InteropServices
 Imports Sagede.OfficeLine.Interop
 
 Namespace seltaZo
-<ComImport(), Guid("2C8E036A-C769-469B-895A-4F1D2AA04FF7"), TypeIdentifier()> 
+<ComImport(), Guid("2C8E036A-C769-469B-895A-4F1D2AA04FF7")> 
 Public Interface _EDI_BE105col
 	Inherits System.Collections.IEnumerable
 	<DispId(1610809345)> Sub Add(ByRef bestx As EDI_BE105)

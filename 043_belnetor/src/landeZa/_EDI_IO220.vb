@@ -4,7 +4,6 @@ Namespace landeZa
 
 	<ComImport()> _
 	<Guid("7220DEEC-0529-46AF-83A2-CDA7771C67E0")> _
-	<TypeIdentifier()> _
 	Public Interface _EDI_IO220
 		''' <summary>
 		''' Late-bound callers reach members by these DispIds and early-bound callers by declaration

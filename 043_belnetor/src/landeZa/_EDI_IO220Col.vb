@@ -8,7 +8,6 @@ Namespace landeZa
 	''' </summary>
 	<ComImport()> _
 	<Guid("DCB6576F-2275-46B4-9F7D-A472F52C6C8B")> _
-	<TypeIdentifier()> _
 	Public Interface _EDI_IO220Col
 
 		<DispId(1610809345)> Sub Add(<[In](), Out(), MarshalAs(UnmanagedType.Interface)> ByRef IOx As EDI_IO220)

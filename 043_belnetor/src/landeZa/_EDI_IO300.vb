@@ -2,13 +2,8 @@ Imports System.Runtime.InteropServices
 
 Namespace landeZa
 
-	''' <summary>
-	''' TypeIdentifier makes this an embedded interop type, matched to copies in other assemblies by
-	''' this Guid rather than by assembly identity.
-	''' </summary>
 	<ComImport()> _
 	<Guid("8CC1663E-FA62-42B6-A564-2026C3AB77FC")> _
-	<TypeIdentifier()> _
 	Public Interface _EDI_IO300
 		<DispId(1610809350)> Sub Clear()
 		<DispId(1745027077)> Property IO_Belegezaehler As Short

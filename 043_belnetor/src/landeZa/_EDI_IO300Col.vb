@@ -4,7 +4,6 @@ Namespace landeZa
 
 	<ComImport()> _
 	<Guid("41AED26C-F7B0-4DEC-9D9F-0FD6400F6232")> _
-	<TypeIdentifier()> _
 	Public Interface _EDI_IO300Col
 		''' <summary>
 		''' Add passes IOx both ways, so once it returns the caller's variable may point to whatever

@@ -7,10 +7,9 @@ Imports OLSysIInterop90
 Namespace selreLio
 
 ''' <summary>
-''' TypeIdentifier with this GUID makes the interface an embedded interop type that is matched to
-''' the COM interface by GUID only, so the GUID must stay identical to the type library's.
+''' The GUID must stay identical to the type library's.
 ''' </summary>
-<ComImport(), Guid("35BC2B6F-3EE1-466B-A0C1-5F2455ED0CF9"), TypeIdentifier()>
+<ComImport(), Guid("35BC2B6F-3EE1-466B-A0C1-5F2455ED0CF9")>
 Public Interface _EDI_IL240
 	''' <summary>
 	''' With no InterfaceType attribute the interface is dual, so declaration order fixes vtable
@@ -35,7 +34,7 @@ Public Interface _EDI_IL240
 End Interface
 
 
-<ComImport(), Guid("C2CFB99A-C7B5-409E-9AF5-8A9BE65F0A29"), TypeIdentifier()>
+<ComImport(), Guid("C2CFB99A-C7B5-409E-9AF5-8A9BE65F0A29")>
 Public Interface _EDI_IL240Col
 	<DispId(1610809345)> Sub Add(ByRef ILx As EDI_IL240)
 	<DispId(1610809346)> Sub Remove(ByVal lIndex As Integer)
@@ -52,7 +51,7 @@ Public Interface _EDI_IL240Col
 End Interface
 
 
-<ComImport(), Guid("02739B77-AA9D-4882-A0C7-FC14460019D7"), TypeIdentifier()>
+<ComImport(), Guid("02739B77-AA9D-4882-A0C7-FC14460019D7")>
 Public Interface _EDI_IL300
 	<DispId(1610809351)> Sub Clear()
 	<DispId(1745027078)> Property IL_Belegezaehler() As Short
@@ -66,7 +65,7 @@ Public Interface _EDI_IL300
 End Interface
 
 
-<ComImport(), Guid("2905FFC3-8FFD-4744-9D8C-5D47B3424839"), TypeIdentifier()>
+<ComImport(), Guid("2905FFC3-8FFD-4744-9D8C-5D47B3424839")>
 Public Interface _EDI_IL300Col
 	<DispId(1610809345)> Sub Add(ByRef ILx As EDI_IL300)
 	<DispId(1610809346)> Sub Remove(ByVal lIndex As Integer)

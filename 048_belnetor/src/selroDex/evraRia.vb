@@ -5,11 +5,10 @@ Imports System.Runtime.InteropServices
 
 Namespace selroDex
 ''' <summary>
-''' Embedded interop type: the runtime matches this interface to the COM one by its GUID. Calls go
-''' through vtable slots in declaration order, so members must not be reordered, added or dropped,
+''' Calls go through vtable slots in declaration order, so members must not be reordered, added or dropped,
 ''' and DispIds must stay as declared.
 ''' </summary>
-<ComImport, Guid("5DC71C75-7299-4EE8-90D0-A9943B8C9857"), TypeIdentifier> Public Interface _EDI_IV225
+<ComImport, Guid("5DC71C75-7299-4EE8-90D0-A9943B8C9857")> Public Interface _EDI_IV225
     <DispId(1610809352)> Sub Clear()
     <DispId(1745027079)> Property IV_VERSION As <MarshalAs(UnmanagedType.BStr)> String
     <DispId(1745027078)> Property IV_MENGEN_QUALI As <MarshalAs(UnmanagedType.BStr)> String
@@ -30,7 +29,7 @@ End Interface
 ''' The same binding rules as _EDI_IV225 apply: GUID, member order and DispIds must match the
 ''' component.
 ''' </summary>
-<ComImport, Guid("14A61335-BE0B-4A8B-90C4-0EAD9C168116"), TypeIdentifier> Public Interface _EDI_IV200
+<ComImport, Guid("14A61335-BE0B-4A8B-90C4-0EAD9C168116")> Public Interface _EDI_IV200
     <DispId(1610809364)> Sub Clear_pos()
     <DispId(1745027091)> Property IV_VERSION As <MarshalAs(UnmanagedType.BStr)> String
     <DispId(1745027090)> Property IV_Pos_Nr As Integer
@@ -59,7 +58,7 @@ End Interface
     <DispId(1745027094)> Property UserProperties As <MarshalAs(UnmanagedType.Interface)> OLSysIInterop90.UserPropertyCollection
 End Interface
 
-<ComImport, Guid("CE74D0D6-B008-482E-B417-6E72EA997A68"), TypeIdentifier> Public Interface _EDI_IV200Col
+<ComImport, Guid("CE74D0D6-B008-482E-B417-6E72EA997A68")> Public Interface _EDI_IV200Col
     ''' <summary>
     ''' ByRef with In and Out lets the component hand back a different object in IVx, so use the
     ''' variable after the call rather than an earlier copy.
@@ -75,7 +74,7 @@ End Interface
 ''' <summary>
 ''' Same layout as _EDI_IV200Col but typed for EDI_IV225 entries. Its own GUID keeps the two apart.
 ''' </summary>
-<ComImport, Guid("D92BCEA4-15DC-45EF-9CC5-E7E07CE83254"), TypeIdentifier> Public Interface _EDI_IV225col
+<ComImport, Guid("D92BCEA4-15DC-45EF-9CC5-E7E07CE83254")> Public Interface _EDI_IV225col
     <DispId(1610809345)> Sub Add(<[In], Out, MarshalAs(UnmanagedType.Interface)> ByRef IVx As EDI_IV225)
     <DispId(1610809346)> Sub Remove(<[In]> ByVal lIndex As Integer)
     <DispId(1610809347)> Function Count() As Integer
