@@ -23,7 +23,6 @@ Public Interface EDI_Best115
 End Interface
 
 Public Interface _EDI_Best115col
-    Sub Add(ByRef IVx As selviMex.EDI_Best115)
     Sub Remove(ByVal index As Integer)
     Function Count() As Integer
     Sub Clear()

@@ -173,7 +173,7 @@ Namespace belnetor.OfficeLine.Wawi.Edifact.Bestellung.Interop
 		''' This method is not part of the COM interface. The argument must be this assembly's
 		''' EDI_Best115 wrapper, and Nothing fails at GetRealObject.
 		''' </summary>
-		Public Overloads Sub Add(ByRef IVx As selviMex.EDI_Best115) Implements selviMex.EDI_Best115col.Add
+		Public Overloads Sub Add(ByRef IVx As selviMex.EDI_Best115)
 			_realObject.Add(CType(IVx, EDI_Best115).GetRealObject)
 		End Sub
 

@@ -239,8 +239,7 @@ Namespace belnetor.OfficeLine.Wawi.Edifact.Bestellung.Interop
 			Return _realObject
 		End Function
 		''' <summary>
-		''' Not exposed through the COM interface. The argument must be this assembly's EDI_Best130
-		''' wrapper, and its inner object is added. Nothing fails with NullReferenceException.
+		''' The argument must be this assembly's EDI_Best130 wrapper, and its inner object is added. Nothing fails with NullReferenceException.
 		''' </summary>
 		Public Overloads Sub Add(ByRef IVx As selviMex.EDI_Best130) Implements selviMex.EDI_Best130col.Add
 			_realObject.Add(CType(IVx, EDI_Best130).GetRealObject)
