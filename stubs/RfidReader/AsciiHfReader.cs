@@ -6,31 +6,20 @@ using System.Linq;
 namespace RfidReaderSimulator
 {
     /// <summary>
-    /// Commands and answers are "TEXT CRC" lines (Crc.Text over the text and its trailing blank).
-    /// A wrong checksum answers CCE, an unknown command UCO, a bad argument UPA.
+    /// An unknown command answers UCO, a bad argument UPA.
     /// REQ passes an ISO 15693 request to the tag: TDT (tag answered), the tag's reply with its air checksum,
     /// COK (checksum fine), NCL (no collision); no tag answers TOR, several unaddressed tags CLD.
     /// </summary>
-    internal class AsciiHfReader : ReaderSession
+    internal class AsciiHfReader : TextSession
     {
         readonly RfidReaderSim _device;
         byte[] _register = new byte[13];
         bool FieldOn => _register[0] != 0;
 
-        public AsciiHfReader(RfidReaderSim device, Stream stream) : base(stream, "\r") { _device = device; }
+        public AsciiHfReader(RfidReaderSim device, Stream stream) : base(stream) { _device = device; }
 
-        void Answer(string text) => Reply(text + " " + Crc.Text(text + " "));
-
-        protected override void Handle(string line)
+        protected override void Command(string[] words)
         {
-            int blank = line.LastIndexOf(' ');
-            if (blank < 0 || Crc.Text(line.Substring(0, blank + 1)) != line.Substring(blank + 1)) { Answer("CCE"); return; }
-            var words = line.Substring(0, blank).Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
-            if (Continuous)
-            {
-                if (words[0] == "BRK") { StopContinuous(); Answer("BRA"); }
-                return;
-            }
             switch (words[0])
             {
                 case "CON":

@@ -8,7 +8,7 @@ namespace RfidReaderSimulator
     {
         /// <summary>
         /// RfidReaderSimulator.exe --kind hexframe|asciihf|uhf [--port N] [--pty] [--serial S]
-        /// Puts two tags in the field and serves until killed.
+        /// Puts one tag in the field and serves until killed.
         /// </summary>
         static int Main(string[] args)
         {
@@ -29,15 +29,9 @@ namespace RfidReaderSimulator
             }
             var sim = new RfidReaderSim(kind, serial);
             if (kind == ReaderKind.Uhf)
-            {
                 sim.UhfTags.Add(new UhfTag("300833B2DDD9014000000001", "E2801105200030000000"));
-                sim.UhfTags.Add(new UhfTag("300833B2DDD9014000000002", "E2801105200030000001"));
-            }
             else
-            {
                 sim.HfTags.Add(new HfTag("E004010012345678"));
-                sim.HfTags.Add(new HfTag("E004010087654321"));
-            }
             Console.WriteLine("RFID reader simulator ({0}) on 127.0.0.1:{1}", kind, sim.ListenTcp(port));
             if (pty) Console.WriteLine("serial line: {0}", sim.OpenPty());
             Thread.Sleep(Timeout.Infinite);

@@ -82,4 +82,26 @@ namespace RfidReaderSimulator
         /// <summary>Ends a continuous mode; called with Sync held or from the reading thread.</summary>
         protected void StopContinuous() => _continuous = false;
     }
+
+    /// <summary>
+    /// The text protocol: commands and answers are "TEXT CRC" lines (Crc.Text over the text and its trailing blank).
+    /// A wrong checksum answers CCE; during a continuous mode (CNR) only BRK is taken, answered BRA.
+    /// </summary>
+    internal abstract class TextSession : ReaderSession
+    {
+        protected TextSession(Stream stream) : base(stream, "\r") { }
+
+        protected void Answer(string text) => Reply(text + " " + Crc.Text(text + " "));
+
+        protected abstract void Command(string[] words);
+
+        protected override void Handle(string line)
+        {
+            int blank = line.LastIndexOf(' ');
+            if (blank < 0 || Crc.Text(line.Substring(0, blank + 1)) != line.Substring(blank + 1)) { Answer("CCE"); return; }
+            var words = line.Substring(0, blank).Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
+            if (!Continuous) Command(words);
+            else if (words[0] == "BRK") { StopContinuous(); Answer("BRA"); }
+        }
+    }
 }

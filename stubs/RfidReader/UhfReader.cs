@@ -8,11 +8,11 @@ using System.Text;
 namespace RfidReaderSimulator
 {
     /// <summary>
-    /// Commands and answers are "TEXT CRC" lines as on the HF text readers. A tag operation (INV, RDT, WDT, LCK, KIL)
+    /// A tag operation (INV, RDT, WDT, LCK, KIL)
     /// answers per tag (data or OK!, then the EPC if EPC reporting is on, then the RSSI if TRS is on, or an error code)
     /// and ends with IVF and the number of tags. Locked banks need the tag's access password (SET ACP) unless it is zero.
     /// </summary>
-    internal class UhfReader : ReaderSession
+    internal class UhfReader : TextSession
     {
         readonly RfidReaderSim _device;
         string _standard;
@@ -21,20 +21,10 @@ namespace RfidReaderSimulator
         string _maskBank, _mask = "";
         int _maskOffset;
 
-        public UhfReader(RfidReaderSim device, Stream stream) : base(stream, "\r") { _device = device; }
+        public UhfReader(RfidReaderSim device, Stream stream) : base(stream) { _device = device; }
 
-        void Answer(string text) => Reply(text + " " + Crc.Text(text + " "));
-
-        protected override void Handle(string line)
+        protected override void Command(string[] w)
         {
-            int blank = line.LastIndexOf(' ');
-            if (blank < 0 || Crc.Text(line.Substring(0, blank + 1)) != line.Substring(blank + 1)) { Answer("CCE"); return; }
-            var w = line.Substring(0, blank).Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
-            if (Continuous)
-            {
-                if (w[0] == "BRK") { StopContinuous(); Answer("BRA"); }
-                return;
-            }
             switch (w[0])
             {
                 case "RST":

@@ -1,0 +1,130 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using RfidReaderSimulator;
+using Xunit;
+using ZensaLix;
+
+namespace Rfid.Tests
+{
+    /// <summary>The HF reader classes of 054 against the simulator: hex frame readers and text readers over TCP, DeskID_ISO over a pty.</summary>
+    public class HfReaderTests : IDisposable
+    {
+        const string Uid = "E004010012345678";
+        readonly RfidReaderSim _hex = new RfidReaderSim(ReaderKind.HexFrame, "00112233");
+        readonly RfidReaderSim _text = new RfidReaderSim(ReaderKind.AsciiHf, "00445566");
+        readonly int _hexPort, _textPort;
+
+        public HfReaderTests()
+        {
+            _hex.HfTags.Add(new HfTag(Uid));
+            _text.HfTags.Add(new HfTag(Uid));
+            _hexPort = _hex.ListenTcp(0);
+            _textPort = _text.ListenTcp(0);
+        }
+
+        public void Dispose()
+        {
+            _hex.Dispose();
+            _text.Dispose();
+        }
+
+        IRfidReader Open(string readerClass)
+        {
+            switch (readerClass)
+            {
+                case "QuasarMR1": return new QuasarMR1("127.0.0.1", _hexPort);
+                case "QuasarSR": return new QuasarSR("127.0.0.1", _hexPort);
+                case "QuasarMX": return new QuasarMX("127.0.0.1", _textPort);
+                default: return new QR15("127.0.0.1", _textPort);
+            }
+        }
+
+        static TagType TypeFor(IRfidReader reader) => reader.TagTypeSupported(TagType.Auto) ? TagType.Auto : TagType.ISO15693ASK100;
+
+        static RfidTag ReadTag(IRfidReader reader)
+        {
+            reader.ReadSingleTagId(TypeFor(reader));
+            return reader.FetchNextTag();
+        }
+
+        [Theory]
+        [InlineData("QuasarMR1", "00112233")]
+        [InlineData("QuasarSR", "00112233")]
+        [InlineData("QuasarMX", "00445566")]
+        [InlineData("QR15", "00445566")]
+        public void Reader_reads_serial_number_and_tag(string readerClass, string serial)
+        {
+            var reader = Open(readerClass);
+            using ((IDisposable)reader)
+            {
+                Assert.Equal(serial, reader.ReaderSerialNumber());
+                Assert.Equal(Uid, ReadTag(reader).TagId);
+            }
+        }
+
+        [Fact]
+        public void DeskID_ISO_reads_serial_number_and_tag_over_serial_line()
+        {
+            // Mono's SerialPort needs modem lines a pty lacks: the example runs with the simulator's stand-in for them preloaded.
+            string dir = Path.GetDirectoryName(typeof(HfReaderTests).Assembly.Location);
+            var start = new ProcessStartInfo("mono", "\"" + Path.Combine(dir, "RfidExample.exe") + "\" DeskID_ISO " + _text.OpenPty())
+            {
+                UseShellExecute = false,
+                RedirectStandardOutput = true,
+                RedirectStandardError = true
+            };
+            start.EnvironmentVariables["LD_PRELOAD"] = Path.Combine(dir, "libptymodem.so");
+            using (var p = Process.Start(start))
+            {
+                string output = p.StandardOutput.ReadToEnd() + p.StandardError.ReadToEnd();
+                Assert.True(p.WaitForExit(30000));
+                Assert.Contains("serial 00445566", output);
+                Assert.Contains("tag " + Uid, output);
+            }
+        }
+
+        [Theory]
+        [InlineData("QuasarMR1")]
+        [InlineData("QuasarSR")]
+        [InlineData("QuasarMX")]
+        [InlineData("QR15")]
+        public void Written_blocks_read_back_and_a_locked_block_refuses_writing(string readerClass)
+        {
+            var reader = Open(readerClass);
+            using ((IDisposable)reader)
+            {
+                var tag = ReadTag(reader);
+                reader.WriteDataOnTag(tag, "HELLO", 2);
+                reader.ReadDataFromTag(tag, 2, 2);
+                Assert.Equal("HELLO", reader.FetchNextBlock().TrimEnd('\0'));
+
+                reader.LockTagBlock(2, tag);
+                Assert.Throws<InvalidOperationException>(() => reader.WriteDataOnTag(tag, "WORLD", 2));
+                // the error answer was read to its end: the next command gets its own answer
+                reader.ReadDataFromTag(tag, 2, 1);
+                Assert.Equal("HELL", reader.FetchNextBlock());
+            }
+        }
+
+        [Theory]
+        [InlineData("QuasarMX")]
+        [InlineData("QR15")]
+        public void Written_AFI_selects_the_tag_in_inventory_until_locked(string readerClass)
+        {
+            var reader = Open(readerClass);
+            using ((IDisposable)reader)
+            {
+                var tag = ReadTag(reader);
+                reader.WriteAfi(tag, (byte)Afi.Medical);
+                reader.ReadSingleTagId(TagType.ISO15693ASK100, (byte)Afi.Medical);
+                Assert.Equal(Uid, reader.FetchNextTag().TagId);
+                reader.ReadSingleTagId(TagType.ISO15693ASK100, (byte)Afi.Gaming);
+                Assert.Throws<InvalidOperationException>(() => reader.FetchNextTag());
+
+                reader.LockAfi(tag);
+                Assert.Throws<InvalidOperationException>(() => reader.WriteAfi(tag, (byte)Afi.Gaming));
+            }
+        }
+    }
+}
