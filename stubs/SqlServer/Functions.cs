@@ -23,8 +23,18 @@ namespace SqlServerStandIn
             "CREATE TEMP VIEW sys_procedures AS SELECT * FROM sys_objects WHERE type = 'P'",
             "CREATE TEMP VIEW sys_schemas AS SELECT 1 AS schema_id, 'dbo' AS name",
             "CREATE TEMP VIEW sys_columns AS SELECT tsql_objid(m.name) AS object_id, p.name AS name, p.cid + 1 AS column_id, tsql_typeid(p.type) AS system_type_id, tsql_typeid(p.type) AS user_type_id, " +
+                "tsql_typelen(p.type) AS max_length, tsql_typeprec(p.type, 0) AS precision, tsql_typeprec(p.type, 1) AS scale, " +
                 "1 - p.\"notnull\" AS is_nullable, CASE WHEN p.pk = 1 AND upper(p.type) = 'INTEGER' THEN 1 ELSE 0 END AS is_identity, p.type AS type_name " +
                 "FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type IN ('table', 'view') AND m.name <> '__procs'",
+            // the primary key is index 1 (SQLite keeps no index for an INTEGER PRIMARY KEY); other indexes are numbered by name
+            "CREATE TEMP VIEW sys_indexes AS SELECT tsql_objid(m.name) AS object_id, 1 AS index_id, 'PK_' || m.name AS name, 1 AS is_primary_key, 1 AS is_unique, 1 AS type " +
+                "FROM main.sqlite_master m WHERE m.type = 'table' AND EXISTS (SELECT 1 FROM pragma_table_info(m.name) p WHERE p.pk > 0) " +
+                "UNION ALL SELECT tsql_objid(m.name), tsql_objid(il.name), il.name, 0, il.\"unique\", 2 FROM main.sqlite_master m JOIN pragma_index_list(m.name) il " +
+                "WHERE m.type = 'table' AND il.origin <> 'pk'",
+            "CREATE TEMP VIEW sys_index_columns AS SELECT tsql_objid(m.name) AS object_id, 1 AS index_id, p.cid + 1 AS column_id, p.pk AS key_ordinal, 0 AS is_descending_key, 0 AS is_included_column " +
+                "FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type = 'table' AND p.pk > 0 " +
+                "UNION ALL SELECT tsql_objid(m.name), tsql_objid(il.name), ii.cid + 1, ii.seqno + 1, ii.\"desc\", 0 FROM main.sqlite_master m JOIN pragma_index_list(m.name) il JOIN pragma_index_xinfo(il.name) ii " +
+                "WHERE m.type = 'table' AND il.origin <> 'pk' AND ii.key = 1 AND ii.cid >= 0",
             "CREATE TEMP VIEW syscolumns AS SELECT name, object_id AS id, column_id AS colid, system_type_id AS xtype, is_nullable AS isnullable FROM sys_columns",
             "CREATE TEMP VIEW information_schema_tables AS SELECT 'dbo' AS TABLE_SCHEMA, name AS TABLE_NAME, CASE type WHEN 'U' THEN 'BASE TABLE' ELSE 'VIEW' END AS TABLE_TYPE FROM sysobjects WHERE type IN ('U', 'V')",
             "CREATE TEMP VIEW information_schema_columns AS SELECT 'dbo' AS TABLE_SCHEMA, o.name AS TABLE_NAME, c.name AS COLUMN_NAME, c.column_id AS ORDINAL_POSITION, c.type_name AS DATA_TYPE, " +
@@ -91,6 +101,7 @@ namespace SqlServerStandIn
                 string s;
                 if (v is string vs && !Session.IsDate(vs) || v is long || v is byte[]) s = v is byte[] b ? System.Text.Encoding.Unicode.GetString(b) : Convert.ToString(v, Inv);
                 else if (v is double dbl) s = dbl.ToString("0.0#####", Inv);
+                else if (style < 0) s = Convert.ToString(v, Inv);
                 else s = DateStyle(ToDate(v), style);
                 return len > 0 && s.Length > len ? s.Substring(0, len) : s;
             }
@@ -128,7 +139,7 @@ namespace SqlServerStandIn
                 case 21: return d.ToString("yyyy-MM-dd HH:mm:ss.fff", Inv);
                 case 23: return d.ToString("yyyy-MM-dd", Inv);
                 case 26: return d.ToString("yyyy-MM-ddTHH:mm:ss.fff", Inv);
-                default: return d.ToString("MMM d yyyy h:mmtt", Inv);
+                default: return d.ToString("MMM ", Inv) + d.Day.ToString(Inv).PadLeft(2) + d.ToString(" yyyy ", Inv) + d.ToString("h:mmtt", Inv).PadLeft(7);
             }
         }
 
@@ -148,7 +159,7 @@ namespace SqlServerStandIn
     sealed class NewIdFn : Fn { public override object Invoke(object[] a) => Guid.NewGuid().ToString().ToUpperInvariant(); }
 
     [SqliteFunction(Name = "tsql_convert", Arguments = -1, FuncType = FunctionType.Scalar)]
-    sealed class ConvertFn : Fn { public override object Invoke(object[] a) => Convert_(a[0], (string)a[1], a.Length > 2 && !Null(a[2]) ? Convert.ToInt32(a[2]) : 0); }
+    sealed class ConvertFn : Fn { public override object Invoke(object[] a) => Convert_(a[0], (string)a[1], a.Length > 2 && !Null(a[2]) ? Convert.ToInt32(a[2]) : -1); }
 
     [SqliteFunction(Name = "tsql_add", Arguments = 2, FuncType = FunctionType.Scalar)]
     sealed class AddFn : Fn
@@ -308,16 +319,76 @@ namespace SqlServerStandIn
         }
     }
 
+    // sys.columns facts from a declared SQLite column type such as "nvarchar(50)" or "decimal(18,2)".
+    abstract class TypeFn : Fn
+    {
+        internal static readonly (string name, int id, int len)[] Types = { ("bigint", 127, 8), ("smallint", 52, 2), ("tinyint", 48, 1), ("int", 56, 4), ("bit", 104, 1),
+            ("money", 60, 8), ("decimal", 106, 17), ("numeric", 108, 17), ("float", 62, 8), ("real", 59, 4), ("datetime2", 42, 8), ("datetime", 61, 8), ("smalldatetime", 58, 4),
+            ("date", 40, 3), ("time", 41, 5), ("uniqueidentifier", 36, 16), ("nvarchar", 231, 2), ("varchar", 167, 1), ("nchar", 239, 2), ("char", 175, 1), ("ntext", 99, 16),
+            ("text", 35, 16), ("varbinary", 165, 1), ("binary", 173, 1), ("image", 34, 16), ("xml", 241, -1), ("sysname", 231, 2) };
+        internal static (string name, int id, int len) Of(object decl)
+        {
+            var t = Convert.ToString(decl, Inv).ToLowerInvariant();
+            foreach (var x in Types) if (t.StartsWith(x.name)) return x;
+            return ("nvarchar", 231, 2);
+        }
+        internal static int[] Args(object decl) =>
+            System.Text.RegularExpressions.Regex.Matches(Convert.ToString(decl, Inv), @"\d+").Cast<System.Text.RegularExpressions.Match>().Select(m => int.Parse(m.Value)).ToArray();
+    }
+
     [SqliteFunction(Name = "tsql_typeid", Arguments = 1, FuncType = FunctionType.Scalar)]
-    sealed class TypeIdFn : Fn
+    sealed class TypeIdFn : TypeFn { public override object Invoke(object[] a) => (long)Of(a[0]).id; }
+
+    [SqliteFunction(Name = "type_name", Arguments = 1, FuncType = FunctionType.Scalar)]
+    sealed class TypeNameFn : TypeFn { public override object Invoke(object[] a) => Types.Where(x => x.id == Convert.ToInt32(a[0])).Select(x => x.name).FirstOrDefault(); }
+
+    [SqliteFunction(Name = "tsql_typelen", Arguments = 1, FuncType = FunctionType.Scalar)]
+    sealed class TypeLenFn : TypeFn
     {
         public override object Invoke(object[] a)
         {
-            var t = Convert.ToString(a[0], Inv).ToLowerInvariant();
-            var ids = new[] { ("bigint", 127), ("smallint", 52), ("tinyint", 48), ("int", 56), ("bit", 104), ("money", 60), ("decimal", 106), ("numeric", 108), ("float", 62), ("real", 59),
-                ("datetime", 61), ("date", 40), ("uniqueidentifier", 36), ("nvarchar", 231), ("varchar", 167), ("nchar", 239), ("char", 175), ("ntext", 99), ("text", 35), ("varbinary", 165), ("image", 34) };
-            foreach (var (n, id) in ids) if (t.StartsWith(n)) return (long)id;
-            return 231L;
+            var t = Of(a[0]); var n = Args(a[0]);
+            if (t.name.EndsWith("char") || t.name.EndsWith("binary")) return n.Length == 0 ? (long)(30 * t.len) : n[0] > 8000 ? -1L : (long)(n[0] * t.len);
+            return (long)t.len;
+        }
+    }
+
+    [SqliteFunction(Name = "tsql_typeprec", Arguments = 2, FuncType = FunctionType.Scalar)]
+    sealed class TypePrecFn : TypeFn
+    {
+        public override object Invoke(object[] a)
+        {
+            var t = Of(a[0]); var n = Args(a[0]); bool scale = Convert.ToInt32(a[1]) == 1;
+            if (t.name == "decimal" || t.name == "numeric") return scale ? (n.Length > 1 ? n[1] : 0L) : (n.Length > 0 ? n[0] : 18L);
+            if (scale) return t.name == "money" ? 4L : 0L;
+            switch (t.name) { case "bigint": return 19L; case "int": return 10L; case "smallint": return 5L; case "tinyint": return 3L; case "bit": return 1L; case "float": return 53L; case "money": return 19L; case "datetime": return 23L; default: return 0L; }
+        }
+    }
+
+    // STRING_AGG(value, separator) WITHIN GROUP (ORDER BY key [DESC], ...): tsql_string_agg(value, separator, key, desc, ...)
+    [SqliteFunction(Name = "tsql_string_agg", Arguments = -1, FuncType = FunctionType.Aggregate)]
+    sealed class StringAggFn : Fn
+    {
+        public override void Step(object[] a, int step, ref object ctx)
+        {
+            var list = (System.Collections.Generic.List<object[]>)(ctx ?? (ctx = new System.Collections.Generic.List<object[]>()));
+            if (!Null(a[0])) list.Add((object[])a.Clone());
+        }
+        public override object Final(object ctx)
+        {
+            var list = (System.Collections.Generic.List<object[]>)ctx;
+            if (list == null || list.Count == 0) return null;
+            var sorted = list.ToList();
+            sorted.Sort((x, y) =>
+            {
+                for (int k = 2; k + 1 < x.Length; k += 2)
+                {
+                    int c = System.Collections.Comparer.DefaultInvariant.Compare(Null(x[k]) ? null : x[k], Null(y[k]) ? null : y[k]);
+                    if (c != 0) return Convert.ToInt64(x[k + 1]) != 0 ? -c : c;
+                }
+                return list.IndexOf(x) - list.IndexOf(y);
+            });
+            return string.Join(Convert.ToString(list[0][1], Inv), sorted.Select(x => Convert.ToString(x[0], Inv)));
         }
     }
 

@@ -15,6 +15,7 @@ namespace SqlServerStandIn
         public static readonly CultureInfo Invariant = CultureInfo.InvariantCulture;
         public const string DateFormat = "yyyy-MM-dd HH:mm:ss.fff";
         static int nextId;
+        static readonly bool Trace = Environment.GetEnvironmentVariable("SQLSTANDIN_TRACE") == "1";
 
         readonly Server server;
         readonly string loginDb;
@@ -203,6 +204,7 @@ namespace SqlServerStandIn
         {
             var cmd = Conn().CreateCommand();
             cmd.CommandText = sql;
+            if (Trace) Console.Error.WriteLine("[sqlite] " + sql);
             foreach (var v in vars) cmd.Parameters.Add(new SqliteParameter(v.Key, ToSqlite(v.Value)));
             cmd.Parameters.Add(new SqliteParameter("@__rowcount", rowcount));
             cmd.Parameters.Add(new SqliteParameter("@__trancount", (long)txLevel));
@@ -262,8 +264,10 @@ namespace SqlServerStandIn
                         var cols = new List<Column>();
                         for (int k = 0; k < rd.FieldCount; k++)
                         {
+                            // a hint gives the type (if Known) and an empty name for an unnamed expression
                             var h = hints != null && k < hints.Count ? hints[k] : null;
-                            var c = h != null ? new Column(rd.GetName(k), h.Type, h.Scale) : TypeOf(rd.GetName(k), decl[k] ?? DeclType(rd, k), rows.Select(r => r[k]));
+                            string name = h?.Name ?? rd.GetName(k);
+                            var c = h != null && h.Known ? new Column(name, h.Type, h.Scale) : TypeOf(name, decl[k] ?? DeclType(rd, k), rows.Select(r => r[k]));
                             foreach (var r in rows) r[k] = Coerce(c, r[k]);
                             cols.Add(c);
                         }

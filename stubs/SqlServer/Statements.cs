@@ -19,8 +19,9 @@ namespace SqlServerStandIn
             int start = first + 1;
             while (start < seq.Count && (seq[start].Is("distinct") || seq[start].Is("all"))) start++;
             if (start < seq.Count && seq[start].Is("top")) start += 2;
-            int end = seq.FindIndex(start, n => n.Is("from") || n.Is("into") || n.Is("where") || n.Is("union") || n.Is("order") || n.Is("group"));
-            if (end < 0) end = seq.Count;
+            int end = start;
+            while (end < seq.Count && !(seq[end].Is("from") || seq[end].Is("into") || seq[end].Is("where") || seq[end].Is("union") || seq[end].Is("order")
+                || seq[end].Is("group") && !seq[end - 1].Is("within"))) end++;
             var items = Args(seq.GetRange(start, end - start));
 
             // SELECT ... INTO table FROM ...
@@ -45,7 +46,23 @@ namespace SqlServerStandIn
                 rowcount = res.rows.Count;
                 return;
             }
-            var hints = first == 0 ? items.Select(Hint).ToList() : null;
+            List<Column> hints = null;
+            if (first == 0)
+            {
+                // name = expr -> expr AS name; SQL Server leaves an expression without alias unnamed
+                items = items.Select(i => i.Count > 2 && i[0].T.IsName && i[1].Is("=") ? i.Skip(2).Concat(new[] { Word("AS"), i[0] }).ToList() : i).ToList();
+                seq.RemoveRange(start, end - start);
+                seq.InsertRange(start, Join(items));
+                hints = items.TakeWhile(i => !i.Any(n => n.Is("*"))).Select(i =>
+                {
+                    var h = Hint(i);
+                    bool named = i.All(n => !n.Group && (n.T.IsName || n.Is("."))) || i.Count > 1 && (i[i.Count - 1].T.IsName && !i[i.Count - 1].Group && !i[i.Count - 2].Is(".") && !Keywords.Contains(i[i.Count - 1].T.Text)
+                        || i[i.Count - 1].T.Kind == K.Str && i[i.Count - 2].Is("as"));
+                    if (h == null && !named) h = new Column("", ColType.Int) { Known = false };
+                    if (h != null) h.Name = named ? null : "";
+                    return h;
+                }).ToList();
+            }
             var r = Query(Text(Rewrite(seq)), hints);
             rowcount = r.rows.Count;
             if (r.cols.Count > 0) o.Rows(r.cols, r.rows);

@@ -13,6 +13,7 @@ namespace SqlServerStandIn
         public string Name;
         public ColType Type;
         public byte Scale;
+        internal bool Known = true;
         public Column(string name, ColType type, byte scale = 0) { Name = name; Type = type; Scale = scale; }
     }
 
@@ -214,7 +215,7 @@ namespace SqlServerStandIn
         public void ColMetadata(IList<Column> cols)
         {
             o.Write((byte)0x81); o.Write((ushort)cols.Count);
-            foreach (var c in cols) { o.Write(0); o.Write((ushort)0x09); TypeInfo(c); BVarChar(c.Name ?? ""); }
+            foreach (var c in cols) { o.Write(0); o.Write((ushort)0x09); TypeInfo(c); BVarChar(c.Name == null ? "" : c.Name.Length > 128 ? c.Name.Substring(0, 128) : c.Name); }
         }
 
         public void Row(IList<Column> cols, object[] row)

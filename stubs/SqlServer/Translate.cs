@@ -206,9 +206,21 @@ namespace SqlServerStandIn
                 case "getutcdate": case "sysdatetime": case "sysutcdatetime": Call(f.Contains("utc") ? "getutcdate" : "getdate", new List<Node>[0]); break;
                 case "db_name": r.Add(Str(Database)); break;
                 case "string_agg":
-                    Call("group_concat", args.Select(a => Rewrite(a)));
-                    if (j + 3 < seq.Count && seq[j + 2].Is("within") && seq[j + 3].Is("group")) j += 3;
+                {
+                    var a = args.Select(x => Rewrite(x)).ToList();
+                    if (j + 4 < seq.Count && seq[j + 2].Is("within") && seq[j + 3].Is("group") && seq[j + 4].Paren)
+                    {
+                        foreach (var key in Args(seq[j + 4].Kids.SkipWhile(x => x.Is("order") || x.Is("by")).ToList()))
+                        {
+                            bool desc = key.Count > 0 && key[key.Count - 1].Is("desc");
+                            a.Add(Rewrite(key.Where(x => !x.Is("asc") && !x.Is("desc")).ToList()));
+                            a.Add(new List<Node> { new Node(new Tok(K.Num, desc ? "1" : "0")) });
+                        }
+                        j += 3;
+                    }
+                    Call("tsql_string_agg", a);
                     break;
+                }
                 default: return false;
             }
             j++;
