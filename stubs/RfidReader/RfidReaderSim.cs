@@ -45,10 +45,10 @@ namespace RfidReaderSimulator
             }
         }
 
-        /// <summary>Listens on 127.0.0.1 (port 0 picks a free one); returns the port.</summary>
-        public int ListenTcp(int port)
+        /// <summary>Listens on a loopback address (port 0 picks a free one); returns the port.</summary>
+        public int ListenTcp(int port, string address = "127.0.0.1")
         {
-            _listener = new TcpListener(IPAddress.Loopback, port);
+            _listener = new TcpListener(IPAddress.Parse(address), port);
             _listener.Start();
             new Thread(() =>
             {
