@@ -1,5 +1,6 @@
 using System.Security.Claims;
 using System.Threading.Tasks;
+using belnetor.Shared.Data;
 using Microsoft.Owin.Security;
 using Microsoft.Owin.Security.OAuth;
 
@@ -18,6 +19,13 @@ namespace belnetor.Auth
             if (!context.TryGetBasicCredentials(out clientId, out clientSecret))
                 context.TryGetFormCredentials(out clientId, out clientSecret);
 
+            // Client apps live in the global connection's database; without it nothing is read, so
+            // ClientAppsManager is not built (and cached as failed) before the connection is set.
+            if (ConnectionsManager.Instance.GlobalConnection == null)
+            {
+                context.SetError("server_error", "The global connection is not set.");
+                return Task.FromResult(0);
+            }
             if (string.IsNullOrEmpty(clientId))
             {
                 context.SetError("invalid_clientId", "client_id is not set");

@@ -14,6 +14,7 @@ using Microsoft.AspNet.SignalR.Infrastructure;
 using Microsoft.Owin;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
+using Newtonsoft.Json.Serialization;
 
 namespace Microsoft.AspNet.SignalR.Infrastructure
 {
@@ -37,7 +38,7 @@ namespace Microsoft.AspNet.SignalR.Infrastructure
 
         private readonly ConcurrentDictionary<string, Connection> _connections = new ConcurrentDictionary<string, Connection>();
         private readonly ConcurrentDictionary<string, ConcurrentDictionary<string, byte>> _groups = new ConcurrentDictionary<string, ConcurrentDictionary<string, byte>>(StringComparer.OrdinalIgnoreCase);
-        private readonly JsonSerializer _serializer = JsonSerializer.Create(new JsonSerializerSettings { MaxDepth = 20 });
+        private readonly JsonSerializer _serializer = JsonSerializer.Create(new JsonSerializerSettings { MaxDepth = 20, ContractResolver = new NoDelegatesContractResolver() });
         private Dictionary<string, Type> _hubTypes;
         private HubConfiguration _configuration = new HubConfiguration();
         private readonly Timer _sweeper;
@@ -45,6 +46,20 @@ namespace Microsoft.AspNet.SignalR.Infrastructure
         private SignalRServer()
         {
             _sweeper = new Timer(_ => sweep(), null, 5000, 5000);
+        }
+
+        /// <summary>
+        /// Delegate-typed members (e.g. LogEventInfo.MessageFormatter) cannot cross the wire and
+        /// are left out of client-method arguments.
+        /// </summary>
+        private class NoDelegatesContractResolver : DefaultContractResolver
+        {
+            protected override JsonProperty CreateProperty(MemberInfo member, MemberSerialization memberSerialization)
+            {
+                var property = base.CreateProperty(member, memberSerialization);
+                if (typeof(Delegate).IsAssignableFrom(property.PropertyType)) property.ShouldSerialize = _ => false;
+                return property;
+            }
         }
 
         public void Configure(HubConfiguration configuration)
