@@ -86,7 +86,14 @@ namespace SqlServerStandIn
                     {
                         case 0x12: w.PreLoginResponse(); break;
                         case 0x10:
-                            session = new Session(this, Login7Database(msg.Payload));
+                            try { session = new Session(this, Login7Database(msg.Payload)); }
+                            catch (SqlError e)
+                            {
+                                w.Error(e.Number, e.Class, e.Message);
+                                w.Done(0xFD, 0x02, 0, 0);
+                                w.Send(net);
+                                return;
+                            }
                             w.LoginResponse(session.Database);
                             break;
                         case 0x01:
@@ -112,6 +119,7 @@ namespace SqlServerStandIn
             }
             catch (IOException) { }
             catch (ObjectDisposedException) { }
+            catch (ThreadAbortException) { }
             catch (Exception e) { Console.Error.WriteLine("SQL Server stand-in: " + e); }
             finally
             {

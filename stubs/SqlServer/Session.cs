@@ -286,6 +286,8 @@ namespace SqlServerStandIn
             if (m.Success && m.Groups[1].Value == "table") return new SqlError($"Invalid object name '{m.Groups[2].Value}'.", 208);
             if (m.Success && m.Groups[1].Value == "column") return new SqlError($"Invalid column name '{m.Groups[2].Value}'.", 207);
             if (e.Message.Contains("UNIQUE constraint failed") || e.Message.Contains("PRIMARY KEY")) return new SqlError("Violation of PRIMARY KEY or UNIQUE KEY constraint. " + e.Message, 2627, 14);
+            m = Regex.Match(e.Message, @"(table|index|view) (\S+) already exists");
+            if (m.Success) return new SqlError($"There is already an object named '{m.Groups[2].Value}' in the database.", 2714);
             if (e.Message.Contains("NOT NULL constraint failed")) return new SqlError("Cannot insert the value NULL into column. " + e.Message, 515);
             return new SqlError(e.Message.Replace(Environment.NewLine, " "));
         }
