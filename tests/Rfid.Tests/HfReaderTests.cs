@@ -126,5 +126,81 @@ namespace Rfid.Tests
                 Assert.Throws<InvalidOperationException>(() => reader.WriteAfi(tag, (byte)Afi.Gaming));
             }
         }
+    
+        [Theory]
+        [InlineData("QuasarMR1", "20210001", "2100112233")]
+        [InlineData("QuasarMX", "RSN", "00445566")]
+        public void Direct_access_adds_and_strips_the_checksum(string readerClass, string command, string answer)
+        {
+            var reader = Open(readerClass);
+            using ((IDisposable)reader)
+            {
+                reader.ReaderDirectSend(command);
+                Assert.Equal(answer, reader.ReaderDirectRead());
+            }
+        }
+
+        [Theory]
+        [InlineData("QuasarMR1")]
+        [InlineData("QuasarMX")]
+        [InlineData("QR15")]
+        public void Inventory_without_tag_completes_empty_and_memory_access_fails(string readerClass)
+        {
+            _hex.HfTags.Clear();
+            _text.HfTags.Clear();
+            var reader = Open(readerClass);
+            using ((IDisposable)reader)
+            {
+                bool completed = false;
+                reader.InventoryCompletedEvent += (s, e) => completed = true;
+                reader.ReadSingleTagId(TypeFor(reader));
+                Assert.True(completed);
+                Assert.Throws<InvalidOperationException>(() => reader.FetchNextTag());
+
+                var absent = new RfidTag(TypeFor(reader) == TagType.Auto ? TagType.ISO15693 : TagType.ISO15693ASK100) { TagId = Uid };
+                Assert.Throws<InvalidOperationException>(() => reader.ReadDataFromTag(absent, 0, 1));
+            }
+        }
+
+        [Theory]
+        [InlineData("QuasarMX")]
+        [InlineData("QR15")]
+        public void Single_slot_inventory_reports_a_collision_and_multi_slot_reads_every_tag(string readerClass)
+        {
+            _text.HfTags.Add(new HfTag("E004010087654321"));
+            var reader = Open(readerClass);
+            using ((IDisposable)reader)
+            {
+                Assert.Throws<InvalidOperationException>(() => reader.ReadSingleTagId(TagType.ISO15693ASK100));
+
+                var done = new System.Threading.ManualResetEventSlim();
+                reader.TagIdReadCompletedEvent += (s, e) => done.Set();
+                reader.ReadUniqueTagIds(TagType.ISO15693ASK100);
+                Assert.True(done.Wait(5000));
+                Assert.Equal(new[] { Uid, "E004010087654321" }, new[] { reader.FetchNextTag().TagId, reader.FetchNextTag().TagId });
+            }
+        }
+
+        [Theory]
+        [InlineData("QuasarMR1")]
+        [InlineData("QuasarMX")]
+        public void Continuous_inventory_reads_until_cancelled(string readerClass)
+        {
+            var reader = Open(readerClass);
+            using ((IDisposable)reader)
+            {
+                var read = new System.Threading.ManualResetEventSlim();
+                var done = new System.Threading.ManualResetEventSlim();
+                reader.TagIdReadEvent += (s, e) => read.Set();
+                reader.TagIdReadCompletedEvent += (s, e) => done.Set();
+                reader.ReadTagIdsContinuously(TypeFor(reader));
+                Assert.True(read.Wait(5000));
+                reader.CancelContinuousTagIdRead();
+                Assert.True(done.Wait(5000));
+                Assert.Equal("No exception has occurred", reader.AsyncronousException().Message);
+                Assert.Equal(Uid, reader.FetchNextTag().TagId);
+                Assert.False(reader.IsBusy());
+            }
+        }
     }
 }
