@@ -163,6 +163,7 @@ namespace SqlServerStandIn
             public void Rows(IList<Column> columns, IList<object[]> rows) { }
             public void Count(long count, bool select) { }
             public void Message(string text) { }
+            public void Database(string now, string old) { }
         }
 
         static readonly HashSet<string> TextTypes = new HashSet<string>(StringComparer.OrdinalIgnoreCase)

@@ -97,17 +97,17 @@ namespace SqlServerStandIn
                             w.LoginResponse(session.Database);
                             break;
                         case 0x01:
-                            if ((msg.Status & 0x08) != 0) session.Reset();
+                            if ((msg.Status & 0x18) != 0) session.Reset(); // connection reused from the pool
                             r.SkipAllHeaders();
                             Run(w, session, () => session.Batch(r.String(r.Remaining / 2), new TdsOutput(w, false)), false);
                             break;
                         case 0x03:
-                            if ((msg.Status & 0x08) != 0) session.Reset();
+                            if ((msg.Status & 0x18) != 0) session.Reset(); // connection reused from the pool
                             r.SkipAllHeaders();
                             Rpc(w, session, r);
                             break;
                         case 0x0E:
-                            if ((msg.Status & 0x08) != 0) session.Reset();
+                            if ((msg.Status & 0x18) != 0) session.Reset(); // connection reused from the pool
                             r.SkipAllHeaders();
                             TransactionRequest(w, session, r);
                             break;
@@ -248,6 +248,7 @@ namespace SqlServerStandIn
         void Rows(IList<Column> columns, IList<object[]> rows);
         void Count(long count, bool select);
         void Message(string text);
+        void Database(string now, string old);
     }
 
     sealed class TdsOutput : IOutput
@@ -262,5 +263,6 @@ namespace SqlServerStandIn
         public void Count(long count, bool select) =>
             w.Done(rpc ? (byte)0xFF : (byte)0xFD, (ushort)(0x01 | (count >= 0 ? 0x10 : 0)), (ushort)(select ? 0xC1 : 0xC3), Math.Max(count, 0));
         public void Message(string text) => w.Info(text);
+        public void Database(string now, string old) => w.EnvString(1, now, old);
     }
 }

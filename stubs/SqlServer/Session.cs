@@ -178,7 +178,7 @@ namespace SqlServerStandIn
                 case "declare": Declare(t); return;
                 case "set": Set(t); return;
                 case "exec": case "execute": Exec(t, 1, o); return;
-                case "use": Use(t[1].Text); return;
+                case "use": { var old = Database; Use(t[1].Text); o.Database(Database, old); return; }
                 case "print": o.Message(Convert.ToString(Eval(t.Skip(1).ToList()), Invariant)); return;
                 case "return": throw new ReturnSignal { Value = t.Count > 1 ? Eval(t.Skip(1).ToList()) : 0 };
                 case "break": throw new BreakSignal();

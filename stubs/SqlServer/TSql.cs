@@ -188,15 +188,15 @@ namespace SqlServerStandIn
                         if (cond) break;
                         var prev = r.Count > 0 ? r[r.Count - 1] : first;
                         string w = x.Text.ToLowerInvariant();
+                        // words that go on this statement: INSERT ... SELECT/EXEC, UNION SELECT, UPDATE ... SET, CTE ... SELECT,
+                        // table hints WITH (...), MERGE's WHEN ... THEN UPDATE/INSERT/DELETE, ON DELETE CASCADE
                         bool cont =
-                            (w == "select" && (prev.Is("union") || prev.Is("all") || prev.Is("except") || prev.Is("intersect") || prev.Is("(")
-                                || (kind == "insert" && !sawValues && !sawSelect) || (kind == "with" && !sawSelect))) ||
-                            (w == "set" && kind == "update" && !sawSet) ||
-                            (w == "with" && i + 1 < t.Count && t[i + 1].Is("(")) ||
-                            (kind == "merge" && w != "end") ||
-                            (kind == "create" && (w == "with")) ||
+                            w == "select" && (prev.Is("union") || prev.Is("all") || prev.Is("except") || prev.Is("intersect")
+                                || kind == "insert" && !sawValues && !sawSelect || kind == "with" && !sawSelect) ||
                             (w == "exec" || w == "execute") && kind == "insert" && !sawValues && !sawSelect ||
-                            (w == "insert" || w == "update" || w == "delete") && (prev.Is("after") || prev.Is("for") || prev.Is(",") || prev.Is("on")) ||
+                            w == "set" && kind == "update" && !sawSet ||
+                            w == "with" && i + 1 < t.Count && t[i + 1].Is("(") ||
+                            kind == "merge" && w != "end" ||
                             (w == "delete" || w == "update") && prev.Is("on");
                         if (!cont) break;
                         if (w == "select") sawSelect = true;

@@ -105,8 +105,10 @@ namespace SqlServerStandIn
         public List<Node> Rewrite(List<Node> seq)
         {
             var r = new List<Node>();
+            bool schema = false; // the name follows dbo. (user functions are always called so)
             for (int j = 0; j < seq.Count; j++)
             {
+                bool afterDbo = schema; schema = false;
                 var n = seq[j];
                 Node next = j + 1 < seq.Count ? seq[j + 1] : null;
                 if (n.Group) { r.Add(new Node(n.T) { Kids = Rewrite(n.Kids), Close = n.Close }); continue; }
@@ -115,7 +117,7 @@ namespace SqlServerStandIn
                 if (t.IsName && next != null && next.Is("."))
                 {
                     string w = t.Text.ToLowerInvariant();
-                    if (w == "dbo" && j + 2 < seq.Count && !seq[j + 2].Is(".")) { j++; continue; }
+                    if (w == "dbo" && j + 2 < seq.Count && !seq[j + 2].Is(".")) { j++; schema = true; continue; }
                     if (w == "sys" || w == "information_schema")
                     {
                         var view = w + "_" + seq[j + 2].T.Text.ToLowerInvariant();
@@ -155,7 +157,7 @@ namespace SqlServerStandIn
                     return Plus(r);
                 }
                 if (t.Kind == K.Word && next != null && next.Paren && Function(t.Text, Args(next.Kids), r, seq, ref j)) continue;
-                if (t.IsName && next != null && next.Paren && IsUserFunction(t.Text))
+                if (afterDbo && next != null && next.Paren && IsUserFunction(t.Text))
                 {
                     var args = Args(Rewrite(next.Kids)).Where(a => a.Count > 0).ToList();
                     args.Insert(0, new List<Node> { Str(t.Text) });
