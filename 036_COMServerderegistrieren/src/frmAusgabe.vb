@@ -21,12 +21,17 @@ Public Class frmAusgabe
 
         CheckForIllegalCrossThreadCalls = False
 
+        ' Mono's X11 forms take no input after a form first shown disabled is enabled again, so the
+        ' form is shown enabled and Shown disables it while it loads.
+        Me.Enabled = True
+
     End Sub
 
 
     Private Sub frmAusgabe_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
         Dim rK As RegistryKey
 
+        Me.Enabled = False
         If checkOsArchitectureConsole() = ReturnValueOsArchitecture.Bit32 Then
             opt32Bit.Select()
         ElseIf checkOsArchitectureConsole() = ReturnValueOsArchitecture.Bit64 Then
