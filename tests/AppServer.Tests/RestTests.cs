@@ -46,10 +46,14 @@ namespace AppServer.Tests
         }
 
         [Fact]
-        public void The_global_connection_is_read_back()
+        public void The_global_connection_is_attached_and_read_back()
         {
+            var g = ConnectionsManager.Instance.GlobalConnection;
+            var body = "{\"name\":\"global2\",\"server\":\"" + g.Server + "\",\"database\":\"appserver\",\"user\":\"sa\",\"password\":\"x\",\"manId\":1,\"olPassword\":\"\",\"dmsPassword\":\"\"}";
+            Assert.Equal(HttpStatusCode.OK, Client.PostAsync("api/connections/global", Json(body)).Result.StatusCode);
             var global = JObject.Parse(Client.GetStringAsync("api/connections/global").Result);
-            Assert.Equal("appserver", (string)global["database"]);
+            Assert.Equal("global2", (string)global["name"]);
+            Assert.Equal("appserver", ConnectionsManager.Instance.GlobalConnection.Database);
         }
 
         [Fact]
