@@ -35,7 +35,13 @@ static class Regsvr32
 
         if (libId != null)
         {
-            if (unregister) root.DeleteSubKeyTree(libKey, false);
+            if (unregister)
+            {
+                root.DeleteSubKeyTree(libKey, false);
+                // Like UnRegisterTypeLib: the library key goes once no version is left under it.
+                using (var lib = root.OpenSubKey(@"TypeLib\" + libId))
+                    if (lib != null && lib.SubKeyCount == 0) root.DeleteSubKey(@"TypeLib\" + libId);
+            }
             else
             {
                 root.CreateSubKey(libKey).SetValue("", assembly.GetName().Name);
