@@ -7,8 +7,6 @@ using System.Data.SqlServerCe;
 using System.Drawing;
 using System.Text;
 using System.Windows.Forms;
-using belnetor.MDE.Device.Core.Types;
-using Strings = belnetor.Waage.Core.Strings;
 
 namespace belnetor.MDE.Device.App
 {

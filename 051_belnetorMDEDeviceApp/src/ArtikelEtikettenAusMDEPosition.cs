@@ -25,7 +25,7 @@ namespace belnetor.MDE.Device.App
       /// Shows the input dialog until the user cancels or enters a whole number other than zero;
       /// etikettenAnzahl is only meaningful when OK is returned.
       /// </summary>
-      public DialogResult openForm(Structurs.BelegPosition aktuelleBelegPosition, out int etikettenAnzahl)
+      public DialogResult openForm(BelegPosition aktuelleBelegPosition, out int etikettenAnzahl)
       {
          DialogResult ergDR = DialogResult.None;
          frmInput2 frmEingabe = new frmInput2();
@@ -111,7 +111,7 @@ namespace belnetor.MDE.Device.App
       /// follow-up document type is configured, the type cannot be resolved, or the dialog is
       /// cancelled.
       /// </summary>
-      public bool Init(Session session, Structurs.BelegPosition aktuelleBelegPosition)
+      public bool Init(Session session, BelegPosition aktuelleBelegPosition)
       {
          if (session == null)
             return false;
@@ -124,12 +124,12 @@ namespace belnetor.MDE.Device.App
          if (statusnachfolgerBelegArt == String.Empty)
             return false;
 
-         Structurs.Belegart belegArt = null;
+         Belegart belegArt = null;
          try
          {
             // A lookup that throws is handled like an unknown type, so both show message 5056 with
             // the configured name.
-            belegArt = (Structurs.Belegart)session.BelegArten.GetBelegart(statusnachfolgerBelegArt);
+            belegArt = (Belegart)session.BelegArten.GetBelegart(statusnachfolgerBelegArt);
          }
          catch
          {
@@ -212,7 +212,7 @@ namespace belnetor.MDE.Device.App
 
          #region Positionen-init
 
-         Structurs.BelegPosition status2BelegPos = _neueBeleg.InitBelegPosition(
+         BelegPosition status2BelegPos = _neueBeleg.InitBelegPosition(
             0,
             0,
             0,
@@ -251,7 +251,7 @@ namespace belnetor.MDE.Device.App
          status2BelegPos.Menge = etikettenanzahl;
          status2BelegPos.MengeBasis = etikettenanzahl;
 
-         Structurs.BelegPositionReferenz status2BelegPosRef = status2BelegPos.InitBelegPositionReferenz(
+         BelegPositionReferenz status2BelegPosRef = status2BelegPos.InitBelegPositionReferenz(
             0,
             0,
             0,

@@ -5,11 +5,7 @@ using System.Data.SqlServerCe;
 using System.Windows.Forms;
 
 using belnetor.MDE.Interface;
-using belnetor.MDE.Shared.PublisherModels;
 
-using Forms.App;
-using Forms.Dialogs;
-using Styles = Forms.Styles;
 
 namespace belnetor.MDE.Device.App
 {

@@ -2,20 +2,13 @@ using System;
 using System.Collections.Generic;
 using System.Text;
 using belnetor.MDE.Device.App;
-using belnetor.MDE.Device.App.BLL;
-using belnetor.MDE.Device.App.WebServiceWaage;
-using belnetor.MDE.Device.App.frmAss;
 using Structurs = belnetor.MDE.Device.App.Structurs;
 using Enumerations = belnetor.MDE.Device.App.Enumerations;
 using System.Data.SqlServerCe;
 using System.Data.SqlClient;
 using System.Data;
-using abaConnectionService;
 using System.ServiceModel;
 using System.Windows.Forms;
-using belnetor.MDE.Device.App.abacomSERV09;
-using belnetor.MDE.Device.App.FormProgressBar;
-using belnetor.MDE.Device.App.Interface;
 
 
 

@@ -3,7 +3,6 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Collections;
 using System.Windows.Forms;
-using belnetor.Waage.Core.Connection;
 using belnetor.MDE.Shared;
 using belnetor.MDE.Device.App;
 

@@ -1,7 +1,6 @@
 using System;
 using System.Linq;
 using System.Windows.Forms;
-using belnetor.OfficeLine.Conversion;
 using System.Data;
 
 using belnetor.Waage.Core;

@@ -7,7 +7,6 @@ using System.Text;
 using System.Globalization;
 using System.Linq;
 using System.Xml.XPath;
-using belnetor.MDE.Interfaces;
 
 namespace belnetor.MDE.Device.App
 {

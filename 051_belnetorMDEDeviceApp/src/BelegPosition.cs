@@ -6,9 +6,6 @@ using System.Windows.Forms;
 using System.Text;
 using System.Data.SqlServerCe;
 
-using belnetor.MDE.Interface.Datenbank;
-using belnetor.MDE.Device.App.Sql;
-using belnetor.MDE.Interface.Datenbank.Parameter;
 
 namespace belnetor.MDE.Device.App
 {

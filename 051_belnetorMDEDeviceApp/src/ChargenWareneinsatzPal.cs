@@ -4,7 +4,6 @@ using System.Text;
 using System.Windows.Forms;
 using System.Globalization;
 
-using abaConfigManager;
 
 
 namespace belnetor.MDE.Device.App

@@ -1,7 +1,6 @@
 using System.Net;
 using System.Data.SqlServerCe;
 using System.Windows.Forms;
-using belnetor.MDE.Data;
 using System.Security.Cryptography.X509Certificates;
 using Ionic.Zip;
 using Newtonsoft.Json;

@@ -13,8 +13,8 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
 using System.Xml.Serialization;
-using belnetor.Kommunikation;
 using System.Reflection;
+using ZentraleService = belnetor.MDE.Device.App;
 
 namespace belnetor.MDE.Device.App
 {

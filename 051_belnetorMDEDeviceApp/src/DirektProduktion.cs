@@ -6,8 +6,7 @@ using System.Collections.Generic;
 
 using Microsoft.WindowsCE.Forms;
 
-using belnetor.MDE.Device.Generic;
-using Enumerations = belnetor.MDE.Shared.Enumerations;
+using Enumerations = belnetor.MDE.Device.App.Enumerations;
 
 public class DirektProduktion {
 	

@@ -1,6 +1,5 @@
 #region Using
 
-using abaUtilities;
 using belnetor.MDE.Interface;
 using belnetor.MDE.Shared;
 using Microsoft.WindowsCE.Forms;

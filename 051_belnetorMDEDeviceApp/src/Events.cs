@@ -5,7 +5,7 @@ using System.Data.SqlClient;
 using System.Linq;
 using System.Windows.Forms;
 
-using belnetor.MDE.Device.App.Structurs;
+using static belnetor.MDE.Device.App.Structurs;
 using System.Data.SqlServerCe;
 
 namespace belnetor.MDE.Device.App

@@ -1,10 +1,8 @@
 using System;
 using System.Data;
-using abaClasses;
 using System.Windows.Forms;
 using System.ComponentModel;
 using belnetor.MDE.Shared;
-using KHKSprachen;
 namespace belnetor.MDE.Device.App
 {
     internal class FertigungsauftragIDFormManager : frmInput2

@@ -5,7 +5,7 @@ using System.Windows.Forms;
 using System.Data;
 using System.Data.SqlServerCe;
 
-using belnetor.MDE.Device.App.Structurs;
+using static belnetor.MDE.Device.App.Structurs;
 using FreigabeStatus = belnetor.MDE.Device.App.Enumerations.FreigabeStatus;
 
 namespace belnetor.MDE.Device.App

@@ -2,7 +2,7 @@ using System;
 using System.Windows.Forms;
 using System.Collections.Generic;
 using System.Data;
-using Konfigurator;
+using static belnetor.MDE.Device.App.Konfigurator;
 using abaXml = System.Xml.Serialization;
 using System.Text;
 using System.Drawing;
@@ -611,7 +611,7 @@ namespace belnetor.MDE.Device.App
         ///////  Read Ende
         ///////////////////////////////////////////////////////////
 
-        public void LagerplatzVorschlag(Konfigurator.Belegart belegart ,BelegPosition pos, bool isPalttenMode)
+        public void LagerplatzVorschlag(Belegart belegart ,BelegPosition pos, bool isPalttenMode)
         {
             Artikel artikel = null;
             string cmdText = string.Empty;
@@ -777,7 +777,7 @@ namespace belnetor.MDE.Device.App
 
         }
 
-        private void fillAuswahlForm(Mobile.frmAuswahl frmAuswahl, List<Structurs.Lager> lagercollection)
+        private void fillAuswahlForm(frmAuswahl frmAuswahl, List<Structurs.Lager> lagercollection)
         {
 
             for (int i = 0; i < lagercollection.Count; i++)

@@ -5,7 +5,6 @@ using System.Text;
 using System.Windows.Forms;
 using System.Globalization;
 using belnetor.MDE.Shared;
-using KHKServiceFunctions;
 namespace belnetor.MDE.Device.App
 {
     /// <summary>

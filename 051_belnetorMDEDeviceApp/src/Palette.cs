@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Text;
-using belnetor.MDE.Shared.Classes;
 using System.Windows.Forms;
 using System.Data;
 using System.Collections;

@@ -1,7 +1,6 @@
 using System.Data.SqlClient;
 using System.Data.SqlServerCe;
 using System.Text;
-using belnetor.MDE.Shared.Tools;
 
 namespace belnetor.MDE.Device.App
 {

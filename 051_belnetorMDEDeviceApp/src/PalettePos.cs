@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Text;
 using System.Data;
 using System.Data.SqlServerCe;
-using abaBelege.Interface.BusinessObjects;
 
 namespace belnetor.MDE.Device.App
 {

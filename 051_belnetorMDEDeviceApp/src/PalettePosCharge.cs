@@ -1,7 +1,6 @@
 using System;
 using System.Linq;
 using System.Text;
-using belnetor.ClearCore;
 using System.Data.SqlServerCe;
 using System.Data;
 

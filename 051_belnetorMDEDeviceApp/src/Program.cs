@@ -1,7 +1,5 @@
 using System;
 using System.Windows.Forms;
-using abaClasses;
-using KHKSprachen;
 
 
 namespace belnetor.MDE.Device.App

@@ -7,7 +7,6 @@ using System.Data.Common;
 using System.Runtime.CompilerServices;
 using System.Windows.Forms;
 using belnetor.MDE.Shared;
-using Strings = belnetor_vbUpgradeStubs.Strings_Upgrade;
 namespace belnetor.MDE.Device.App
 {
 	public class SollBeleg : Beleg

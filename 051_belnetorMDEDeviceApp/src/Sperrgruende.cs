@@ -5,7 +5,6 @@ namespace belnetor.MDE.Device.App
     using System.Windows.Forms;
     using belnetor.MDE.Shared;
     using System.Data.SqlServerCe;
-    using belnetor_strings;
 
     public class Sperrgruende
     {

@@ -1,6 +1,5 @@
 using System;
 using System.Windows.Forms;
-using belnetor.MDE.Device.App.Leergutbeleg;
 using System.Media;
 using System.Threading;
 using belnetor.MDE.Device.App;

@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using System.Data;
 using System.Data.SqlClient;
 using belnetor.MDE.Shared;
-using belnetor.dll.office.MDE.Belegabrechnung;
 
 namespace belnetor.MDE.Device.App
 {

@@ -2,8 +2,6 @@ using System;
 using System.Collections;
 using System.Drawing;
 using System.Windows.Forms;
-using Strings = belnetor.MDE.Interface.Strings;
-using StringCodes = belnetor.MDE.Interface.StringCodes;
 
 namespace belnetor.MDE.Device.App
 {

@@ -1,9 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
-using belnetor.MDE.Device.App.Views.AuswahlListeView;
-using belnetor.MDE.Device.App.Views.AuswahlListeView.Strategies;
-using belnetor.MDE.Device.App.Controller.Dienste;
 using System.Drawing;
 namespace belnetor.MDE.Device.App
 {

@@ -1,13 +1,10 @@
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
-using belnetor.Structurs;
+using static belnetor.MDE.Device.App.Structurs;
 using System.Data;
 using belnetor.MDE.Device.App.Properties;
-using belnetor.waage;
 using belnetor.MDE.Device.App;
-using belnetor.Module.MDE.Belege;
-using belnetor.MDE.Device.App.Common;
 using belnetor.MDE.Shared;
 using System.Data.SqlClient;
 using belnetor.MDE.Shared.Customizing;

@@ -6,7 +6,7 @@ using System.Drawing;
 using System.Windows.Forms;
 using belnetor.MDE.Shared.Customizing;
 using belnetor.Waage.Core;
-using Konfigurator;
+using static belnetor.MDE.Device.App.Konfigurator;
 using System.Data.SqlClient;
 
 namespace belnetor.MDE.Device.App

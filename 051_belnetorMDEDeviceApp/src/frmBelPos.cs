@@ -3,14 +3,10 @@ using System.Windows.Forms;
 using System.Drawing;
 using System.Data.SqlClient;
 
-using belnetor.OfficeLine.Conversion;
 
 using belnetor.Waage.Core;
-using belnetor.Waage.Core.Data;
 
 using NORDIC_MHL;
-using belnetor.MDE.Device.App.net.belnetor.MdeManager;
-using belnetor.MDE.Device.App.Datenmanager;
 using System.ServiceModel.Configuration;
 using Microsoft.WindowsCE.Forms;
 using belnetor.MDE.Shared;

@@ -5,7 +5,6 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Drawing;
 using System.Windows.Forms;
-using belnetor.MDE.Device.App.DbManager;
 
 namespace belnetor.MDE.Device.App
 {

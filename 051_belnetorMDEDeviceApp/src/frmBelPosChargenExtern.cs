@@ -5,16 +5,10 @@ using System.Data;
 using System.Drawing;
 using System.Text;
 using System.Windows.Forms;
-using galmeVan.Device.Shared;
 using belnetor.Waage.Core;
 using System.Data.SqlServerCe;
-using belnetor.MDE.Shared.Datenbank;
 using Bitmap = System.Drawing.Bitmap;
-using belnetor.OfficeLine.Conversion.App;
-using belnetor.OfficeLine.Conversion;
 using Microsoft.WindowsCE.Forms;
-using OpenNETCF.Windows.Forms;
-using static galmeVan.Device.Shared.BarCode;
 
 namespace belnetor.MDE.Device.App
 {

@@ -6,7 +6,6 @@ namespace belnetor.MDE.Device.App
     using System.Drawing;
     using System.Text;
     using System.Windows.Forms;
-    using utils;
 
     public class frmInput : Form
     {

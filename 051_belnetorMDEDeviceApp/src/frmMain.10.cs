@@ -6,11 +6,7 @@ using System.Linq;
 using System.Windows.Forms;
 using belnetor;
 using belnetor.MDE.Shared;
-using belnetor.OfficeLine;
-using belnetor.Waage.Shared;
 using belnetor.Waage.Core;
-using belnetor.Waage.Server;
-using belnetor.MDE.Device.WaageService;
 using System.ServiceModel;
 
 namespace belnetor.MDE.Device.App

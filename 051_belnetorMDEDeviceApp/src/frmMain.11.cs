@@ -5,8 +5,6 @@ using System.Windows.Forms;
 using Microsoft.WindowsCE.Forms;
 using belnetor.MDE.Shared;
 using NORDIC_MHL;
-using belnetor.OfficeLine.Conversion;
-using belnetor.Waage.Core.Enumerations;
 using System.Timers;
 
 namespace belnetor.MDE.Device.App

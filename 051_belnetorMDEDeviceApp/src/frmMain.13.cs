@@ -1,5 +1,4 @@
 using System;
-using belnetor.MDE.Device.Framework;
 using System.Windows.Forms;
 using System.Data.SqlServerCe;
 using System.Collections.Generic;

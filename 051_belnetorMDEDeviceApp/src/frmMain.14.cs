@@ -7,8 +7,6 @@ namespace belnetor.MDE.Device.App
     using System.Collections.Generic;
     using Microsoft.WindowsCE.Forms;
     using System.Text;
-    using OpenNETCF.Windows.Forms;
-    using belnetor.OfficeLine.Conversion;
     using System.Web.Services;
     using System.Web.Services.Protocols;
 

@@ -5,24 +5,9 @@ using System.Linq;
 using System.Text;
 using System.Windows.Forms;
 using System.Data.SqlServerCe;
-using belnetor.ADPService;
-using belnetor.MDE.Device.Artikel;
-using belnetor.MDE.Device.Artikel.Guid;
-using belnetor.MDE.Device.Belege;
-using belnetor.MDE.Device.Charge;
-using belnetor.MDE.Device.Common;
-using belnetor.MDE.Device.Common.alterCode;
-using belnetor.MDE.Device.Common.NetMDELibrary;
-using belnetor.MDE.Device.Config;
-using belnetor.MDE.Device.Infozeile;
-using belnetor.MDE.Device.Paletten;
-using belnetor.MDE.Device.Paletten.alterCode;
-using belnetor.MDE.Device.Paletten.alterCode.XMLBeleg;
-using belnetor.MDE.Device.Varianten;
 using belnetor.MDE.Interface;
 using belnetor.MDE.Shared;
 using belnetor.Waage.Core;
-using OpenNETCF.Windows.Forms;
 
 
 namespace belnetor.MDE.Device.App

@@ -8,13 +8,6 @@ using System.Windows.Forms;
 
 using belnetor.MDE.Device.App;
 using belnetor.MDE.Shared;
-using belnetor.MDE.Internal;
-using DataSetMandant;
-using FormsManagement;
-using DbManager;
-using ModuleCommon;
-using MdeCommon;
-using Les.BclAddition;
 using belnetor.Waage.Core;
 
 #endregion Using Directives

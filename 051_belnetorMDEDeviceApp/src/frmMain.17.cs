@@ -8,7 +8,6 @@ using belnetor.MDE.Shared;
 
 using System.Data.SqlClient;
 using System.Drawing;
-using OpenNETCF.Windows.Forms;
 
 using Ionic.Zip;
 
@@ -499,7 +498,7 @@ namespace belnetor.MDE.Device.App
             btnPosNeu_Click(btnPosNeu, null);
         }
 
-        internal belnetor.MDE.Interface.Session neueSession(Belegart belegart, string mdeErfasser)
+        internal Session neueSession(Belegart belegart, string mdeErfasser)
         {
             Session session = new Session(this._dbManager, this._mandant, this._belegarten, _tools);
             session.InitSession(0, belegart, mdeErfasser, this._dbManager.Konfiguration.MachineID);

@@ -10,7 +10,7 @@ namespace belnetor.MDE.Device.App
     using System.Reflection;
     using System.Text;
     using System.Data;
-    using Konfigurator;
+    using static belnetor.MDE.Device.App.Konfigurator;
 
     /// <summary>
     /// Das Hauptfenster des Systems

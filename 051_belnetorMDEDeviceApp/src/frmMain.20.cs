@@ -7,8 +7,6 @@ using System.Diagnostics;
 using System.Data;
 using System.Data.SqlClient;
 using System.Data.SqlServerCe;
-using Nordic;
-using OpenNETCF.IO;
 using Microsoft.WindowsCE.Forms;
 
 namespace belnetor.MDE.Device.App

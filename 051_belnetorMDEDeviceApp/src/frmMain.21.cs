@@ -7,19 +7,11 @@ using System.ServiceModel;
 using System.Text;
 using System.Web.Services.Protocols;
 using System.Windows.Forms;
-using belnetor.MDE.Device.Globals;
-using belnetor.MDE.Shared.Enumerations;
-using belnetor.MDE.Shared.Structurs.GlobalSettings;
+using static belnetor.MDE.Device.App.Enumerations;
 using belnetor.Waage.Core;
 using Ionic.Zip;
 using NORDIC_MHL;
-using OpenNETCF.Windows.Forms;
-using SqlCeLib;
-using SystemInfo;
 using CultureInfo = System.Globalization.CultureInfo;
-using belnetor.MDE.Shared.BarCode;
-using belnetor.MDE.Device.ABCProxyKommissionierung;
-using belnetor.MDE.Device.App.ABCProxyKommissionierung;
 
 namespace belnetor.MDE.Device.App
 {

@@ -12,13 +12,8 @@ using System.Text;
 using System.Web.Services.Description;
 using System.Windows.Forms;
 using belnetor.MDE.Interface;
-using belnetor.MDE.Interface.DBManager;
 using belnetor.MDE.Shared;
 using Microsoft.WindowsCE.Forms;
-using NordicID;
-using NordicID.Protocols;
-using Vzw.Msr.Reader;
-using Vzw.Msr.Reader.Entities;
 
 namespace belnetor.MDE.Device.App
 {

@@ -7,7 +7,6 @@ using System.ServiceModel;
 using belnetor.MDE.Shared;
 using belnetor.MDE.Interface;
 using belnetor.Waage.Core;
-using belnetor.OfficeLine.Conversion;
 
 namespace belnetor.MDE.Device.App
 {

@@ -4,12 +4,10 @@ using System.Windows.Forms;
 using System.Xml.Serialization;
 using Microsoft.Win32;
 using Ionic.Zlib;
-using abaWaage;
 using belnetor.MDE.Shared;
 using System.Web.Services.Protocols;
 using System.ServiceModel;
 using Newtonsoft.Json;
-using OpenNETCF.Windows.Forms;
 
 namespace belnetor.MDE.Device.App
 {

@@ -3,7 +3,6 @@ using System.Data;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
-using UI.ABA2DMatrix;
 using belnetor.MDE.Shared;
 
 namespace belnetor.MDE.Device.App

@@ -1,11 +1,6 @@
 using System;
 using System.Windows.Forms;
-using belnetor.MDE.Device.Config;
-using belnetor.MDE.Device.Skins;
-using belnetor.MDE.Device.App.Taskhandling;
-using belnetor.MDE.Interface.DB.MySql;
-using Konfigurator;
-using Tools = utils.Tools;
+using static belnetor.MDE.Device.App.Konfigurator;
 using System.Drawing;
 
 namespace belnetor.MDE.Device.App

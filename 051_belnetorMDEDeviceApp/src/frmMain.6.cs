@@ -1,11 +1,6 @@
-using belnetor.MDE.IDMail;
-using belnetor.MDE.IDMail.com;
-using belnetor.MDE.Interface.com.bbv;
 using belnetor.MDE.Shared;
-using belnetor.OfficeLine.Conversion;
 using belnetor.Waage.Core;
 using Microsoft.WindowsCE.Forms;
-using OpenNETCF.Windows.Forms;
 using System;
 using System.Collections.Generic;
 using System.Data;

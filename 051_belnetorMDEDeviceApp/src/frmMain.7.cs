@@ -10,16 +10,12 @@ using System.Data.SqlClient;
 using System.Xml.Serialization;
 
 using belnetor.Waage.Core;
-using belnetor.OfficeLine.Conversion;
 using System.Linq;
 using System.Data.Common;
 using NORDIC_MHL;
 using belnetor.MDE.Shared;
-using belnetor.MDE.Shared.BizRules;
-using belnetor.MDE.Shared.Helpers;
 using belnetor.MDE.Interface;
 using System.Text;
-using belnetor.MDE.Shared.Models;
 using System.Runtime.InteropServices.ComTypes;
 
 namespace belnetor.MDE.Device.App

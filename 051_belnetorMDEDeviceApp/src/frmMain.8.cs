@@ -5,16 +5,6 @@ using System.Collections;
 using System.Windows.Forms;
 using System.Collections.Generic;
 
-using belnetor.MDE.Shared.DAL;
-using belnetor.MDE.Device.DAL;
-using belnetor.MDE.Device.App.Dialogs;
-using belnetor.MDE.Device.ArtikelSuche;
-using belnetor.MDE.Device.AutoSession;
-using belnetor.MDE.Device.Synchro;
-using belnetor.MDE.Interface.InOut;
-using belnetor.MDE.Interface.Print;
-using belnetor.MDE.Interface.Sprache;
-using belnetor.MDE.Interface.Synchronisation;
 
 namespace belnetor.MDE.Device.App
 {

@@ -3,10 +3,7 @@ using System.Windows.Forms;
 using System.Data;
 using belnetor.MDE.Shared;
 using System.Collections;
-using belnetor.Print;
-using belnetor.Logging;
 using NORDIC_MHL;
-using belnetor.MDE.Shared.WebService;
 
 namespace belnetor.MDE.Device.App
 {

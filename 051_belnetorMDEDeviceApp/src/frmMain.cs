@@ -3,8 +3,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using NORDIC_MHL;
 
-using MDEServer = belnetor.Waage.Core.Services.MDEService;
-using MDECore = belnetor.Waage.Core;
 
 
 namespace belnetor.MDE.Device.App

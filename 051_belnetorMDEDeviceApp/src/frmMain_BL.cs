@@ -5,7 +5,6 @@ using System.Data;
 using System.Windows.Forms;
 using System.Text.RegularExpressions;
 using System.Text;
-using belnetor.MDE.CPC;
 
 
 

@@ -1,11 +1,8 @@
 using System;
 using System.Windows.Forms;
 using System.Drawing;
-using belnetor.Waage.Core.Entities;
-using belnetor.Waage.Core.Tables;
 using Microsoft.WindowsCE.Forms;
 using belnetor.MDE.Shared;
-using belnetor.MDE.Shared.Entities;
 namespace belnetor.MDE.Device.App
 {
     public partial class frmPPSZeitErfassung2 : System.Windows.Forms.Form

@@ -1,8 +1,7 @@
 using System;
 using System.Data;
 using System.Windows.Forms;
-using Konfigurator;
-using belnetor.OfficeLine.Helper;
+using static belnetor.MDE.Device.App.Konfigurator;
 
 namespace belnetor.MDE.Device.App
 {

@@ -1,15 +1,11 @@
 using System;
 using System.Windows.Forms;
 using System.Data.SqlClient;
-using OpenNETCF.Net.NetworkInformation;
 using NORDIC_MHL;
-using belnetor.MDE.Device.App.Structurs;
+using static belnetor.MDE.Device.App.Structurs;
 using System.Data;
-using belnetor.MDE.Device.App.Controller;
 using belnetor;
-using belnetor.MDE.Device.App.MessageWindows;
-using belnetor.MDE.Device.App.Enumerations;
-using belnetor.MDE.Device.OpenNETCF;
+using static belnetor.MDE.Device.App.Enumerations;
 
 namespace belnetor.MDE.Device.App
 {

@@ -3,7 +3,6 @@ using System.Data;
 using System.Windows.Forms;
 using System.Data.SqlServerCe;
 using System.Xml.Serialization;
-using OpenNETCF.Windows.Forms;
 using Microsoft.WindowsCE.Forms;
 
 namespace belnetor.MDE.Device.App

@@ -2,7 +2,7 @@ using System;
 using System.Windows.Forms;
 using System.Drawing;
 
-using Konfigurator;
+using static belnetor.MDE.Device.App.Konfigurator;
 using belnetor.MDE.Device.App.Properties;
 
 namespace belnetor.MDE.Device.App

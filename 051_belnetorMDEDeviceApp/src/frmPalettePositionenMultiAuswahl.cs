@@ -8,9 +8,7 @@ using System.Data.SqlClient;
 using Microsoft.WindowsCE.Forms;
 
 using belnetor.MDE.Shared;
-using Konfigurator;
-using Konfigurator.Data;
-using Datentechnik.Globals.Geraete.Druck;
+using static belnetor.MDE.Device.App.Konfigurator;
 using belnetor.Waage.Core;
 using belnetor.MDE.Device.App.Properties;
 

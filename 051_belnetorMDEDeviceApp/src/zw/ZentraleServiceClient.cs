@@ -1,4 +1,4 @@
-namespace belnetor.MDE.Device.App.zw {
+namespace belnetor.MDE.Device.App {
     using System.Diagnostics;
     using System.ServiceModel;
     using System.ServiceModel.Channels;

@@ -1,6 +1,4 @@
 using System.Windows.Forms;
-using Strings = belnetor.MDE.Interface.Strings;
-using StringCodes = belnetor.MDE.Interface.StringCodes;
 
 namespace Microsoft.Tools.ServiceModel
 {

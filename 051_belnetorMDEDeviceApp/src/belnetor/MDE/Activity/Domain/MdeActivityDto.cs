@@ -1,4 +1,3 @@
-using belnetor.Mde.Activity.Shared.Rest.Dtos;
 using System;
 using System.Collections.Generic;
 

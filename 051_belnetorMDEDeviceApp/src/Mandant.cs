@@ -1,0 +1,68 @@
+using System;
+using System.Data;
+using System.Globalization;
+
+namespace belnetor.MDE.Device.App
+{
+    /// <summary>
+    /// The client (Mandant) the user signed in to: its id, the document year, the user, and its
+    /// properties from KHKMandanten.
+    /// </summary>
+    public class Mandant
+    {
+        private readonly DBManager _dbManager;
+
+        public short MandantID;
+        public short BelegIahr;
+        public string Erfasser = string.Empty;
+        public IFormatProvider DateFormat = CultureInfo.CurrentCulture;
+
+        public Mandant(short mandantID, short belegJahr, DBManager dbManager)
+        {
+            MandantID = mandantID;
+            BelegIahr = belegJahr;
+            _dbManager = dbManager;
+        }
+
+        /// <summary>Property <paramref name="eigenschaft"/> of the client for year <paramref name="jahr"/> (0 = all years).</summary>
+        public Structurs.MandantEigenschaft MandantEigenschaft(int eigenschaft, int jahr)
+        {
+            DataTable dt = _dbManager.GetDataTable("SELECT * FROM KHKMandanten WHERE Mandant = " + MandantID
+                + " AND Eigenschaft = " + eigenschaft + " AND Jahr = " + jahr, "KHKMandanten");
+            if (dt == null || dt.Rows.Count == 0)
+                return new Structurs.MandantEigenschaft(eigenschaft, (short)jahr, MandantID, string.Empty, string.Empty, 0, 0, 0, false);
+            DataRow r = dt.Rows[0];
+            return new Structurs.MandantEigenschaft(eigenschaft, (short)jahr, MandantID, Text(r, "Bezeichnung"), Text(r, "Wert"),
+                Convert.ToInt16(Value(r, "Typ", (short)0)), Convert.ToInt16(Value(r, "Cache", (short)0)), Convert.ToInt32(Value(r, "Attribs", 0)), true);
+        }
+
+        public Structurs.MandantEigenschaft MandantEigenschaft(Enumerations.MandantEigenschaftBDE eigenschaft, int jahr)
+        {
+            return MandantEigenschaft((int)eigenschaft, jahr);
+        }
+
+        /// <summary>First value of <paramref name="field"/> in <paramref name="table"/> where <paramref name="where"/> holds; else <paramref name="defaultValue"/>.</summary>
+        public object vntLookup(string field, string table, string where, object defaultValue)
+        {
+            string sql = "SELECT " + field + " FROM " + table + (string.IsNullOrEmpty(where) ? string.Empty : " WHERE " + where);
+            DataTable dt = _dbManager.GetDataTable(sql, table);
+            if (dt == null || dt.Rows.Count == 0 || dt.Rows[0].IsNull(0)) return defaultValue;
+            return dt.Rows[0][0];
+        }
+
+        public override string ToString()
+        {
+            return MandantID.ToString();
+        }
+
+        static string Text(DataRow r, string column)
+        {
+            return Convert.ToString(Value(r, column, string.Empty));
+        }
+
+        static object Value(DataRow r, string column, object defaultValue)
+        {
+            return r.Table.Columns.Contains(column) && !r.IsNull(column) ? r[column] : defaultValue;
+        }
+    }
+}
