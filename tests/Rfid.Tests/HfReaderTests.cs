@@ -1,13 +1,11 @@
 using System;
-using System.Diagnostics;
-using System.IO;
 using RfidReaderSimulator;
 using Xunit;
 using ZensaLix;
 
 namespace Rfid.Tests
 {
-    /// <summary>The HF reader classes of 054 against the simulator: hex frame readers and text readers over TCP, DeskID_ISO over a pty.</summary>
+    /// <summary>The HF reader classes of 054 against the simulator: hex frame and text readers over TCP, the serial-only DeskID_ISO over a pty.</summary>
     public class HfReaderTests : IDisposable
     {
         const string Uid = "E004010012345678";
@@ -36,6 +34,7 @@ namespace Rfid.Tests
                 case "QuasarMR1": return new QuasarMR1("127.0.0.1", _hexPort);
                 case "QuasarSR": return new QuasarSR("127.0.0.1", _hexPort);
                 case "QuasarMX": return new QuasarMX("127.0.0.1", _textPort);
+                case "DeskID_ISO": return new DeskID_ISO(_text.OpenPty());
                 default: return new QR15("127.0.0.1", _textPort);
             }
         }
@@ -53,6 +52,7 @@ namespace Rfid.Tests
         [InlineData("QuasarSR", "00112233")]
         [InlineData("QuasarMX", "00445566")]
         [InlineData("QR15", "00445566")]
+        [InlineData("DeskID_ISO", "00445566")]
         public void Reader_reads_serial_number_and_tag(string readerClass, string serial)
         {
             var reader = Open(readerClass);
@@ -63,32 +63,12 @@ namespace Rfid.Tests
             }
         }
 
-        [Fact]
-        public void DeskID_ISO_reads_serial_number_and_tag_over_serial_line()
-        {
-            // Mono's SerialPort needs modem lines a pty lacks: the example runs with the simulator's stand-in for them preloaded.
-            string dir = Path.GetDirectoryName(typeof(HfReaderTests).Assembly.Location);
-            var start = new ProcessStartInfo("mono", "\"" + Path.Combine(dir, "RfidExample.exe") + "\" DeskID_ISO " + _text.OpenPty())
-            {
-                UseShellExecute = false,
-                RedirectStandardOutput = true,
-                RedirectStandardError = true
-            };
-            start.EnvironmentVariables["LD_PRELOAD"] = Path.Combine(dir, "libptymodem.so");
-            using (var p = Process.Start(start))
-            {
-                string output = p.StandardOutput.ReadToEnd() + p.StandardError.ReadToEnd();
-                Assert.True(p.WaitForExit(30000));
-                Assert.Contains("serial 00445566", output);
-                Assert.Contains("tag " + Uid, output);
-            }
-        }
-
         [Theory]
         [InlineData("QuasarMR1")]
         [InlineData("QuasarSR")]
         [InlineData("QuasarMX")]
         [InlineData("QR15")]
+        [InlineData("DeskID_ISO")]
         public void Written_blocks_read_back_and_a_locked_block_refuses_writing(string readerClass)
         {
             var reader = Open(readerClass);
@@ -110,6 +90,7 @@ namespace Rfid.Tests
         [Theory]
         [InlineData("QuasarMX")]
         [InlineData("QR15")]
+        [InlineData("DeskID_ISO")]
         public void Written_AFI_selects_the_tag_in_inventory_until_locked(string readerClass)
         {
             var reader = Open(readerClass);
@@ -144,6 +125,7 @@ namespace Rfid.Tests
         [InlineData("QuasarMR1")]
         [InlineData("QuasarMX")]
         [InlineData("QR15")]
+        [InlineData("DeskID_ISO")]
         public void Inventory_without_tag_completes_empty_and_memory_access_fails(string readerClass)
         {
             _hex.HfTags.Clear();
@@ -165,6 +147,7 @@ namespace Rfid.Tests
         [Theory]
         [InlineData("QuasarMX")]
         [InlineData("QR15")]
+        [InlineData("DeskID_ISO")]
         public void Single_slot_inventory_reports_a_collision_and_multi_slot_reads_every_tag(string readerClass)
         {
             _text.HfTags.Add(new HfTag("E004010087654321"));
@@ -184,6 +167,7 @@ namespace Rfid.Tests
         [Theory]
         [InlineData("QuasarMR1")]
         [InlineData("QuasarMX")]
+        [InlineData("DeskID_ISO")]
         public void Continuous_inventory_reads_until_cancelled(string readerClass)
         {
             var reader = Open(readerClass);
