@@ -41,3 +41,29 @@ namespace Owin
         }
     }
 }
+
+namespace Owin
+{
+    public static class AppBuilderUseExtensions
+    {
+        /// <summary>
+        /// Adds class-style middleware: T is made with the next middleware and args.
+        /// </summary>
+        public static IAppBuilder Use<T>(this IAppBuilder app, params object[] args) where T : OwinMiddleware
+        {
+            return app.Use((ctx, next) =>
+            {
+                var ctorArgs = new List<object> { new NextMiddleware(next) };
+                ctorArgs.AddRange(args);
+                return ((OwinMiddleware)Activator.CreateInstance(typeof(T), ctorArgs.ToArray())).Invoke(ctx);
+            });
+        }
+
+        private class NextMiddleware : OwinMiddleware
+        {
+            private readonly Func<Task> _next;
+            public NextMiddleware(Func<Task> next) : base(null) { _next = next; }
+            public override Task Invoke(IOwinContext context) { return _next(); }
+        }
+    }
+}

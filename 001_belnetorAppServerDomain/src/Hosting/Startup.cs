@@ -64,6 +64,7 @@ namespace belnetor.App.Server.Domain.Hosting
         {
             Bootstrap.BoostrapDapper();
                  
+            app.Use<GlobalExceptionMiddleware>();
             app.UseCors(CorsOptions.AllowAll);
             ConfigureOAuth(app);
             ConfigureOAuthTokenConsumption(app);
