@@ -34,9 +34,10 @@ Namespace My
                     basGlobalDefs.abaFilter = sArgument.Substring(sArgument.LastIndexOf("=") + 1, sArgument.Length - sArgument.LastIndexOf("=") - 1)
                     If e.CommandLine.Count = 1 Then
                         Me.frmAusgabe = My.Forms.frmAusgabe
-                        ' Only the interactive window gets the filter wrapped in wildcards ("abc"
-                        ' becomes "*abc*"); the /AutoDel run below receives it unwrapped.
-                        basGlobalDefs.abaFilter = String.Format("*{0}*", basGlobalDefs.abaFilter)
+                        ' Only the interactive window gets the filter wrapped in wildcards and
+                        ' lower-cased like the window's own filter ("Abc" becomes "*abc*"); the
+                        ' /AutoDel run below receives it unwrapped.
+                        basGlobalDefs.abaFilter = String.Format("*{0}*", basGlobalDefs.abaFilter).ToLower
                         Me.frmAusgabe.sFilter = basGlobalDefs.abaFilter
                         My.Application.MainForm = Me.frmAusgabe
                     ElseIf e.CommandLine(1) = "/AutoDel" Then
