@@ -184,6 +184,12 @@ namespace SqlServerStandIn
             outSeq.AddRange(nameNodes);
             outSeq.Add(ParenOf(Join(cols)));
             NonQuery(Text(Rewrite(StripWith(outSeq))));
+            var rv = defs.FirstOrDefault(d => d.Count > 1 && (d[1].Is("timestamp") || d[1].Is("rowversion")));
+            if (rv == null || temp) return;
+            string table = nameNodes[nameNodes.Count - 1].T.Text, col = rv[0].T.Text;
+            foreach (var ev in new[] { "INSERT", "UPDATE" })
+                NonQuery($"CREATE TRIGGER \"__rv_{table}_{ev}\" AFTER {ev} ON \"{table}\"{(ev == "UPDATE" ? $" WHEN NEW.\"{col}\" IS OLD.\"{col}\"" : "")} BEGIN UPDATE __dbts SET v = v + 1; " +
+                         $"UPDATE \"{table}\" SET \"{col}\" = (SELECT v FROM __dbts) WHERE rowid = NEW.rowid; END");
         }
 
         static List<Node> StripWith(List<Node> seq)
@@ -214,7 +220,7 @@ namespace SqlServerStandIn
             }
             else if (d.Count > 1)
             {
-                r.Add(d[1]);
+                r.Add(d[1].Is("timestamp") ? Word("rowversion") : d[1]); // Mono.Data.Sqlite would read "timestamp" as a date
                 k = 2;
                 if (d.Count > 2 && d[2].Paren) { r.Add(d[2].Kids.Any(x => x.Is("max")) ? ParenOf(new List<Node> { new Node(new Tok(K.Num, "2147483647")) }) : d[2]); k = 3; }
                 if (TextTypes.Contains(d[1].T.Text) && !d.Any(n => n.Is("collate"))) r.Add(Word("COLLATE NOCASE"));

@@ -9,13 +9,16 @@ namespace SqlServerStandIn
 {
     static class Catalog
     {
-        const string Objects = "SELECT name, tsql_objid(name) AS id, CASE type WHEN 'table' THEN 'U' ELSE 'V' END AS xtype, 1 AS uid, 0 AS parent_obj, '2026-01-01 00:00:00.000' AS crdate FROM {0} WHERE type IN ('table', 'view') AND name NOT LIKE 'sqlite%' AND name <> '__procs'";
+        const string Objects = "SELECT name, tsql_objid(name) AS id, CASE type WHEN 'table' THEN 'U' ELSE 'V' END AS xtype, 1 AS uid, 0 AS parent_obj, '2026-01-01 00:00:00.000' AS crdate FROM {0} WHERE type IN ('table', 'view') AND name NOT LIKE 'sqlite%' AND name NOT LIKE '\\_\\_%' ESCAPE '\\'";
         public static readonly string[] Setup =
         {
             "PRAGMA busy_timeout = 5000",
             "CREATE TABLE IF NOT EXISTS __procs (name TEXT PRIMARY KEY COLLATE NOCASE, type TEXT, params TEXT, body TEXT)",
+            // @@DBTS: the last rowversion given out; rowversion columns get the next one on insert and update (triggers made by CREATE TABLE)
+            "CREATE TABLE IF NOT EXISTS __dbts (v INTEGER)",
+            "INSERT INTO __dbts SELECT 2000 WHERE NOT EXISTS (SELECT 1 FROM __dbts)",
             "CREATE TEMP TABLE sys_databases (name TEXT COLLATE NOCASE, database_id INT)",
-            "CREATE TEMP VIEW sysobjects AS SELECT name, id, xtype, xtype AS type, uid, parent_obj, crdate FROM (" + string.Format(Objects, "main.sqlite_master") + " UNION ALL " + string.Format(Objects, "sqlite_temp_master") +
+            "CREATE TEMP VIEW sysobjects AS SELECT name, id, xtype, xtype AS type, uid, parent_obj, crdate FROM (" + string.Format(Objects, "main.sqlite_master") + " UNION ALL " + string.Format(Objects, "sqlite_temp_master") + " AND name LIKE '#%'" +
                 " UNION ALL SELECT name, tsql_objid(name), type, 1, 0, '2026-01-01 00:00:00.000' FROM main.__procs)",
             "CREATE TEMP VIEW sys_objects AS SELECT name, id AS object_id, type, CASE type WHEN 'U' THEN 'USER_TABLE' WHEN 'V' THEN 'VIEW' WHEN 'P' THEN 'SQL_STORED_PROCEDURE' ELSE 'SQL_SCALAR_FUNCTION' END AS type_desc, 1 AS schema_id, crdate AS create_date, crdate AS modify_date FROM sysobjects",
             "CREATE TEMP VIEW sys_tables AS SELECT * FROM sys_objects WHERE type = 'U'",
@@ -25,7 +28,7 @@ namespace SqlServerStandIn
             "CREATE TEMP VIEW sys_columns AS SELECT tsql_objid(m.name) AS object_id, p.name AS name, p.cid + 1 AS column_id, tsql_typeid(p.type) AS system_type_id, tsql_typeid(p.type) AS user_type_id, " +
                 "tsql_typelen(p.type) AS max_length, tsql_typeprec(p.type, 0) AS precision, tsql_typeprec(p.type, 1) AS scale, " +
                 "1 - p.\"notnull\" AS is_nullable, CASE WHEN p.pk = 1 AND upper(p.type) = 'INTEGER' THEN 1 ELSE 0 END AS is_identity, p.type AS type_name " +
-                "FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type IN ('table', 'view') AND m.name <> '__procs'",
+                "FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type IN ('table', 'view') AND m.name NOT LIKE '\\_\\_%' ESCAPE '\\'",
             // the primary key is index 1 (SQLite keeps no index for an INTEGER PRIMARY KEY); other indexes are numbered by name
             "CREATE TEMP VIEW sys_indexes AS SELECT tsql_objid(m.name) AS object_id, 1 AS index_id, 'PK_' || m.name AS name, 1 AS is_primary_key, 1 AS is_unique, 1 AS type " +
                 "FROM main.sqlite_master m WHERE m.type = 'table' AND EXISTS (SELECT 1 FROM pragma_table_info(m.name) p WHERE p.pk > 0) " +
@@ -105,6 +108,8 @@ namespace SqlServerStandIn
                 else s = DateStyle(ToDate(v), style);
                 return len > 0 && s.Length > len ? s.Substring(0, len) : s;
             }
+            if (t == "timestamp" || t == "rowversion" || t.Contains("int") && v is byte[])
+                return v is byte[] rv ? rv.Aggregate(0L, (acc, b) => (acc << 8) | b) : (object)Convert.ToInt64(v, Inv);
             if (t.Contains("uniqueidentifier")) return new Guid(Convert.ToString(v, Inv)).ToString().ToUpperInvariant();
             if (t.Contains("date") || t.Contains("time"))
             {
@@ -325,7 +330,7 @@ namespace SqlServerStandIn
         internal static readonly (string name, int id, int len)[] Types = { ("bigint", 127, 8), ("smallint", 52, 2), ("tinyint", 48, 1), ("int", 56, 4), ("bit", 104, 1),
             ("money", 60, 8), ("decimal", 106, 17), ("numeric", 108, 17), ("float", 62, 8), ("real", 59, 4), ("datetime2", 42, 8), ("datetime", 61, 8), ("smalldatetime", 58, 4),
             ("date", 40, 3), ("time", 41, 5), ("uniqueidentifier", 36, 16), ("nvarchar", 231, 2), ("varchar", 167, 1), ("nchar", 239, 2), ("char", 175, 1), ("ntext", 99, 16),
-            ("text", 35, 16), ("varbinary", 165, 1), ("binary", 173, 1), ("image", 34, 16), ("xml", 241, -1), ("sysname", 231, 2) };
+            ("text", 35, 16), ("varbinary", 165, 1), ("binary", 173, 1), ("image", 34, 16), ("xml", 241, -1), ("sysname", 231, 2), ("rowversion", 189, 8), ("timestamp", 189, 8) };
         internal static (string name, int id, int len) Of(object decl)
         {
             var t = Convert.ToString(decl, Inv).ToLowerInvariant();

@@ -209,7 +209,6 @@ namespace SqlServerStandIn
             cmd.Parameters.Add(new SqliteParameter("@__rowcount", rowcount));
             cmd.Parameters.Add(new SqliteParameter("@__trancount", (long)txLevel));
             cmd.Parameters.Add(new SqliteParameter("@__spid", (long)id));
-            cmd.Parameters.Add(new SqliteParameter("@__dbts", DateTime.UtcNow.Ticks));
             cmd.Parameters.Add(new SqliteParameter("@__version", "Microsoft SQL Server stand-in 16.0"));
             cmd.Parameters.Add(new SqliteParameter("@__servername", "127.0.0.1"));
             return cmd;
@@ -258,7 +257,7 @@ namespace SqlServerStandIn
                         while (rd.Read())
                         {
                             var row = new object[rd.FieldCount];
-                            for (int k = 0; k < row.Length; k++) { row[k] = rd.IsDBNull(k) ? null : rd.GetValue(k); decl[k] = decl[k] ?? DeclType(rd, k); }
+                            for (int k = 0; k < row.Length; k++) { row[k] = rd.IsDBNull(k) ? null : Value(rd, k); decl[k] = decl[k] ?? DeclType(rd, k); }
                             rows.Add(row);
                         }
                         var cols = new List<Column>();
@@ -275,6 +274,17 @@ namespace SqlServerStandIn
                     }
                 }
                 catch (SqliteException e) { throw Error(e); }
+            }
+        }
+
+        // Mono.Data.Sqlite converts by declared type (datetime, uniqueidentifier, ...); a value it cannot convert comes as stored.
+        static object Value(SqliteDataReader rd, int k)
+        {
+            try { return rd.GetValue(k); }
+            catch (FormatException)
+            {
+                try { return rd.GetString(k); }
+                catch (InvalidCastException) { return rd.GetDouble(k); }
             }
         }
 
@@ -343,6 +353,8 @@ namespace SqlServerStandIn
                     case ColType.Int: case ColType.BigInt: case ColType.SmallInt: case ColType.TinyInt:
                         return v is string ns ? (object)long.Parse(ns, Invariant) : v is double dd ? (long)dd : v;
                     case ColType.Float: case ColType.Real: return v is string fs ? double.Parse(fs, Invariant) : Convert.ToDouble(v);
+                    case ColType.VarBinary: case ColType.VarBinaryMax: // a rowversion is kept as a number
+                        return v is long rv ? BitConverter.GetBytes(rv).Reverse().ToArray() : v;
                     case ColType.NVarChar: case ColType.NVarCharMax:
                         return v is DateTime dt ? dt.ToString(DateFormat, Invariant) : v is Guid g ? g.ToString().ToUpperInvariant() : v is byte[] ? v : Convert.ToString(v, Invariant);
                     default: return v;

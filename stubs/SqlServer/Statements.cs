@@ -15,6 +15,79 @@ namespace SqlServerStandIn
         void Select(List<Tok> t, IOutput o)
         {
             var seq = Tree(t);
+            var applied = Materialize(seq);
+            try { Select(seq, o); }
+            finally { foreach (var table in applied) Run(Conn(), $"DROP TABLE IF EXISTS temp.\"{table}\""); }
+        }
+
+        static int applyCount;
+
+        // Inline table-valued functions (CROSS/OUTER APPLY dbo.f(a, b) or FROM dbo.f(...)): SQLite has no lateral joins, so the
+        // function's rows for each distinct argument tuple go into a temp table that the query joins on the arguments.
+        List<string> Materialize(List<Node> seq)
+        {
+            var made = new List<string>();
+            for (int k = 0; k < seq.Count; k++)
+            {
+                bool apply = k + 1 < seq.Count && (seq[k].Is("cross") || seq[k].Is("outer")) && seq[k + 1].Is("apply");
+                bool from = seq[k].Is("from") || seq[k].Is("join");
+                if (!apply && !from) continue;
+                int f = k + (apply ? 2 : 1);
+                if (f + 2 < seq.Count && seq[f].T.Is("dbo") && seq[f + 1].Is(".")) f += 2;
+                if (f + 1 >= seq.Count || !seq[f + 1].Paren || Routine(ObjName(seq[f].T.Text))?.type != "IF") continue;
+                var args = Args(seq[f + 1].Kids).Where(a => a.Count > 0).ToList();
+                int end = f + 2;
+                Node alias = null;
+                if (end < seq.Count && seq[end].Is("as")) end++;
+                if (end < seq.Count && seq[end].T.IsName && !seq[end].Group && !Keywords.Contains(seq[end].T.Text)) alias = seq[end++];
+                string table = "__apply" + System.Threading.Interlocked.Increment(ref applyCount);
+                var tuples = !apply ? new List<object[]> { args.Select(a => Scalar("SELECT " + Text(Rewrite(a)))).ToArray() }
+                    : args.Count == 0 ? new List<object[]> { new object[0] }
+                    : Query("SELECT DISTINCT " + Text(Rewrite(Join(args))) + " " + Text(Rewrite(seq.GetRange(seq.FindIndex(n => n.Is("from")), k - seq.FindIndex(n => n.Is("from"))))), null).rows;
+                var fn = Routine(ObjName(seq[f].T.Text)).Value;
+                var body = Lexer.Lex(fn.body).SkipWhile(x => x.Is("return")).ToList();
+                if (body.Count > 1 && body[0].Is("(") && body[body.Count - 1].Is(")")) body = body.Skip(1).Take(body.Count - 2).ToList();
+                bool created = false;
+                foreach (var tuple in tuples)
+                {
+                    var saved = vars;
+                    vars = Bind(fn.parms, tuple.Select(v => new Arg { Value = v }).ToList(), seq[f].T.Text);
+                    var res = Query(Translate(body), null);
+                    vars = saved;
+                    if (!created)
+                    {
+                        Run(Conn(), $"CREATE TEMP TABLE \"{table}\" ({string.Join(", ", Enumerable.Range(0, apply ? tuple.Length : 0).Select(i => "p" + i).Concat(res.cols.Select(c => "\"" + c.Name + "\"")))})");
+                        made.Add(table); created = true;
+                    }
+                    foreach (var row in res.rows)
+                    {
+                        var values = (apply ? tuple : new object[0]).Concat(row).ToList();
+                        using (var cmd = Command($"INSERT INTO temp.\"{table}\" VALUES ({string.Join(", ", values.Select((_, i) => "@__v" + i))})"))
+                        {
+                            for (int i = 0; i < values.Count; i++) cmd.Parameters.Add(new SqliteParameter("@__v" + i, ToSqlite(values[i])));
+                            cmd.ExecuteNonQuery();
+                        }
+                    }
+                }
+                if (!created) Run(Conn(), $"CREATE TEMP TABLE \"{table}\" ({string.Join(", ", Enumerable.Range(0, Math.Max(args.Count, 1)).Select(i => "p" + i))})");
+                if (!created) made.Add(table);
+                alias = alias ?? new Node(new Tok(K.Name, seq[f].T.Text));
+                var repl = new List<Node>();
+                if (apply) repl.Add(Word(seq[k].Is("outer") ? "LEFT JOIN" : "JOIN")); else repl.Add(seq[k]);
+                repl.Add(new Node(new Tok(K.Name, table))); repl.Add(alias);
+                if (apply)
+                {
+                    repl.Add(Word("ON 1 = 1"));
+                    for (int i = 0; i < args.Count; i++) { repl.Add(Word("AND")); repl.Add(alias); repl.Add(Op(".")); repl.Add(Word("p" + i)); repl.Add(Word("IS")); repl.Add(ParenOf(args[i])); }
+                }
+                seq.RemoveRange(k, end - k);
+                seq.InsertRange(k, repl);
+            }
+            return made;
+        }
+
+        void Select(List<Node> seq, IOutput o)
+        {
             int first = seq.FindIndex(n => n.Is("select"));
             int start = first + 1;
             while (start < seq.Count && (seq[start].Is("distinct") || seq[start].Is("all"))) start++;

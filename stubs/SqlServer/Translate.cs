@@ -138,6 +138,7 @@ namespace SqlServerStandIn
                     string v = t.Text.Substring(2);
                     if (v == "identity") { r.Add(Word("last_insert_rowid")); r.Add(ParenOf(new List<Node>())); continue; }
                     if (v == "error") { r.Add(new Node(new Tok(K.Num, "0"))); continue; }
+                    if (v == "dbts") { r.Add(ParenOf(Tree(Lexer.Lex("SELECT v FROM __dbts")))); continue; }
                 }
                 if (t.Is("current_timestamp")) { r.Add(Word("getdate")); r.Add(ParenOf(new List<Node>())); continue; }
                 if (t.Is("collate")) { r.Add(n); r.Add(Word("NOCASE")); j++; continue; }
