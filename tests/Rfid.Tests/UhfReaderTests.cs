@@ -41,6 +41,21 @@ namespace Rfid.Tests
         }
 
         [Fact]
+        public void Continuous_inventory_reads_until_cancelled()
+        {
+            var read = new System.Threading.ManualResetEventSlim();
+            var done = new System.Threading.ManualResetEventSlim();
+            _reader.EPCReadEvent += (s, e) => read.Set();
+            _reader.EPCReadCompletedEvent += (s, e) => done.Set();
+            _reader.EPCRead(true, false);
+            Assert.True(read.Wait(5000));
+            _reader.CancelContinuousEPCInventory();
+            Assert.True(done.Wait(5000));
+            Assert.Equal(Epc, _reader.FetchNextTagRead().EPC);
+            Assert.False(_reader.IsBusy());
+        }
+
+        [Fact]
         public void Written_user_memory_reads_back()
         {
             _reader.WriteDataOnTag("USR", "CAFE0001", 4, false, false);
