@@ -74,7 +74,7 @@ namespace SqlServerStandIn
         {
             Current = this;
             foreach (var part in Regex.Split(sql, @"^\s*GO\s*;?\s*$", RegexOptions.Multiline | RegexOptions.IgnoreCase))
-                if (part.Trim().Length > 0) RunBatch(part, o);
+                if (part.Trim().Length > 0) { vars = new Dictionary<string, object>(); RunBatch(part, o); } // variables live for one batch
         }
 
         void RunBatch(string sql, IOutput o)

@@ -248,6 +248,7 @@ namespace SqlServerStandIn
         {
             string proc = ObjName(name);
             var saved = vars;
+            bool savedNocount = nocount; // SET options made inside a procedure end with it
             try
             {
                 if (proc.Equals("sp_executesql", StringComparison.OrdinalIgnoreCase))
@@ -267,18 +268,17 @@ namespace SqlServerStandIn
                 catch (ReturnSignal r) { return r.Value; }
                 finally
                 {
-                    var inner = vars;
-                    foreach (var p in Params(def.Value.parms).Where(p => p.output))
+                    // OUTPUT parameters go back to the caller's arguments (named, or by position)
+                    var ps = Params(def.Value.parms);
+                    for (int k = 0; k < ps.Count; k++)
                     {
-                        var a = args.FirstOrDefault(x => x.Name == p.name) ?? (args.IndexOf(args.FirstOrDefault(x => x.Name == null)) >= 0 ? null : null);
-                        int pos = Params(def.Value.parms).FindIndex(x => x.name == p.name);
-                        a = a ?? (pos < args.Count && args[pos].Name == null ? args[pos] : null);
-                        if (a != null) a.Value = inner[p.name];
+                        var a = args.FirstOrDefault(x => x.Name == ps[k].name) ?? (k < args.Count && args[k].Name == null ? args[k] : null);
+                        if (ps[k].output && a != null && vars.TryGetValue(ps[k].name, out var v)) a.Value = v;
                     }
                 }
                 return 0;
             }
-            finally { vars = saved; }
+            finally { vars = saved; nocount = savedNocount; }
         }
 
         Dictionary<string, object> Bind(string parms, List<Arg> args, string proc)

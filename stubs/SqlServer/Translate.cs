@@ -242,7 +242,8 @@ namespace SqlServerStandIn
             {
                 if (!Operand(seq[k]) && !Arith(seq[k])) { r.Add(seq[k++]); continue; }
                 int s = k;
-                while (k < seq.Count && (Operand(seq[k]) || Arith(seq[k]))) k++;
+                // two operands in a row end the chain (an alias follows), except a function name and its arguments
+                while (k < seq.Count && (Arith(seq[k]) || Operand(seq[k]) && (k == s || !Operand(seq[k - 1]) || seq[k].Paren && !seq[k - 1].Group && seq[k - 1].T.Kind == K.Word))) k++;
                 r.AddRange(Chain(seq.GetRange(s, k - s)));
             }
             return r;
