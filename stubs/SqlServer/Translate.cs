@@ -29,6 +29,8 @@ namespace SqlServerStandIn
             "end", "is", "in", "like", "between", "exists", "asc", "desc", "with", "limit", "offset", "collate", "escape", "case", "output", "over", "partition"
         };
 
+        static readonly System.Text.RegularExpressions.Regex DateLiteral = new System.Text.RegularExpressions.Regex(@"^\d{4}-\d\d-\d\d([ T]\d\d:\d\d(:\d\d(\.\d{1,7})?)?)?$");
+
         public static List<Node> Tree(List<Tok> toks)
         {
             int i = 0;
@@ -140,6 +142,8 @@ namespace SqlServerStandIn
                     if (v == "error") { r.Add(new Node(new Tok(K.Num, "0"))); continue; }
                     if (v == "dbts") { r.Add(ParenOf(Tree(Lexer.Lex("SELECT v FROM __dbts")))); continue; }
                 }
+                // date literals in the one form the stand-in stores datetime values in, so that they compare equal
+                if (t.Kind == K.Str && DateLiteral.IsMatch(t.Text)) { r.Add(Str(Fn.Date(Fn.ToDate(t.Text)))); continue; }
                 if (t.Is("current_timestamp")) { r.Add(Word("getdate")); r.Add(ParenOf(new List<Node>())); continue; }
                 if (t.Is("collate")) { r.Add(n); r.Add(Word("NOCASE")); j++; continue; }
                 // table hints
