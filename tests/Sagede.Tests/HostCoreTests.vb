@@ -36,4 +36,21 @@ Public Class HostCoreTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub HostWalksACollectionWrapperOfAnAddIn()
+        Dim list As zalbeDex.EDI_ZA200Col = New belnetor.OfficeLine.Wawi.Edifact.ZA.Interop.EDI_ZA200Col()
+        For Each number In {"R-1", "R-2"}
+            Dim record As zalbeDex.EDI_ZA200 = New belnetor.OfficeLine.Wawi.Edifact.ZA.Interop.EDI_ZA200()
+            record.ZA_DOKNR = number
+            list.Add(record)
+        Next
+
+        Dim seen As New List(Of String)
+        For Each record As zalbeDex.EDI_ZA200 In CType(list, IEnumerable)
+            seen.Add(record.ZA_DOKNR)
+        Next
+        Assert.Equal({"R-1", "R-2"}, seen)
+        Assert.Equal("R-2", list.Item(1).ZA_DOKNR)
+    End Sub
+
 End Class
