@@ -179,7 +179,8 @@ namespace SqlServerStandIn
             var cols = new List<List<Node>>();
             foreach (var d in defs) if (!IsConstraint(d)) cols.Add(ColumnDef(d, ref identity));
             foreach (var d in defs.Where(IsConstraint))
-                if (!(identity != null && d.Any(n => n.Is("primary")))) cols.Add(d.Where(n => !n.Is("clustered") && !n.Is("nonclustered")).ToList());
+                if (!(identity != null && d.Any(n => n.Is("primary"))))
+                    cols.Add(d.Where((n, i) => !n.Is("clustered") && !n.Is("nonclustered") && !OnFileGroup(d, i) && !(i > 0 && OnFileGroup(d, i - 1))).ToList());
             var outSeq = new List<Node> { Word("CREATE"), Word(temp ? "TEMP TABLE" : "TABLE") };
             outSeq.AddRange(nameNodes);
             outSeq.Add(ParenOf(Join(cols)));
@@ -204,6 +205,9 @@ namespace SqlServerStandIn
             return r;
         }
 
+        // ON [PRIMARY] (a filegroup), not ON DELETE/UPDATE of a foreign key
+        static bool OnFileGroup(List<Node> d, int i) => d[i].Is("on") && i + 1 < d.Count && !d[i + 1].Is("delete") && !d[i + 1].Is("update");
+
         static bool IsConstraint(List<Node> d) =>
             d.Count > 0 && (d[0].Is("constraint") || d[0].Is("primary") || d[0].Is("unique") || d[0].Is("foreign") || d[0].Is("check") || d[0].Is("index"));
 
@@ -220,7 +224,7 @@ namespace SqlServerStandIn
             }
             else if (d.Count > 1)
             {
-                r.Add(d[1].Is("timestamp") ? Word("rowversion") : d[1]); // Mono.Data.Sqlite would read "timestamp" as a date
+                r.Add(Word(d[1].T.Text.Equals("timestamp", StringComparison.OrdinalIgnoreCase) ? "rowversion" : d[1].T.Text)); // [int] -> int; Mono.Data.Sqlite would read "timestamp" as a date
                 k = 2;
                 if (d.Count > 2 && d[2].Paren) { r.Add(d[2].Kids.Any(x => x.Is("max")) ? ParenOf(new List<Node> { new Node(new Tok(K.Num, "2147483647")) }) : d[2]); k = 3; }
                 if (TextTypes.Contains(d[1].T.Text) && !d.Any(n => n.Is("collate"))) r.Add(Word("COLLATE NOCASE"));
