@@ -18,12 +18,12 @@ namespace MDEWawiHostSetup
 
         static void Main()
         {
-            string hostTables = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Sql", "Host.sql"));
+            var hostTables = Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Sql", "Tables"), "Host*.sql");
             foreach (var database in new[] { "OLDemoFood51", "OLDemoLeer" })
             {
                 Execute("master", "IF EXISTS (SELECT name FROM sys.databases WHERE name = '" + database + "') DROP DATABASE " + database);
                 Execute("master", "CREATE DATABASE " + database);
-                Execute(database, hostTables);
+                foreach (var table in hostTables) Execute(database, File.ReadAllText(table));
             }
             Execute("OLDemoFood51", "INSERT INTO HostPreise (Mandant, Bereich, Artikelnummer, AuspraegungID, Konto, Preisliste, Einzelpreis, Rabattsatz) VALUES (88, 'VK', '00100041', 0, NULL, 1, 12.50, 5)");
             Execute("OLDemoFood51", "INSERT INTO HostPreise (Mandant, Bereich, Artikelnummer, AuspraegungID, Konto, Preisliste, Einzelpreis, Rabattsatz, Preiseinheit) VALUES (88, 'EK', '00100041', 0, NULL, 0, 8.00, 3, 1)");

@@ -15,7 +15,7 @@ Public Class SqlServerFixture
         Environment.SetEnvironmentVariable("SAGEDE_SQLSERVER", "127.0.0.1," & Server.Port)
     End Sub
 
-    ''' <summary>A new database holding the host's tables (Sql\Host.sql), then the given statements.</summary>
+    ''' <summary>A new database holding the host's own tables (Sql\Tables\Host*.sql), then the given statements.</summary>
     Public Function CreateDatabase(ParamArray statements() As String) As String
         Dim name = "T" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Using c As New SqlConnection(Server.ConnectionString("master"))
@@ -26,7 +26,8 @@ Public Class SqlServerFixture
         End Using
         Using c As New SqlConnection(Server.ConnectionString(name))
             c.Open()
-            For Each statement In {File.ReadAllText(Path.Combine(Path.GetDirectoryName(GetType(SqlServerFixture).Assembly.Location), "Sql", "Host.sql"))}.Concat(statements)
+            Dim tables = Directory.GetFiles(Path.Combine(Path.GetDirectoryName(GetType(SqlServerFixture).Assembly.Location), "Sql", "Tables"), "Host*.sql")
+            For Each statement In tables.Select(Function(f) File.ReadAllText(f)).Concat(statements)
                 Using cmd As New SqlCommand(statement, c)
                     cmd.ExecuteNonQuery()
                 End Using

@@ -35,7 +35,7 @@ Namespace Sagede.OfficeLine.Engine
 
         ''' <summary>
         ''' The next number of the named sequence of this company, kept in the table HostTan
-        ''' (stubs/Sagede/Sql/Host.sql). The first number is 1.
+        ''' (stubs/Sagede/Sql/Tables/HostTan.sql). The first number is 1.
         ''' </summary>
         Public Function GetTan(name As String) As Integer
             Dim con = MainDevice.GenericConnection

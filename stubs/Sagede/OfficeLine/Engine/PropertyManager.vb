@@ -1,5 +1,5 @@
 ' Stand-in for the ERP host SDK's company options (Sagede.OfficeLine.Engine.PropertyManager): option
-' values by number, read from the table HostProperties (stubs/Sagede/Sql/Host.sql).
+' values by number, read from the table HostProperties (stubs/Sagede/Sql/Tables/HostProperties.sql).
 Imports Sagede.Core.Tools
 
 Namespace Sagede.OfficeLine.Engine

@@ -1,6 +1,6 @@
 ' Stand-in for the ERP host SDK's price functions (Sagede.OfficeLine.Wawi.Basic.Preise). The host's
 ' price rules are not had here: prices are read from the plain table HostPreise
-' (stubs/Sagede/Sql/Host.sql), one row per company, side ('VK' sales, 'EK' purchase), article and
+' (stubs/Sagede/Sql/Tables/HostPreise.sql), one row per company, side ('VK' sales, 'EK' purchase), article and
 ' variant, for one account (customer/supplier) or for all (Konto NULL); the account's own row wins.
 ' An article without a row leaves the results unchanged.
 Imports Sagede.OfficeLine.Data
