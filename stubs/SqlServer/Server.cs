@@ -172,17 +172,16 @@ namespace SqlServerStandIn
         void TransactionRequest(TdsWriter w, Session s, TdsReader r)
         {
             int type = r.UShort();
-            lock (Lock)
+            Run(w, s, () =>
             {
                 switch (type)
                 {
                     case 5: s.Begin(); w.EnvTransaction(8, s.TransactionId); break;
-                    case 7: w.EnvTransaction(9, s.TransactionId); s.Commit(); break;
-                    case 8: w.EnvTransaction(10, s.TransactionId); s.Rollback(); break;
+                    case 7: s.Commit(); w.EnvTransaction(9, s.TransactionId); break;
+                    case 8: s.Rollback(); w.EnvTransaction(10, s.TransactionId); break;
                     default: throw new NotSupportedException("transaction request " + type);
                 }
-            }
-            w.Done(0xFD, 0, 0, 0);
+            }, false);
         }
 
         static string Login7Database(byte[] p)

@@ -92,7 +92,7 @@ namespace SqlServerStandIn
             catch (ReturnSignal) { }
         }
 
-        static bool IsKeyword(string w) => Keywords.Contains(w) || new[] { "declare", "exec", "execute", "create", "drop", "alter", "truncate", "use", "print", "raiserror", "throw", "begin", "commit", "rollback", "return", "if", "while", "merge", "grant", "break", "continue" }.Contains(w.ToLowerInvariant());
+        static bool IsKeyword(string w) => Keywords.Contains(w) || Parser.Starters.Contains(w);
 
         public void Rpc(string proc, List<RpcParam> ps, IOutput o)
         {
@@ -156,7 +156,7 @@ namespace SqlServerStandIn
                     break;
                 case TryStmt t:
                     try { Exec(t.Try, o); }
-                    catch (Exception e) when (e is SqlError || e is SqliteException)
+                    catch (Exception e) when (!(e is ReturnSignal || e is BreakSignal))
                     {
                         lastError = e as SqlError ?? new SqlError(e.Message);
                         Exec(t.Catch, o);

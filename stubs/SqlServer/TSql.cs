@@ -95,7 +95,7 @@ namespace SqlServerStandIn
 
     public sealed class Parser
     {
-        static readonly HashSet<string> Starters = new HashSet<string>(StringComparer.OrdinalIgnoreCase)
+        internal static readonly HashSet<string> Starters = new HashSet<string>(StringComparer.OrdinalIgnoreCase)
         {
             "select", "insert", "update", "delete", "begin", "end", "if", "else", "while", "set", "declare", "exec", "execute",
             "return", "print", "create", "drop", "alter", "truncate", "use", "raiserror", "throw", "break", "continue", "commit", "rollback", "with", "merge", "grant"

@@ -212,6 +212,8 @@ namespace SqlServerStandIn
                 case "count_big": Call("count", args.Select(a => Rewrite(a))); break;
                 case "getutcdate": case "sysdatetime": case "sysutcdatetime": Call(f.Contains("utc") ? "getutcdate" : "getdate", new List<Node>[0]); break;
                 case "db_name": r.Add(Str(Database)); break;
+                case "error_message": r.Add(lastError == null ? Word("NULL") : Str(lastError.Message)); break;
+                case "error_number": r.Add(lastError == null ? Word("NULL") : new Node(new Tok(K.Num, lastError.Number.ToString()))); break;
                 case "string_agg":
                 {
                     var a = args.Select(x => Rewrite(x)).ToList();
