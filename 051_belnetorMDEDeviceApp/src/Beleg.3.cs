@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Text;
 using belnetor.MDE.Device.App;
 using Structurs = belnetor.MDE.Device.App.Structurs;
-using Enumerations = belnetor.MDE.Device.App.Enumerations;
 using System.Data.SqlServerCe;
 using System.Data.SqlClient;
 using System.Data;

@@ -6,7 +6,6 @@ using System.Collections.Generic;
 
 using Microsoft.WindowsCE.Forms;
 
-using Enumerations = belnetor.MDE.Device.App.Enumerations;
 
 public class DirektProduktion {
 	

@@ -14,6 +14,7 @@ using System.Runtime.InteropServices;
 
 using System.Data.SqlServerCe;
 using System.Threading;
+using Process = belnetor.MDE.InstallCAB.Process;
   
 [assembly: CLSCompliant(true)]
 

@@ -711,7 +711,7 @@ namespace belnetor.MDE.Device.App
             if(ean.Length < 17)
                 return resultValue;
 
-            Utils.BarCodeParser parser = new Utils.BarCodeParser(this._tools);
+            BarCodeParser parser = new BarCodeParser(this._tools);
             parser.ParseBarCode(new StringBuilder(ean));
 
             if (parser.Lager != string.Empty)

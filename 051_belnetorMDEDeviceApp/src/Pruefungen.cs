@@ -92,12 +92,12 @@ namespace belnetor.MDE.Device.App
                         P.PruefBezeichnung = (System.DBNull.Value == dataReader["PruefBezeichnung"]) ? ("") : ((string)dataReader["PruefBezeichnung"]);
                         P.AnzeigeIndex = (System.DBNull.Value == dataReader["AnzeigeIndex"]) ? (0) : ((int)dataReader["AnzeigeIndex"]);
                         P.BelegKennzeichen = (System.DBNull.Value == dataReader["BelegKennzeichen"]) ? ("") : ((string)dataReader["BelegKennzeichen"]);
-                        P.IstEinkauf = (System.DBNull.Value == dataReader["IstEinkauf"]) ? (false) : abaClasses.Tools.KHKBooleanToBool((short)dataReader["IstEinkauf"]);
-                        P.IstVerkauf = (System.DBNull.Value == dataReader["IstVerkauf"]) ? (false) : abaClasses.Tools.KHKBooleanToBool((short)dataReader["IstVerkauf"]);
-                        P.IstWarnung = (System.DBNull.Value == dataReader["IstWarnung"]) ? (false) : abaClasses.Tools.KHKBooleanToBool((short)dataReader["IstWarnung"]);
+                        P.IstEinkauf = (System.DBNull.Value == dataReader["IstEinkauf"]) ? (false) : Tools.KHKBooleanToBool((short)dataReader["IstEinkauf"]);
+                        P.IstVerkauf = (System.DBNull.Value == dataReader["IstVerkauf"]) ? (false) : Tools.KHKBooleanToBool((short)dataReader["IstVerkauf"]);
+                        P.IstWarnung = (System.DBNull.Value == dataReader["IstWarnung"]) ? (false) : Tools.KHKBooleanToBool((short)dataReader["IstWarnung"]);
                         P.MeldungText = (System.DBNull.Value == dataReader["MeldungsText"]) ? ("") : ((string)dataReader["MeldungsText"]);
-                        P.Aktiv = (System.DBNull.Value == dataReader["Aktiv"]) ? (false) : abaClasses.Tools.KHKBooleanToBool((short)dataReader["Aktiv"]);
-                        P.PruefungAufMdeGeraet = (System.DBNull.Value == dataReader["PruefungAufMdeGeraet"]) ? (false) : abaClasses.Tools.KHKBooleanToBool((short)dataReader["PruefungAufMdeGeraet"]);
+                        P.Aktiv = (System.DBNull.Value == dataReader["Aktiv"]) ? (false) : Tools.KHKBooleanToBool((short)dataReader["Aktiv"]);
+                        P.PruefungAufMdeGeraet = (System.DBNull.Value == dataReader["PruefungAufMdeGeraet"]) ? (false) : Tools.KHKBooleanToBool((short)dataReader["PruefungAufMdeGeraet"]);
 
                         // Marks this entry as loaded from the table, distinguishing it from the
                         // default returned for unknown IDs.

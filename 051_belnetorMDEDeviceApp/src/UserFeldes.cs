@@ -6,7 +6,6 @@ using System.Globalization;
 using System.Windows.Forms;
 using System.Data.Common;
 
-using Enumerations = belnetor.MDE.Device.App.Enumerations;
 
 
 namespace belnetor.MDE.Device.App

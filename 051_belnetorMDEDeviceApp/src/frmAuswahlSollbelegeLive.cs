@@ -110,7 +110,7 @@ namespace belnetor.MDE.Device.App
                 this.panel2.Location = new Point(-4, -4);
             }
 
-            this.Location = Konfigurator.Konfigurator.FormLocation;
+            this.Location = Konfigurator.FormLocation;
 
             this._dbManager = session.DbManager;
             this._mandant = session.Mandant;
@@ -146,9 +146,9 @@ namespace belnetor.MDE.Device.App
 
             FormScaler.Instance.ScaleForm(this);
 
-            this.Size = Konfigurator.Konfigurator.FormSize;
-            this.Location = Konfigurator.Konfigurator.FormLocation;
-            this.WindowState = Konfigurator.Konfigurator.WindowState;
+            this.Size = Konfigurator.FormSize;
+            this.Location = Konfigurator.FormLocation;
+            this.WindowState = Konfigurator.WindowState;
 
             this.Menu = this.menuSollbelege;
             menuAlleFreigaben.Enabled = false;
@@ -1905,23 +1905,23 @@ namespace belnetor.MDE.Device.App
 
         private void frmAuswahlSollbelege_Deactivate(object sender, EventArgs e)
         {
-            Konfigurator.Konfigurator.FormLocation = this.Location;
+            Konfigurator.FormLocation = this.Location;
             if (Konfigurator.PlatformDetector.GetPlatform() == Platform.Win32NT)
             {
-                Konfigurator.Konfigurator.FormParent = this;
+                Konfigurator.FormParent = this;
             }
         }
 
         private void frmAuswahlSollbelege_Activated(object sender, EventArgs e)
         {
-            this.Location = Konfigurator.Konfigurator.FormLocation;
+            this.Location = Konfigurator.FormLocation;
             this.Visible = true;
 
             if (Konfigurator.PlatformDetector.GetPlatform() == Platform.Win32NT &&
-                 Konfigurator.Konfigurator.FormParent != null &&
-                 Konfigurator.Konfigurator.FormParent.Name != this.Name)
+                 Konfigurator.FormParent != null &&
+                 Konfigurator.FormParent.Name != this.Name)
             {
-                Konfigurator.Konfigurator.FormParent.Visible = false;
+                Konfigurator.FormParent.Visible = false;
             }
         }
 
@@ -1932,7 +1932,7 @@ namespace belnetor.MDE.Device.App
                 return;
             }
 
-            this.Size = Konfigurator.Konfigurator.FormSize;
+            this.Size = Konfigurator.FormSize;
         }
 
         private void imgOK_Click(object sender, EventArgs e)
@@ -2051,15 +2051,15 @@ namespace belnetor.MDE.Device.App
         /// </summary>
         private void frmAuswahlSollbelegeLive_Activated(object sender, EventArgs e)
         {
-            this.Size = Konfigurator.Konfigurator.FormSize;
-            this.Location = Konfigurator.Konfigurator.FormLocation;
+            this.Size = Konfigurator.FormSize;
+            this.Location = Konfigurator.FormLocation;
             this.Visible = true;
 
             if (Konfigurator.PlatformDetector.GetPlatform() == Platform.Win32NT)
             {
-                if (Konfigurator.Konfigurator.FormParent != null && Konfigurator.Konfigurator.FormParent.Name != this.Name)
+                if (Konfigurator.FormParent != null && Konfigurator.FormParent.Name != this.Name)
                 {
-                    Konfigurator.Konfigurator.FormParent.Visible = false;
+                    Konfigurator.FormParent.Visible = false;
                 }
                 this.txtEingabe.Focus();
             }
@@ -2071,10 +2071,10 @@ namespace belnetor.MDE.Device.App
         /// </summary>
         private void frmAuswahlSollbelegeLive_Deactivate(object sender, EventArgs e)
         {
-            Konfigurator.Konfigurator.FormLocation = this.Location;
+            Konfigurator.FormLocation = this.Location;
             if (Konfigurator.PlatformDetector.GetPlatform() == Platform.Win32NT)
             {
-                Konfigurator.Konfigurator.FormParent = this;
+                Konfigurator.FormParent = this;
             }
         }
 
@@ -2107,7 +2107,7 @@ namespace belnetor.MDE.Device.App
             {
                 return;
             }
-            this.Size = Konfigurator.Konfigurator.FormSize;
+            this.Size = Konfigurator.FormSize;
         }
 
         /// <summary>

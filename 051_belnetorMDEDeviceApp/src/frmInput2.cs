@@ -72,8 +72,7 @@ namespace belnetor.MDE.Device.App
             this.imgAbbrechen.SetBounds(4, 212, 230, 22);
             this.imgAbbrechen.BackColor = System.Drawing.Color.LightGray;
             this.Controls.Add(this.imgAbbrechen);
-            // Forms built on this one (FertigungsauftragIDFormManager) check the input in their own OK handler.
-            if (GetType() == typeof(frmInput2)) this.imgOK.Click += delegate { Confirm(); };
+            this.imgOK.Click += delegate { Confirm(); };
             this.imgAbbrechen.Click += delegate { this.DialogResult = DialogResult.Cancel; };
             this.ClientSize = new System.Drawing.Size(240, 242);
             this.Name = "frmInput2";

@@ -66,7 +66,8 @@ namespace belnetor.MDE.Device.App
             this.menu_Abbrechen.Text = "X";
             this.mainMenu1.MenuItems.Add(this.menu_Abbrechen);
             this.Menu = this.mainMenu1;
-            if (GetType() == typeof(frmInput3)) this.imgAbbrechen.Click += delegate { this.DialogResult = DialogResult.Cancel; };
+            this.imgOK.Click += delegate {  };
+            this.imgAbbrechen.Click += delegate { this.DialogResult = DialogResult.Cancel; };
             this.ClientSize = new System.Drawing.Size(240, 190);
             this.Name = "frmInput3";
         }

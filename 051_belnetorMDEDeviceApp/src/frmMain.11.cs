@@ -21,7 +21,7 @@ namespace belnetor.MDE.Device.App
 
             // Articles whose batch requirement is "AusVorhanden" get the batch stock dialog. All
             // others get the article stock dialog.
-            if (pos.Artikel.Chargenpflicht == belnetor.MDE.Shared.Enumerations.Chargenpflicht.AusVorhanden) { this.showChargeBestandDialog(pos.Artikel); return; }
+            if (pos.Artikel.Chargenpflicht == Enumerations.Chargenpflicht.AusVorhanden) { this.showChargeBestandDialog(pos.Artikel); return; }
             this.showArtikelBestandDialog(pos);
         }
 

@@ -683,7 +683,7 @@ namespace belnetor.MDE.Device.App
 					{
 						// The new list is immediately replaced by the line's own batch list, so
 						// both share one list instance.
-						soll.Artikel.SelectedChargen = new List <belnetor.MDE.Shared.Structurs.PositionCharge>();
+						soll.Artikel.SelectedChargen = new List <Structurs.PositionCharge>();
 						soll.Artikel.SelectedChargen = soll.ChargenListe;
 					}
 					// Stock or batch dialogs are shown only with automatic sync and a stock-kept

@@ -648,7 +648,7 @@ namespace belnetor.MDE.Device.App
                 return true;
             // Article positions are checked only with exactly one charge; none or several skip the
             // check.
-            if (pos.Typ != belnetor.MDE.Enumerations.PositionTyp.Palette)
+            if (pos.Typ != Enumerations.PositionTyp.Palette)
             {
                 if (pos.ChargenListe.Count == 0)
                     return true;
@@ -657,7 +657,7 @@ namespace belnetor.MDE.Device.App
             }
             
             string  stmt = string.Empty;
-            if (pos.Typ == belnetor.MDE.Enumerations.PositionTyp.Palette)
+            if (pos.Typ == Enumerations.PositionTyp.Palette)
             {
                 short btj=0;
                 // The document year of the pallet reference is used when present; otherwise it
@@ -704,17 +704,17 @@ namespace belnetor.MDE.Device.App
             if (_session.aktuellerBeleg.Belegart.MaterialrueckmeldungPruefen == 1)
             {
                 löschen = true;
-                belnetor.MDE.Messages.ZeigeMeldung(5305, new string[] { belid.ToString(), pos.Artikelnummer });
+                Messages.ZeigeMeldung(5305, new string[] { belid.ToString(), pos.Artikelnummer });
             }
             else if (_session.aktuellerBeleg.Belegart.MaterialrueckmeldungPruefen == 2)
             {
-                DialogResult dr = belnetor.MDE.Messages.ZeigeMeldung(5306, new string[] { belid.ToString(), pos.Artikelnummer });
+                DialogResult dr = Messages.ZeigeMeldung(5306, new string[] { belid.ToString(), pos.Artikelnummer });
                 if (dr == DialogResult.No)
                     löschen = true;
             }
             else
             {
-                belnetor.MDE.Messages.ZeigeMeldung(5307, new string[] { belid.ToString(), pos.Artikelnummer });
+                Messages.ZeigeMeldung(5307, new string[] { belid.ToString(), pos.Artikelnummer });
             }
 
             bool r = true;

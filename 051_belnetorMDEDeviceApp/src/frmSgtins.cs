@@ -29,7 +29,7 @@ namespace belnetor.MDE.Device.App
             this.btnStop.SetBounds(4, 108, 230, 22);
             this.btnStop.Text = "X";
             this.Controls.Add(this.btnStop);
-            this.btnStop.Click += delegate { this.DialogResult = DialogResult.No; };
+            this.btnStop.Click += delegate { this.DialogResult = DialogResult.Cancel; };
             this.ClientSize = new System.Drawing.Size(240, 138);
             this.Name = "frmSgtins";
         }

@@ -26,14 +26,14 @@ namespace ObveTec.Crypto
 
 		public static MD5 Create(string hashName){
 		if (hashName=="MD5")
-			return new MD5();
+			return MD5.Create();
 		else
 			throw new NotSupportedException();
 		
 		}
 		
 		public static MD5 Create(){
-			return new MD5();
+			return MD5.Create();
 		}
 	}
 
