@@ -171,6 +171,9 @@ namespace SqlServerStandIn
             string w = t[0].Text.ToLowerInvariant();
             if (w == "insert" && !seq[1].Is("into")) seq.Insert(1, Word("INTO"));
             if (w == "delete" && !seq[1].Is("from")) seq.Insert(1, Word("FROM"));
+            if (w == "update") // SET t.col = ... -> SET col = ...
+                for (int k = seq.FindIndex(n => n.Is("set")) + 1; k > 0 && k + 3 < seq.Count && !seq[k].Is("where") && !seq[k].Is("from"); k++)
+                    if ((seq[k - 1].Is("set") || seq[k - 1].Is(",")) && seq[k].T.IsName && seq[k + 1].Is(".") && seq[k + 3].Is("=")) seq.RemoveRange(k, 2);
             // OUTPUT INSERTED.x -> RETURNING x
             int outAt = seq.FindIndex(n => n.Is("output"));
             List<Node> returning = null;
