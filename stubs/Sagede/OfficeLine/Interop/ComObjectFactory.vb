@@ -1,8 +1,10 @@
 ' Stand-in for the ERP host's COM activation by ProgId: no COM here, so the host's "create the
 ' object registered as ProgId x" finds the .NET class whose ProgIdAttribute (or full name) is x
-' among the loaded assemblies and the *.dll/*.exe files of the application folder.
+' among the loaded assemblies and the *.dll/*.exe files of the application folder and of the
+' calling assembly's folder.
 Imports System.IO
 Imports System.Reflection
+Imports System.Runtime.CompilerServices
 Imports System.Runtime.InteropServices
 
 Namespace Sagede.OfficeLine.Interop
@@ -30,12 +32,13 @@ Namespace Sagede.OfficeLine.Interop
         End Function
 
         ''' <summary>A new object of the class registered as progId; throws when no class fits.</summary>
+        <MethodImpl(MethodImplOptions.NoInlining)>
         Public Shared Function CreateObject(progId As String) As Object
             Dim found = Find(AppDomain.CurrentDomain.GetAssemblies(), progId)
             If found Is Nothing Then
-                Dim folder = AppDomain.CurrentDomain.BaseDirectory
+                Dim folders = {AppDomain.CurrentDomain.BaseDirectory, Path.GetDirectoryName(Assembly.GetCallingAssembly().Location)}.Distinct()
                 Dim loaded = AppDomain.CurrentDomain.GetAssemblies().Where(Function(a) Not a.IsDynamic).Select(Function(a) a.GetName().Name).ToList()
-                Dim files = Directory.GetFiles(folder, "*.dll").Concat(Directory.GetFiles(folder, "*.exe")).Where(Function(f) Not loaded.Contains(Path.GetFileNameWithoutExtension(f)))
+                Dim files = folders.SelectMany(Function(folder) Directory.GetFiles(folder, "*.dll").Concat(Directory.GetFiles(folder, "*.exe"))).Where(Function(f) Not loaded.Contains(Path.GetFileNameWithoutExtension(f)))
                 Dim candidates As New List(Of Assembly)
                 For Each f In files
                     Try
