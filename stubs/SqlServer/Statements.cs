@@ -147,7 +147,8 @@ namespace SqlServerStandIn
         {
             if (item.Count == 0 || item[0].Is("*") || item.Count > 1 && item[item.Count - 1].Is("*")) return null;
             var f = item[0].T;
-            if (item.Count < 2 || !item[1].Paren) return null;
+            // only a call standing alone: f(...) [[AS] alias]
+            if (item.Count < 2 || !item[1].Paren || item.Count > 4 || item.Count == 4 && !item[2].Is("as") || item.Count == 3 && !item[2].T.IsName && item[2].T.Kind != K.Str) return null;
             switch (f.Text.ToLowerInvariant())
             {
                 case "cast": case "try_cast":
