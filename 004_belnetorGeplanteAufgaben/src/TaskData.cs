@@ -1,5 +1,4 @@
 using belnetor.Shared.Data;
-using belnetor.Shared.Exceptions;
 using Dapper;
 using NLog;
 using System.Collections.Generic;

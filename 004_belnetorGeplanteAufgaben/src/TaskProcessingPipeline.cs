@@ -2,6 +2,7 @@ using System;
 using System.Collections.Concurrent;
 using belnetor.GeplanteAufgaben.Extensibility;
 using belnetor.Sage100.Integration;
+using belnetor.Shared.Data;
 using System.Threading.Tasks;
 using System.Threading;
 using NLog;

@@ -7,6 +7,7 @@ namespace belnetor.GeplanteAufgaben {
 		NotRequired,
 		Instantinate,
 		InstantinateUndCache,
+		NoMandant = NotRequired,
 	}
 	public enum ExecutionStatusEnum {
 		Unknown,
@@ -14,7 +15,8 @@ namespace belnetor.GeplanteAufgaben {
 		Error,
 		InQueue,
 		Executing,
-		Canceled
+		Canceled,
+		Running = Executing
 	}
 
 	/// <summary>

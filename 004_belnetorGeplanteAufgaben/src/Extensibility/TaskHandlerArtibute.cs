@@ -5,7 +5,7 @@ namespace belnetor.GeplanteAufgaben.Extensibility {
 	/// Attribut für Markierung des Jobtypes (Prozesses) welcher im Pool der geplanten Prozesse der Cockpitanwendung gelistet wird.
 	/// </summary>
 	[AttributeUsage(AttributeTargets.Class)]
-	public class TaskHandlerArtibute : Attribute {
+	public partial class TaskHandlerArtibute : Attribute {
 		/// <summary>
 		/// Abruflistung
 		/// </summary>
