@@ -52,7 +52,7 @@ namespace SqlServerStandIn
         internal static string Date(DateTime d) => d.ToString(Session.DateFormat, Inv);
 
         static readonly string[] DateFormats = { "yyyy-MM-dd HH:mm:ss.FFFFFFF", "yyyy-MM-dd HH:mm:ss", "yyyy-MM-dd HH:mm", "yyyy-MM-dd", "yyyyMMdd", "yyyyMMdd HH:mm:ss", "yyyy-MM-ddTHH:mm:ss.FFFFFFF", "yyyy-MM-ddTHH:mm:ss",
-            "dd.MM.yyyy", "dd.MM.yyyy HH:mm:ss", "dd.MM.yyyy HH:mm", "dd/MM/yyyy", "dd/MM/yyyy HH:mm:ss", "dd-MM-yyyy", "MM/dd/yyyy", "yyyy.MM.dd", "HH:mm:ss" };
+            "dd.MM.yyyy", "dd.MM.yyyy HH:mm:ss", "dd.MM.yyyy HH:mm", "MM/dd/yyyy", "MM/dd/yyyy HH:mm:ss", "dd/MM/yyyy", "dd-MM-yyyy", "yyyy.MM.dd", "HH:mm:ss" }; // us_english: mdy
 
         internal static DateTime ToDate(object v)
         {
