@@ -129,8 +129,11 @@ namespace SqlServerStandIn
                 hints = items.TakeWhile(i => !i.Any(n => n.Is("*"))).Select(i =>
                 {
                     var h = Hint(i);
-                    bool named = i.All(n => !n.Group && (n.T.IsName || n.Is("."))) || i.Count > 1 && (i[i.Count - 1].T.IsName && !i[i.Count - 1].Group && !i[i.Count - 2].Is(".") && !Keywords.Contains(i[i.Count - 1].T.Text)
-                        || i[i.Count - 1].T.Kind == K.Str && i[i.Count - 2].Is("as"));
+                    // a bare column (t.col) or an alias after an operand or AS
+                    Node last = i[i.Count - 1], prev = i.Count > 1 ? i[i.Count - 2] : null;
+                    bool named = i.All(n => !n.Group && (n.T.IsName || n.Is("."))) || prev != null && !last.Group
+                        && (last.T.IsName && !Keywords.Contains(last.T.Text) || last.T.Kind == K.Str && prev.Is("as"))
+                        && (prev.Is("as") || prev.Group || prev.T.Kind != K.Op);
                     if (h == null && !named) h = new Column("", ColType.Int) { Known = false };
                     if (h != null) h.Name = named ? null : "";
                     return h;
