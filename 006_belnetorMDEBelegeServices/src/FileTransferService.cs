@@ -21,7 +21,9 @@ namespace belnetor.MDE.BelegeServices
             if (!filePath.StartsWith(rootPath, StringComparison.OrdinalIgnoreCase))
                 throw new UnauthorizedAccessException("Ungültiger Dateiname: " + fileName);
 
-            return File.Open(filePath, FileMode.Open, FileAccess.Read);
+            // The host may keep the returned stream open after the reply (Mono's WCF does): further downloads
+            // and a rebuild of the zip must still be possible meanwhile.
+            return File.Open(filePath, FileMode.Open, FileAccess.Read, FileShare.Read | FileShare.Delete);
         }
         public void UploadFile(System.IO.Stream file)
         {

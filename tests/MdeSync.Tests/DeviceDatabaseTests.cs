@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 using System.Data.SQLite;
 using System.IO;
@@ -23,7 +24,7 @@ namespace MdeSync.Tests
         /// <summary>Downloads OUT\&lt;zip&gt; as 051 does, unzips it and reads one query's first column.</summary>
         List<string> Read(string zipName, string query)
         {
-            string folder = Path.Combine(_host.Folder, "device-" + zipName);
+            string folder = Path.Combine(_host.Folder, "device-" + Guid.NewGuid().ToString("N"));
             using (var web = new WebClient())
             using (var zip = ZipFile.Read(new MemoryStream(web.DownloadData(_host.FileUrl + "/database=" + zipName))))
                 zip.ExtractAll(folder);

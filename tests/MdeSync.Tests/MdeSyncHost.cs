@@ -30,6 +30,8 @@ namespace MdeSync.Tests
             string bin = Path.GetDirectoryName(typeof(MdeSyncHost).Assembly.Location);
             Folder = Path.Combine(Path.GetTempPath(), "mdesync-" + Guid.NewGuid().ToString("N"));
             _server = Server.Start(0, Path.Combine(Folder, "data"));
+            foreach (string database in new[] { "MDEGlobal", "MDEMuster", "MDEZweit" })
+                Execute("master", "CREATE DATABASE " + database);
 
             RunScript("MDEGlobal", Path.Combine(bin, "SqlFiles", "abaMdeSyncConfig.sql"));
             RunScript("MDEMuster", Path.Combine(bin, "SqlFiles", "abaSync_abaMdeBelegerfassungCE35.sql"));
@@ -137,7 +139,9 @@ namespace MdeSync.Tests
                 if (!_host.WaitForExit(10000))
                     _host.Kill();
             }
+            SqlConnection.ClearAllPools();
             _server.Dispose();
+            try { Directory.Delete(Folder, true); } catch (IOException) { }
         }
     }
 
