@@ -39,6 +39,7 @@ namespace SqlServerStandIn
         {
             listener.Stop();
             lock (clients) foreach (var c in clients) c.Close();
+            lock (Lock) { foreach (var db in Dbs.Values) db.Close(); Dbs.Clear(); }
         }
 
         static int Main(string[] args)
@@ -123,7 +124,7 @@ namespace SqlServerStandIn
             catch (Exception e) { Console.Error.WriteLine("SQL Server stand-in: " + e); }
             finally
             {
-                session?.Close();
+                try { session?.Close(); } catch (Exception) { } // the server may be stopping
                 client.Close();
                 lock (clients) clients.Remove(client);
             }
