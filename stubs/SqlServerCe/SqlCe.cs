@@ -141,7 +141,7 @@ namespace System.Data.SqlServerCe
         }
     }
 
-    public sealed class SqlCeTransaction : DbTransaction
+    public sealed partial class SqlCeTransaction : DbTransaction
     {
         private readonly SqlCeConnection _connection;
         internal readonly SQLiteTransaction Inner;
@@ -158,7 +158,7 @@ namespace System.Data.SqlServerCe
         public override void Rollback() { Inner.Rollback(); }
     }
 
-    public sealed class SqlCeCommand : DbCommand
+    public sealed partial class SqlCeCommand : DbCommand
     {
         // SQL Server Compact adds a primary key by ALTER TABLE, which SQLite lacks: it becomes a unique index.
         private static readonly Regex AddPrimaryKey = new Regex(
@@ -333,14 +333,17 @@ namespace System.Data.SqlServerCe
         }
     }
 
-    public class SqlCeException : DbException
+    public partial class SqlCeException : DbException
     {
         public SqlCeException(string message) : base(message)
         {
+            _errors.Add(new SqlCeError(message, 0, HResult));
         }
 
         public SqlCeException(string message, Exception inner) : base(message, inner)
         {
+            var sqlite = inner as SQLiteException;
+            _errors.Add(new SqlCeError(message, sqlite == null ? 0 : sqlite.ErrorCode, HResult));
         }
     }
 }
