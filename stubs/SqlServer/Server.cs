@@ -163,8 +163,7 @@ namespace SqlServerStandIn
             Run(w, s, () =>
             {
                 var o = new TdsOutput(w, true);
-                s.Rpc(proc, ps, o);
-                w.ReturnStatus(0);
+                w.ReturnStatus(s.Rpc(proc, ps, o));
                 for (int i = 0; i < ps.Count; i++)
                     if (ps[i].Output) w.ReturnValue(i, ps[i]);
             }, true);

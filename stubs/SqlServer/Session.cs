@@ -94,12 +94,14 @@ namespace SqlServerStandIn
 
         static bool IsKeyword(string w) => Keywords.Contains(w) || Parser.Starters.Contains(w);
 
-        public void Rpc(string proc, List<RpcParam> ps, IOutput o)
+        /// <summary>Runs an RPC; returns the procedure's RETURN value.</summary>
+        public int Rpc(string proc, List<RpcParam> ps, IOutput o)
         {
             Current = this;
             var args = ps.Select(p => new Arg { Name = p.Name.Length > 0 ? p.Name.ToLowerInvariant() : null, Value = p.Value, Output = p.Output }).ToList();
-            Call(proc, args, o);
+            var status = Call(proc, args, o);
             for (int k = 0; k < ps.Count; k++) if (ps[k].Output) ps[k].Value = args[k].Value;
+            return Convert.ToInt32(status ?? 0);
         }
 
         public void Begin()
@@ -339,7 +341,7 @@ namespace SqlServerStandIn
         static readonly Regex DateText = new Regex(@"^\d{4}-\d\d-\d\d[ T]\d\d:\d\d(:\d\d(\.\d+)?)?$");
         public static bool IsDate(string s) => DateText.IsMatch(s);
 
-        static object Coerce(Column c, object v)
+        internal static object Coerce(Column c, object v)
         {
             if (v == null) return null;
             try

@@ -209,7 +209,7 @@ namespace SqlServerStandIn
         {
             var col = new Column(p.Name, p.Type == ColType.VarBinary ? ColType.VarBinaryMax : p.Type == ColType.NVarChar ? ColType.NVarCharMax : p.Type, p.Scale);
             o.Write((byte)0xAC); o.Write((ushort)ordinal); BVarChar(p.Name); o.Write((byte)1); o.Write(0); o.Write((ushort)1);
-            TypeInfo(col); Value(col, p.Value);
+            TypeInfo(col); Value(col, Session.Coerce(col, p.Value));
         }
 
         public void ColMetadata(IList<Column> cols)
