@@ -20,6 +20,7 @@ BEGIN
     CREATE TABLE abaMdeBrowser (
         ID int NOT NULL,
         [Table] nvarchar(128) NOT NULL,
+        Clause nvarchar(max) NULL, -- condition on [Table] (after WHERE) the app server's lists start from
         CONSTRAINT PK_abaMdeBrowser PRIMARY KEY (ID)
     )
 END

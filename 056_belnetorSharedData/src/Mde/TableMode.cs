@@ -1,0 +1,11 @@
+namespace belnetor.Shared.Data
+{
+    /// <summary>
+    /// Which set of MDE document tables is read: Produktiv = abaMdeBelege, abaMdeBelegePositionen,
+    /// abaMdeBelegePositionenReferenz.
+    /// </summary>
+    public enum TableMode
+    {
+        Produktiv
+    }
+}

@@ -1,0 +1,10 @@
+-- Stand-in for the ERP host's table KHKChargen (batches of an article), only the columns the project reads.
+CREATE TABLE KHKChargen (
+    Mandant smallint NOT NULL,
+    Artikel varchar(20) NOT NULL,
+    AuspraegungID int NOT NULL DEFAULT 0,
+    Charge varchar(30) NOT NULL,
+    Langtext nvarchar(max) NULL,
+    Verfallsdatum datetime NULL,
+    PRIMARY KEY (Mandant, Artikel, AuspraegungID, Charge)
+)
