@@ -31,7 +31,7 @@ namespace belnetor.Shared.Data
         public static IEnumerable<dynamic> GetData(IDbConnection db, ListDefinitionItem item, object parameters)
         {
             var columns = item.Fields.Count == 0 ? "*" : string.Join(", ", item.Fields.Select(f => "[" + f.FieldName + "]"));
-            var sql = "SELECT " + columns + " FROM [" + item.Table + "]";
+            var sql = "SELECT " + columns + " FROM " + item.Table;
             if (!string.IsNullOrWhiteSpace(item.Clause)) sql += " WHERE " + item.Clause;
             return db.Query(sql, parameters).ToList();
         }
