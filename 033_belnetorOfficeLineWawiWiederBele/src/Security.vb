@@ -31,7 +31,7 @@ Module Security
 		Return ""
 	End Function
 
-	Public Function LicValid(ByRef man As Sagede.OfficeLine.Engine.Mandant, lSecurityApp As Sagede.Shared.abaEnum.SECURITY_APPS, addin As Object, silentValidation As Boolean, ByRef errors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Boolean
+	Public Function LicValid(ByRef man As Sagede.OfficeLine.Engine.Mandant, lSecurityApp As abaEnum.SECURITY_APPS, addin As Object, silentValidation As Boolean, ByRef errors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Boolean
 		Dim lic As abaLicense
 		Dim errs As New LicErrorCollection
 
@@ -71,7 +71,7 @@ Module Security
 	' Lizenzverwaltung
 	' ------------------------------------------------------------------------------------------------------------------
 
-	Public Function GetLicense(ByRef man As Sagede.OfficeLine.Engine.Mandant, ByRef lSecurityApp As Sagede.Shared.abaEnum.SECURITY_APPS, addin As Object, ByRef silentValidation As Boolean, ByRef errors As belnetor.OfficeLine.Wawi.abaTools.LicErrorCollection) As belnetor.OfficeLine.Wawi.abaTools.abaLicense
+	Public Function GetLicense(ByRef man As Sagede.OfficeLine.Engine.Mandant, ByRef lSecurityApp As abaEnum.SECURITY_APPS, addin As Object, ByRef silentValidation As Boolean, ByRef errors As belnetor.OfficeLine.Wawi.abaTools.LicErrorCollection) As belnetor.OfficeLine.Wawi.abaTools.abaLicense
 		Dim lic As New belnetor.OfficeLine.Wawi.abaTools.abaLicense
 		Dim lversion As Version
 		Dim errs As New LicErrorCollection
@@ -102,7 +102,7 @@ Module Security
 	' Konfiguration
 	' ------------------------------------------------------------------------------------------------------------------
 
-	Public Sub LicenseEdit(ByRef man As Sagede.OfficeLine.Engine.Mandant, ByRef lSecurityApp As Sagede.Shared.abaEnum.SECURITY_APPS, ByRef errors As Sagede.OfficeLine.Shared.ApplicationStateInfo)
+	Public Sub LicenseEdit(ByRef man As Sagede.OfficeLine.Engine.Mandant, ByRef lSecurityApp As abaEnum.SECURITY_APPS, ByRef errors As Sagede.OfficeLine.Shared.ApplicationStateInfo)
 		Dim lic As abaLicense
 		Dim errs As New LicErrorCollection
 
@@ -116,7 +116,7 @@ Module Security
 	' Administratives
 	' ------------------------------------------------------------------------------------------------------------------
 
-	Public Sub ResetSecurity(ByRef man As Sagede.OfficeLine.Engine.Mandant, ByRef lSecurityApp As Sagede.Shared.abaEnum.SECURITY_APPS)
+	Public Sub ResetSecurity(ByRef man As Sagede.OfficeLine.Engine.Mandant, ByRef lSecurityApp As abaEnum.SECURITY_APPS)
 		' Without a bag nothing can have been cached.
 		If man.ParameterBag Is Nothing Then Return
 

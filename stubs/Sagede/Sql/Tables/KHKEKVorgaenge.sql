@@ -1,0 +1,7 @@
+-- Stand-in for the ERP host's table KHKEKVorgaenge (document processes), only the columns the stand-in keeps.
+CREATE TABLE KHKEKVorgaenge (
+    Mandant smallint NOT NULL,
+    VorID int NOT NULL,
+    GGErfuellt smallint NULL,
+    PRIMARY KEY (Mandant, VorID)
+)
