@@ -98,6 +98,9 @@ namespace belnetor.GeplanteAufgaben
                     catch (ThreadAbortException ex)
                     {
                         logger.Error(ex.Message);
+                        // Ends the abort here so the task completes (Mono leaves a task whose thread
+                        // stays aborted running forever, and the watchdog loop would never end).
+                        Thread.ResetAbort();
                         // Abort comes only from the inactivity timeout, so the memo reports the
                         // time since the last progress report.
                         writeExecutionOutcome(task, duration, timeoutWatch);

@@ -18,16 +18,37 @@ namespace SmtpSink
         /// <summary>The message as sent after DATA (headers and body), dot-stuffing removed.</summary>
         public string Data { get; set; }
 
-        public string Subject
+        public string Subject { get { return Header("Subject"); } }
+
+        /// <summary>The value of the header (first occurrence), or null.</summary>
+        public string Header(string name)
+        {
+            foreach (var line in Data.Split(new[] { "\r\n" }, StringSplitOptions.None))
+            {
+                if (line.Length == 0) break;
+                if (line.StartsWith(name + ":", StringComparison.OrdinalIgnoreCase)) return line.Substring(name.Length + 1).Trim();
+            }
+            return null;
+        }
+
+        /// <summary>The text after the headers, decoded from base64 or quoted-printable (UTF-8).</summary>
+        public string Body
         {
             get
             {
-                foreach (var line in Data.Split(new[] { "\r\n" }, StringSplitOptions.None))
+                var start = Data.IndexOf("\r\n\r\n", StringComparison.Ordinal);
+                var body = start < 0 ? "" : Data.Substring(start + 4);
+                var encoding = (Header("Content-Transfer-Encoding") ?? "").ToLowerInvariant();
+                if (encoding == "base64") return Encoding.UTF8.GetString(Convert.FromBase64String(body.Replace("\r\n", "")));
+                if (encoding != "quoted-printable") return body;
+                var bytes = new List<byte>();
+                body = body.Replace("=\r\n", "");
+                for (int i = 0; i < body.Length; i++)
                 {
-                    if (line.Length == 0) break;
-                    if (line.StartsWith("Subject:", StringComparison.OrdinalIgnoreCase)) return line.Substring(8).Trim();
+                    if (body[i] == '=' && i + 2 < body.Length) { bytes.Add(Convert.ToByte(body.Substring(i + 1, 2), 16)); i += 2; }
+                    else bytes.AddRange(Encoding.UTF8.GetBytes(body[i].ToString()));
                 }
-                return null;
+                return Encoding.UTF8.GetString(bytes.ToArray());
             }
         }
     }

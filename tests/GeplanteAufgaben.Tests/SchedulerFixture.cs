@@ -1,0 +1,115 @@
+using System;
+using System.Collections.Concurrent;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Net.Http;
+using System.Net.Sockets;
+using System.Text;
+using System.Threading;
+using belnetor.App.Server.Domain.Hosting;
+using belnetor.Shared;
+using belnetor.Shared.Data;
+using Dapper;
+using Microsoft.AspNet.SignalR.Client;
+using Microsoft.Owin.Hosting;
+using Newtonsoft.Json.Linq;
+using Xunit;
+
+namespace GeplanteAufgaben.Tests
+{
+    /// <summary>
+    /// One app server per test run, in this process, with the scheduler plug-in; its database in the
+    /// SQL Server stand-in is made from the shipped scripts (Sql/*.sql). The global connection's SMTP
+    /// settings point at an SMTP sink on loopback; connection "mandant1" holds the tasks. A SignalR
+    /// client of TaskExecutionReportHub collects the execution reports.
+    /// </summary>
+    public static class SchedulerFixture
+    {
+        public const string Conn = "mandant1";
+        private static readonly Lazy<HttpClient> client = new Lazy<HttpClient>(start);
+        public static SmtpSink.Server Mail { get; private set; }
+        public static DataConnection Db { get; private set; }
+        public static readonly BlockingCollection<JObject> Reports = new BlockingCollection<JObject>();
+
+        public static HttpClient Client { get { return client.Value; } }
+
+        private static string binDir { get { return Path.GetDirectoryName(typeof(SchedulerFixture).Assembly.Location); } }
+
+        private static HttpClient start()
+        {
+            var dir = Path.Combine(Path.GetTempPath(), "scheduler-tests-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            ConnectionsManager.StoreFile = Path.Combine(dir, "connections.json");
+            // 049's NLog.config (rule TaskExecutionLogger), read from the exe's folder as 049 does.
+            NLog.LogManager.Configuration = new NLog.Config.XmlLoggingConfiguration(Path.Combine(binDir, "NLog.config"));
+            Mail = SmtpSink.Server.Start(0);
+            var sql = SqlServerStandIn.Server.Start(0, Path.Combine(dir, "sql"));
+            AppDomain.CurrentDomain.ProcessExit += (s, e) => { Mail.Dispose(); sql.Dispose(); Directory.Delete(dir, true); };
+
+            var global = new DataConnection { Name = "global", Server = "127.0.0.1," + sql.Port, Database = "master", User = "sa", Password = "x", OLPassword = "", DmsPassword = "", ManId = 1 };
+            using (var db = global.GetDbConnection())
+                db.Execute("CREATE DATABASE aufgaben");
+            global.Database = "aufgaben";
+            using (var db = global.GetDbConnection())
+            {
+                foreach (var script in Directory.GetFiles(Path.Combine(binDir, "Sql"), "*.sql"))
+                    db.Execute(File.ReadAllText(script));
+                SmtpConfigData.Upsert(db, new SmtpConfigItem { Host = "127.0.0.1", Port = Mail.Port, User = "", Password = "", From = "scheduler@localhost", To = "admin@localhost" });
+            }
+            ConnectionsManager.Instance.AttachGlobalConnection(global);
+            Db = new DataConnection { Name = Conn, Server = global.Server, Database = "aufgaben", User = "sa", Password = "x", OLPassword = "", DmsPassword = "", ManId = 1 };
+            ConnectionsManager.Instance.AddConnection(Db);
+
+            var l = new TcpListener(IPAddress.Loopback, 0);
+            l.Start();
+            var baseUrl = "http://127.0.0.1:" + ((IPEndPoint)l.LocalEndpoint).Port + "/";
+            l.Stop();
+            WebApp.Start<Startup>(baseUrl);
+
+            var hub = new HubConnection(baseUrl + "client/signalr", false);
+            hub.CreateHubProxy("TaskExecutionReportHub").On<JObject>("ExecutionReport", r => Reports.Add(r));
+            hub.Start().Wait(TimeSpan.FromSeconds(30));
+            Assert.Equal(ConnectionState.Connected, hub.State);
+            return new HttpClient { BaseAddress = new Uri(baseUrl) };
+        }
+
+        /// <summary>Adds the task through POST api/tasks/{conn}; fields are the Task's properties.</summary>
+        public static void AddTask(object task)
+        {
+            var json = JObject.FromObject(task);
+            json["connectionName"] = Conn;
+            json["mandant"] = 1;
+            json["startDatum"] = DateTime.Now;
+            var response = Client.PostAsync("api/tasks/" + Conn, new StringContent(json.ToString(), Encoding.UTF8, "application/json")).Result;
+            Assert.Equal(HttpStatusCode.OK, response.StatusCode);
+        }
+
+        public static JObject GetTask(string name)
+        {
+            var tasks = JArray.Parse(Client.GetStringAsync("api/tasks/" + Conn).Result);
+            return tasks.OfType<JObject>().FirstOrDefault(t => (string)t["name"] == name);
+        }
+
+        /// <summary>The next report for the task with the status (others are skipped), within 30 s.</summary>
+        public static JObject NextReport(string taskName, string status)
+        {
+            var until = DateTime.Now.AddSeconds(30);
+            JObject r;
+            while (Reports.TryTake(out r, until - DateTime.Now > TimeSpan.Zero ? until - DateTime.Now : TimeSpan.Zero))
+                if ((string)r["taskName"] == taskName && (string)r["status"] == status) return r;
+            throw new Xunit.Sdk.XunitException("no report " + status + " for " + taskName);
+        }
+
+        /// <summary>Waits up to 30 s for a mail with the subject in the sink.</summary>
+        public static SmtpSink.ReceivedMail WaitForMail(string subject, int count = 1)
+        {
+            for (var until = DateTime.Now.AddSeconds(30); DateTime.Now < until; Thread.Sleep(100))
+            {
+                var mails = Mail.Mails.Where(m => m.Subject == subject).ToList();
+                if (mails.Count >= count) return mails[count - 1];
+            }
+            throw new Xunit.Sdk.XunitException("no mail '" + subject + "' (" + count + ")");
+        }
+    }
+}
