@@ -51,7 +51,8 @@ namespace MdeSync.Tests
 
             Assert.Equal(new[] { "Schraube", "Mutter 'M8'", "Scheibe" }, Read("L1.zip", "SELECT Name FROM Artikel ORDER BY ID"));
             Assert.Equal(new[] { "1.5" }, Read("L1.zip", "SELECT Preis FROM Artikel WHERE ID = 1"));
-            Assert.Equal(new[] { "Artikel", "abaMdeBrowserFields" }, Read("L1.zip", "SELECT name FROM sqlite_master WHERE type = 'table' ORDER BY rowid"));
+            Assert.Equal(new[] { "Artikel", "abaMdeBrowserFields", "Lager" }, Read("L1.zip", "SELECT name FROM sqlite_master WHERE type = 'table' ORDER BY rowid"));
+            Assert.Equal(new[] { "65", "2145" }, Read("L1.zip", "SELECT COUNT(*) FROM Lager UNION ALL SELECT SUM(Nr) FROM Lager"));
             Assert.Equal(new[] { "IX_Artikel_Name" }, Read("L1.zip", "SELECT name FROM sqlite_master WHERE type = 'index' AND sql IS NOT NULL"));
             Assert.Equal(new[] { "3" }, Read("L1.zip", "SELECT COUNT(*) FROM abaMdeBrowserFields"));
             Assert.Equal(new[] { "Fremd" }, Read("L2.zip", "SELECT Name FROM Artikel"));
@@ -67,6 +68,7 @@ namespace MdeSync.Tests
 
             Assert.Equal(new[] { "Fremd" }, Read("C1.zip", "SELECT Name FROM Artikel"));
             Assert.Equal(new[] { "Schraube", "Mutter 'M8'", "Scheibe" }, Read("C2.zip", "SELECT Name FROM Artikel ORDER BY ID"));
+            Assert.Equal(new[] { "65" }, Read("C2.zip", "SELECT COUNT(*) FROM Lager"));
             Assert.Equal(new[] { "IX_Artikel_Name", "PK_Artikel" }, Read("C2.zip", "SELECT name FROM sqlite_master WHERE type = 'index' AND tbl_name = 'Artikel' ORDER BY name"));
         }
 

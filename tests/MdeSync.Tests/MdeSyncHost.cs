@@ -2,6 +2,7 @@ using System;
 using System.Data.SqlClient;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using System.Net;
 using System.Net.Sockets;
 using System.ServiceModel;
@@ -43,9 +44,12 @@ namespace MdeSync.Tests
                 (1, 'Schraube', 1.50, '2026-12-01 10:00:00', 1, '', 'M1', 101), (2, 'Mutter ''M8''', 0.25, NULL, 1, 'M1,M2', 'M1', 102),
                 (3, 'Scheibe', NULL, NULL, 1, 'M3', 'M3', 103), (4, 'Fremd', 9.99, NULL, 2, '', 'M1', 104)");
             Execute("MDEMuster", "CREATE TABLE Buchung (ID int NOT NULL, Text nvarchar(50) NULL)");
+            // More rows than one batch of the SQLite copy (6 rows per INSERT, 10 INSERTs per round).
+            Execute("MDEMuster", "CREATE TABLE Lager (Nr int NOT NULL, Name nvarchar(20) NULL)");
+            Execute("MDEMuster", "INSERT INTO Lager (Nr, Name) VALUES " + string.Join(", ", Enumerable.Range(1, 65).Select(i => "(" + i + ", 'L" + i + "')")));
             Execute("MDEMuster", @"INSERT INTO abaSysSyncTables (app, article, join_filterclause, filterclause, filterclauseOffline, is_optional_article) VALUES
                 ('mde', 'Artikel', NULL, 'WHERE Artikel.Mandant = 1', 'WHERE Artikel.Mandant = 2', 0),
-                ('mde', 'abaMdeBrowserFields', NULL, NULL, NULL, 0), ('mde', 'Fehlt', NULL, NULL, NULL, 1), ('pc', 'Buchung', NULL, NULL, NULL, 0)");
+                ('mde', 'abaMdeBrowserFields', NULL, NULL, NULL, 0), ('mde', 'Lager', NULL, NULL, NULL, 0), ('mde', 'Fehlt', NULL, NULL, NULL, 1), ('pc', 'Buchung', NULL, NULL, NULL, 0)");
             Execute("MDEMuster", "INSERT INTO abaMdeBrowser (ID, [Table]) VALUES (7, 'Artikel')");
             Execute("MDEMuster", @"INSERT INTO abaMdeBrowserFields (ID, [INDEX], FieldName, Caption, Datatype, ColumnWidth, Alignment) VALUES
                 (7, 1, 'MachineId', 'Gerät', 8, 40, 0), (7, 2, 'MdeBelId', 'Beleg', 3, 40, 1), (7, 3, 'Name', 'Artikel', 8, 100, 0)");
