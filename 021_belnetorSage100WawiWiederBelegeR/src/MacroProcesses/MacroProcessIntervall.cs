@@ -8,7 +8,7 @@ using Sagede.OfficeLine.Shared.RealTimeData.MacroProcess;
 using Sagede.OfficeLine.Wawi.Tools;
 using Sagede.OfficeLine.Shared;
 using belnetor.OfficeLine.Wawi.WiederBelege;
-using belnetor.OfficeLine.Wawi.WiederBelege.abaEnum;
+using static belnetor.OfficeLine.Wawi.WiederBelege.abaEnum;
 using belnetor.Sage100.Integration;
 using belnetor.Sage100.Integration.Data;
 
