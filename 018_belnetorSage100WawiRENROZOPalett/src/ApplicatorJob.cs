@@ -5,7 +5,6 @@ using System.Linq;
 
 using belnetor.RENROZO.Paletten;
 using belnetor.RENROZO.Paletten.Data;
-using belnetor.RENROZO.Paletten.Jobs;
 using belnetor.Sage100.Integration;
 using belnetor.Sage100.Integration.Data;
 using belnetor.Shared.Data;
@@ -61,6 +60,7 @@ namespace belnetor.Sage100.Wawi.RENROZO.Paletten.Jobs
 
         public override void Execute()
         {
+            using (AquireSemaphore())
             try
             {
                 // Nothing to do when there are no unprocessed records. This return happens before
@@ -159,10 +159,10 @@ namespace belnetor.Sage100.Wawi.RENROZO.Paletten.Jobs
                 ArtikelVariantItem variante = null;
                 if (artikel is null)
                 {
-                    variante = artikel.Varianten.FirstOrDefault(v => v.EANNummer == item.Artikelnummer);
+                    variante = ArtikelData.GetVarianteByEAN(conn, trans, manId, item.Artikelnummer);
                     if (variante is null)
                         throw new ArgumentException(string.Format(Properties.Resources.ErrorInitArtikelOrEANNummerFailed, item.Artikelnummer));
-                    artikel = ArtikelData.Get(conn, trans, manId, item.Artikelnummer, true);
+                    artikel = ArtikelData.Get(conn, trans, manId, variante.Artikelnummer, true);
                 }
                 if (artikel is null)
                     throw new ArgumentException(string.Format(Properties.Resources.ErrorInitArtikelOrEANNummerFailed, item.Artikelnummer));
@@ -260,7 +260,7 @@ namespace belnetor.Sage100.Wawi.RENROZO.Paletten.Jobs
         /// Inserts the batches and writes the pallet atomically. If either step throws,
         /// startedTrans is still true and the finally block rolls back.
         /// </summary>
-        static void Save(Mandant man, PalettenManager palManager, List<ChargeItem> chargen2Insert)
+        static void Save(Mandant man, PalettenManager palManager, List<belnetor.RENROZO.Chargen.ChargeItem> chargen2Insert)
         {
             bool startedTrans = false;
             try
@@ -268,7 +268,7 @@ namespace belnetor.Sage100.Wawi.RENROZO.Paletten.Jobs
                 man.MainDevice.GenericConnection.BeginTransaction();
                 startedTrans = true;
 
-                ChargeData.Insert(man.MainDevice.RealConnection(), man.MainDevice.RealTransaction(), chargen2Insert);
+                belnetor.RENROZO.Chargen.ChargeData.Insert(man.MainDevice.RealConnection(), man.MainDevice.RealTransaction(), chargen2Insert);
                 palManager.Execute();
                 man.MainDevice.GenericConnection.CommitTransaction();
                 startedTrans = false;
@@ -285,9 +285,9 @@ namespace belnetor.Sage100.Wawi.RENROZO.Paletten.Jobs
         /// is not returned. Fields from the pallet record are copied first, then fields from the
         /// batch record, so the batch values win.
         /// </summary>
-        static List<ChargeItem> InitChargen2Create(IDbConnection conn, IDbTransaction trans, short manId, ArtikelItem artikel, int auspraegungId, PalEtiApplikatorPalettenItem appItem, int? schichtId)
+        static List<belnetor.RENROZO.Chargen.ChargeItem> InitChargen2Create(IDbConnection conn, IDbTransaction trans, short manId, ArtikelItem artikel, int auspraegungId, PalEtiApplikatorPalettenItem appItem, int? schichtId)
         {
-            var ret = new List<ChargeItem>();
+            var ret = new List<belnetor.RENROZO.Chargen.ChargeItem>();
             foreach (var palCharge in appItem.Chargen)
             {
                 var charge = belnetor.RENROZO.Chargen.ChargeData.Get(conn, manId, artikel.Artikelnummer, auspraegungId, palCharge.Charge, trans);

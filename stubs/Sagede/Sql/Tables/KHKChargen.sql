@@ -6,5 +6,9 @@ CREATE TABLE KHKChargen (
     Charge varchar(30) NOT NULL,
     Langtext nvarchar(max) NULL,
     Verfallsdatum datetime NULL,
+    MaschinenNr varchar(20) NULL,
+    FaBelId int NULL,
+    SchichtID int NULL,
+    FreigabeStatus smallint NOT NULL DEFAULT 0,
     PRIMARY KEY (Mandant, Artikel, AuspraegungID, Charge)
 )

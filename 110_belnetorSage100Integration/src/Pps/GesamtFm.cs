@@ -1,0 +1,45 @@
+using System.Collections.Generic;
+using belnetor.RENROZO.Paletten;
+using belnetor.Shared.Data;
+using Sagede.OfficeLine.Engine;
+using Sagede.OfficeLine.Pps.Fertigungsauftrag;
+using Sagede.OfficeLine.Pps.RueckmeldungEngine;
+
+namespace belnetor.Sage100.Integration.Pps
+{
+    /// <summary>
+    /// Complete finish report of a production order: Prepare builds the reports, Execute saves them.
+    /// </summary>
+    public partial class GesamtFm
+    {
+        public GesamtFm(Mandant man)
+        {
+            Mandant = man;
+        }
+
+        public Mandant Mandant { get; }
+        public bool MitUnterbaugruppenFertigmelden { get; set; }
+        public GesamtFmConfig Config { get; } = new GesamtFmConfig();
+        public List<Rueckmeldung> Rueckmeldungen { get; } = new List<Rueckmeldung>();
+
+        /// <summary>
+        /// The finish report of the order for the quantity (stock unit).
+        /// </summary>
+        public void Prepare(Fertigungsauftrag fa, decimal menge, ArtikelItem artikel, ArtikelVariantItem variante)
+        {
+            var rm = RueckmeldungProvider.CreateRueckmeldung(Mandant, fa.BelegHandle, 6, artikel, variante, new MengePosition { MengeBasis = menge, Menge = menge });
+            rm.MaterialZugangArt = Config.MaterialZugangArt;
+            Rueckmeldungen.Add(rm);
+        }
+
+        public void Execute()
+        {
+            RueckmeldungProvider.SaveRueckmeldungen(Mandant, Rueckmeldungen);
+        }
+    }
+
+    public class GesamtFmConfig
+    {
+        public Rueckmeldung.MaterialZugangArten MaterialZugangArt { get; set; }
+    }
+}

@@ -1,0 +1,18 @@
+using System.Data;
+using Dapper;
+
+namespace belnetor.RENROZO.Paletten
+{
+    public static class LadungstraegerData
+    {
+        public static LadungstraegerItem Get(IDbConnection conn, IDbTransaction trans, short manId, string kennung)
+        {
+            return conn.QueryFirstOrDefault<LadungstraegerItem>("select * from abaLadungstraeger where Mandant = @manId and Kennung = @kennung", new { manId, kennung }, trans);
+        }
+
+        public static LadungstraegerItem Get(IDbConnection conn, IDbTransaction trans, short manId, int id)
+        {
+            return conn.QueryFirstOrDefault<LadungstraegerItem>("select * from abaLadungstraeger where Mandant = @manId and LadungstraegerID = @id", new { manId, id }, trans);
+        }
+    }
+}

@@ -1,0 +1,7 @@
+-- Stand-in for the ERP host's production work stations, only the columns the project reads (with its user field).
+CREATE TABLE KHKPpsArbeitsplaetze (
+    Mandant smallint NOT NULL,
+    Arbeitsplatznummer varchar(20) NOT NULL,
+    USER_PalettenScannen int NOT NULL DEFAULT 0,
+    PRIMARY KEY (Mandant, Arbeitsplatznummer)
+)

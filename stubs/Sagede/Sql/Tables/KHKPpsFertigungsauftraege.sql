@@ -1,0 +1,9 @@
+-- Stand-in for the ERP host's production orders, only the columns the stand-in reads.
+CREATE TABLE KHKPpsFertigungsauftraege (
+    Mandant smallint NOT NULL,
+    FaBelID int NOT NULL,
+    Artikelnummer varchar(20) NOT NULL,
+    AuspraegungID int NOT NULL DEFAULT 0,
+    Menge decimal(21,6) NOT NULL DEFAULT 0,
+    PRIMARY KEY (Mandant, FaBelID)
+)
