@@ -115,7 +115,7 @@ namespace belnetor.RENROZO.Paletten
             foreach (var pal in _paletten)
             {
                 var exists = Conn.ExecuteScalar<int>("select count(*) from abaPaletten where Mandant = @Mandant and PalID = @PalID", new { pal.Mandant, pal.PalID }, Trans) > 0;
-                var p = new DynamicParameters(new
+                var p = Parameters(new
                 {
                     Mandant = Mandant.Id, pal.PalID, pal.Versandeinheit, BelegJahr = pal.Belegjahr, pal.MaschinenNr, pal.SchichtID, pal.RFID, pal.LagerplatzID,
                     pal.Herstellungsdatum, pal.ProdAuftragNr, IstAnbruchPalette = Flag(pal.IstAnbruchPalette), IstInBestand = Flag(pal.IstInBestand), pal.LadungstraegerID,
@@ -129,7 +129,7 @@ namespace belnetor.RENROZO.Paletten
                     pos.PalID = pal.PalID;
                     var posExists = pos.PalPosID > 0;
                     if (!posExists) pos.PalPosID = Mandant.GetTan("abaPalettenPositionen");
-                    var pp = new DynamicParameters(new
+                    var pp = Parameters(new
                     {
                         Mandant = Mandant.Id, pos.PalPosID, pos.PalID, pos.Position, pos.Artikelnummer, pos.AuspraegungID, Menge = pos.Menge ?? 0,
                         MengeBasis = pos.MengeBasis ?? 0, pos.Mengeneinheit, pos.Charge, pos.Gewicht
@@ -151,6 +151,13 @@ namespace belnetor.RENROZO.Paletten
                 ? "update " + table + " set " + string.Join(", ", names.Where(n => n != idColumn && n != "Mandant").Select(n => "[" + n + "] = @" + n)) + " where Mandant = @Mandant and " + idColumn + " = @" + idColumn
                 : "insert into " + table + " (" + string.Join(", ", names.Select(n => "[" + n + "]")) + ") values (" + string.Join(", ", names.Select(n => "@" + n)) + ")";
             Conn.Execute(sql, p, Trans);
+        }
+
+        static DynamicParameters Parameters(object values)
+        {
+            var p = new DynamicParameters();
+            foreach (var pi in values.GetType().GetProperties()) p.Add(pi.Name, pi.GetValue(values));
+            return p;
         }
 
         static short Flag(bool value)

@@ -21,8 +21,10 @@ namespace belnetor.RENROZO.Chargen
         {
             foreach (var c in chargen)
             {
-                var p = new DynamicParameters(new { c.Mandant, c.Artikel, AuspraegungID = c.AuspraegungId, c.Charge, c.Langtext, c.Verfallsdatum, c.MaschinenNr, c.FaBelId, c.SchichtID, c.FreigabeStatus });
-                var names = p.ParameterNames.ToList();
+                var values = new { c.Mandant, c.Artikel, AuspraegungID = c.AuspraegungId, c.Charge, c.Langtext, c.Verfallsdatum, c.MaschinenNr, c.FaBelId, c.SchichtID, c.FreigabeStatus };
+                var p = new DynamicParameters();
+                var names = values.GetType().GetProperties().Select(pi => pi.Name).ToList();
+                foreach (var pi in values.GetType().GetProperties()) p.Add(pi.Name, pi.GetValue(values));
                 foreach (var f in c.UserDefinedFields ?? new UserDefinedFields())
                 {
                     names.Add(f.Name);
