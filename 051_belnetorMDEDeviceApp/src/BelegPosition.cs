@@ -9,7 +9,7 @@ using System.Data.SqlServerCe;
 
 namespace belnetor.MDE.Device.App
 {
-    public class BelegPosition
+    public partial class BelegPosition
     {
         #region Felder zur Speicherung in der DB
 

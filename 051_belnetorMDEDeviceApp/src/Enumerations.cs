@@ -5,21 +5,21 @@ namespace belnetor.MDE.Device.App
     /// <summary>
     /// The app's enumerations. Values stored in database columns are listed in
     /// /work/team/mde-enums.md (the SQL scripts use the same numbers). Message numbers are ids of
-    /// abaSysMessages.
+    /// abaSysMessages. Modes that the code compares with short columns are constant holders.
     /// </summary>
     public class Enumerations
     {
-        public enum AbaBoolean
+        public static class AbaBoolean
         {
-            Ja = -1
+            public const int Ja = -1;
         }
 
-        public enum AnzahlArtikelProLagerplatz
+        public static class AnzahlArtikelProLagerplatz
         {
-            KeinCheck = 0,
-            mitMeldung = 1,
-            mitJaNeinFrage = 2,
-            mitUnzulässig = 3
+            public const int KeinCheck = 0;
+            public const int mitMeldung = 1;
+            public const int mitJaNeinFrage = 2;
+            public const int mitUnzulässig = 3;
         }
 
         public enum Arbeitsgang
@@ -32,38 +32,38 @@ namespace belnetor.MDE.Device.App
             PauseEnde = 5
         }
 
-        public enum ArtikelZuLagerplatzMode
+        public static class ArtikelZuLagerplatzMode
         {
-            MitArtikelLagerplatz = 0,
-            MitPalettenLagerplatz = 1
+            public const int MitArtikelLagerplatz = 0;
+            public const int MitPalettenLagerplatz = 1;
         }
 
-        public enum BelegArt_AenderbarModus
+        public static class BelegArt_AenderbarModus
         {
-            Ja = 0
+            public const int Ja = 0;
         }
 
-        public enum BelegArt_ArtikelZuLagerplatzModus
+        public static class BelegArt_ArtikelZuLagerplatzModus
         {
-            Artikel = 0,
-            PalettenZuArtikel = 1
+            public const int Artikel = 0;
+            public const int PalettenZuArtikel = 1;
         }
 
-        public enum BelegArt_Chargenpflicht
+        public static class BelegArt_Chargenpflicht
         {
-            FremdeChargeMitVorschlag = 0,
-            ChargeEigener = 1
+            public const int FremdeChargeMitVorschlag = 0;
+            public const int ChargeEigener = 1;
         }
 
-        public enum BelegTyp
+        public static class BelegTyp
         {
-            Abschreibung = 0
+            public const PositionTyp Abschreibung = PositionTyp.Abschreibung;
         }
 
-        public enum BestandAnzeigeDialog
+        public static class BestandAnzeigeDialog
         {
-            Automatisch = 0,
-            ArtikelBestand = 1
+            public const int Automatisch = 0;
+            public const int ArtikelBestand = 1;
         }
 
         public enum Bestandswirkung
@@ -75,9 +75,9 @@ namespace belnetor.MDE.Device.App
             Bestandsrelevant = 4
         }
 
-        public enum ChargeCheck
+        public static class ChargeCheck
         {
-            No = 0
+            public const int No = 0;
         }
 
         public enum ChargeRestlaufzeitModes
@@ -96,32 +96,32 @@ namespace belnetor.MDE.Device.App
             AuslieferterminVerkaufsstelle = 3
         }
 
-        public enum ChargeStockTaking_Values
+        public static class ChargeStockTaking_Values
         {
-            UserCharge = 0
+            public const int UserCharge = 0;
         }
 
-        public enum ChargenPflicht
+        public static class ChargenPflicht
         {
-            KeineCharge = 0,
-            Nein = 1
+            public const int KeineCharge = 0;
+            public const int Nein = 0;
         }
 
-        public enum Chargenpflicht
+        public static class Chargenpflicht
         {
-            AusVorhanden = 0
+            public const int AusVorhanden = 3;
         }
 
-        public enum FAZuUnverarbeitetenBelegenPruefen
+        public static class FAZuUnverarbeitetenBelegenPruefen
         {
-            none = 0,
-            withMessage = 1,
-            withJaNeinFrage = 2
+            public const int none = 0;
+            public const int withMessage = 1;
+            public const int withJaNeinFrage = 2;
         }
 
-        public enum FertigungsauftragIDAbfrageModus
+        public static class FertigungsauftragIDAbfrageModus
         {
-            KopfEingabe = 0
+            public const int KopfEingabe = 0;
         }
 
         public enum FreigabeStatus
@@ -143,11 +143,16 @@ namespace belnetor.MDE.Device.App
             Freigabe_Und_KeineFreigabe = 15
         }
 
-        public enum HauptlagerGegenZiellagerPruefen
+        public enum Grundlage
         {
-            Nein = 0,
-            NeinBleibtOfen = 1,
-            Nachfragen = 2
+            Productions_Identifikation = 1100
+        }
+
+        public static class HauptlagerGegenZiellagerPruefen
+        {
+            public const int Nein = 0;
+            public const int NeinBleibtOfen = 1;
+            public const int Nachfragen = 2;
         }
 
         public enum KHKTypecode
@@ -160,25 +165,25 @@ namespace belnetor.MDE.Device.App
             KHKString = 202
         }
 
-        public enum LadungstraegerTyp
+        public static class LadungstraegerTyp
         {
-            Palette = 0
+            public const int Palette = 0;
         }
 
-        public enum LagerBestandAnzeigeKey
+        public static class LagerBestandAnzeigeKey
         {
-            LagerpltazbestandPalette = 0,
-            LagerpltazbestandPaletteMitFreigabestatus = 1,
-            LagerpltazbestandVaterpalette = 2,
-            LagerpltazbestandVaterpaletteMitFreigabestatus = 3,
-            LagerpltazbestandArtikelJestMitSeriennummer = 4,
-            LagerpltazbestandArtikelJestMitFreigabestatus = 5,
-            Lagerpltazbestand = 6
+            public const int LagerpltazbestandPalette = 0;
+            public const int LagerpltazbestandPaletteMitFreigabestatus = 1;
+            public const int LagerpltazbestandVaterpalette = 2;
+            public const int LagerpltazbestandVaterpaletteMitFreigabestatus = 3;
+            public const int LagerpltazbestandArtikelJestMitSeriennummer = 4;
+            public const int LagerpltazbestandArtikelJestMitFreigabestatus = 5;
+            public const int Lagerpltazbestand = 6;
         }
 
-        public enum MDEInventurmethode
+        public static class MDEInventurmethode
         {
-            Permanent = 0
+            public const int Permanent = 0;
         }
 
         public enum MDELadungstraegerVerursacher
@@ -190,32 +195,32 @@ namespace belnetor.MDE.Device.App
             ManuellRueck = 4
         }
 
-        public enum MDEMeldungen
+        public static class MDEMeldungen
         {
-            RESERVIERUNGEN_SYNCHRONISIEREN = 0
+            public const int RESERVIERUNGEN_SYNCHRONISIEREN = 0;
         }
 
         public enum MDEMengeArten
         {
-            MDEMengeArtLager = 1,
+            MDEMengeArtLager = 3,
             MDEMengeArtBasis = 0,
-            MDEMengeArtVK = 2,
-            MDEMengeArtVP = 3
+            MDEMengeArtVK = 1,
+            MDEMengeArtVP = 2
         }
 
-        public enum MDEPositionsArt
+        public static class MDEPositionsArt
         {
-            mdeKornikommmisionierung = 0
+            public const int mdeKornikommmisionierung = 0;
         }
 
-        public enum MandantEigenschaftBDE
+        public static class MandantEigenschaftBDE
         {
-            Standardwert = 0
+            public const int Standardwert = 250203901;
         }
 
-        public enum MandantenEigenschaft
+        public static class MandantenEigenschaft
         {
-            PermanenteInventur = 0
+            public const int PermanenteInventur = 250203900;
         }
 
         public enum MdeTyp
@@ -223,26 +228,26 @@ namespace belnetor.MDE.Device.App
             Arbeitsgang = 0
         }
 
-        public enum MessageNr
+        public static class MessageNr
         {
-            FrageLagerplaetzeBestatdNull = 5700,
-            LagerIstGesperrt = 5701,
-            LagerIstGesperrtInventur = 5702,
-            UmbuchungInVerbotesLager = 5703,
-            FrageArtikelKeineAktiveFARegistiert = 5704,
-            FrageKeineArtikelviehfaltInAnLagerplatz = 5705,
-            NachFrageKeineArtikelviehfaltAnLagerplatz = 5706,
-            KeineArtikelviehfaltAnLagerplatz = 5707,
-            MeldungUnverarbeitetBelegeMitFehler = 5708,
-            MeldungFailQueries = 5709,
-            NachFragePositionBeibehaltenOderEntfernen = 5710,
-            MeldungKeinCheckMoeglich = 5711,
-            VeZuUnverarbeitetenBelegenMitFehler = 5712,
-            NachFrageVeZuUnverarbeitetenBelegenMitFehler = 5713,
-            VeZuUnverarbeitetenExtern = 5714,
-            NachFrageVeZuUnverarbeitetenExtern = 5715,
-            VeZuFertigungsauftragOhneReservierungMitMeldung = 5716,
-            VeZuFertigungsauftragOhneReservierungNachFrage = 5717
+            public const int FrageLagerplaetzeBestatdNull = 5700;
+            public const int LagerIstGesperrt = 5701;
+            public const int LagerIstGesperrtInventur = 5702;
+            public const int UmbuchungInVerbotesLager = 5703;
+            public const int FrageArtikelKeineAktiveFARegistiert = 5704;
+            public const int FrageKeineArtikelviehfaltInAnLagerplatz = 5705;
+            public const int NachFrageKeineArtikelviehfaltAnLagerplatz = 5706;
+            public const int KeineArtikelviehfaltAnLagerplatz = 5707;
+            public const int MeldungUnverarbeitetBelegeMitFehler = 5708;
+            public const int MeldungFailQueries = 5709;
+            public const int NachFragePositionBeibehaltenOderEntfernen = 5710;
+            public const int MeldungKeinCheckMoeglich = 5711;
+            public const int VeZuUnverarbeitetenBelegenMitFehler = 5712;
+            public const int NachFrageVeZuUnverarbeitetenBelegenMitFehler = 5713;
+            public const int VeZuUnverarbeitetenExtern = 5714;
+            public const int NachFrageVeZuUnverarbeitetenExtern = 5715;
+            public const int VeZuFertigungsauftragOhneReservierungMitMeldung = 5716;
+            public const int VeZuFertigungsauftragOhneReservierungNachFrage = 5717;
         }
 
         public enum Messages
@@ -250,55 +255,55 @@ namespace belnetor.MDE.Device.App
             AnzahlIstUngueltig = 0
         }
 
-        public enum MitPruefungBestandAufZielLager
+        public static class MitPruefungBestandAufZielLager
         {
-            MitPruefNone = 0
+            public const int MitPruefNone = 0;
         }
 
-        public enum MitPruefungLagerInZiel
+        public static class MitPruefungLagerInZiel
         {
-            None = 0
+            public const int None = 0;
         }
 
-        public enum Modus
+        public static class Modus
         {
-            Aus = 0
+            public const int Aus = 0;
         }
 
-        public enum OnlineKommissionierungMode
+        public static class OnlineKommissionierungMode
         {
-            AusKeinemBeleg = 0
+            public const int AusKeinemBeleg = 0;
         }
 
-        public enum OnlineKommissionierungModus
+        public static class OnlineKommissionierungModus
         {
-            KeinModus = 0,
-            Startet = 1,
-            StarteSimulation = 2
+            public const int KeinModus = 0;
+            public const int Startet = 1;
+            public const int StarteSimulation = 2;
         }
 
-        public enum OnlineModus
+        public static class OnlineModus
         {
-            ArbeitsauftragsPositionAufloesen = 0,
-            Keine = 1
+            public const int ArbeitsauftragsPositionAufloesen = 0;
+            public const int Keine = 1;
         }
 
-        public enum OnlineProduktionMode
+        public static class OnlineProduktionMode
         {
-            ProduktionAusDirektproduktion = 0,
-            AuflistenVirtuelleProdAusReplica = 1,
-            AuflistenVirtuelleProdAusMasterDB = 2,
-            MitFertigmeldungEinerRessource = 3
+            public const int ProduktionAusDirektproduktion = 0;
+            public const int AuflistenVirtuelleProdAusReplica = 1;
+            public const int AuflistenVirtuelleProdAusMasterDB = 2;
+            public const int MitFertigmeldungEinerRessource = 3;
         }
 
-        public enum OnlineProduktionsModus
+        public static class OnlineProduktionsModus
         {
-            AbBDEBelegtyp = 0
+            public const int AbBDEBelegtyp = 0;
         }
 
-        public enum POSType
+        public static class POSType
         {
-            Kommisionierungbeginn = 0
+            public const int Kommisionierungbeginn = 0;
         }
 
         public enum PPS_RUECK_TYPEN
@@ -313,19 +318,19 @@ namespace belnetor.MDE.Device.App
             PPS_RUECK_TYP_GFM2 = 7
         }
 
-        public enum PalInPalWirkung
+        public static class PalInPalWirkung
         {
-            AufZiel = 0
+            public const int AufZiel = 0;
         }
 
-        public enum PaletteApplikatorMDE
+        public static class PaletteApplikatorMDE
         {
-            LnvName = 0
+            public const int LnvName = 0;
         }
 
-        public enum PalettenlagerInZielPruefung
+        public static class PalettenlagerInZielPruefung
         {
-            Nein = 0
+            public const int Nein = 0;
         }
 
         public enum PositionTyp
@@ -337,48 +342,49 @@ namespace belnetor.MDE.Device.App
             Palette = 4,
             MishPaletteMitEinzelnePosition = 5,
             Ausgang = 6,
-            VE = 7
+            VE = 7,
+            Abschreibung = 8
         }
 
-        public enum PruefeBestandAufZielLager
+        public static class PruefeBestandAufZielLager
         {
-            Keine = 0,
-            Abbrechen = 1,
-            Rueckfragen = 2,
-            Hinweis = 3
+            public const int Keine = 0;
+            public const int Abbrechen = 1;
+            public const int Rueckfragen = 2;
+            public const int Hinweis = 3;
         }
 
-        public enum PruefungMitAeltestesVerfallsdatum
+        public static class PruefungMitAeltestesVerfallsdatum
         {
-            NichtPruefen = 0,
-            JaAusChargenBestand = 1,
-            JaWennChargenBestandNichtExistAusPalettenBestand = 2,
-            UnterBestandAusChargenBestandJaAusPalettenBestandNein = 3,
-            JaAusPalettenBestand = 4,
-            NeinWennChargenBestandNichtExistAusPalettenBestand = 5
+            public const int NichtPruefen = 0;
+            public const int JaAusChargenBestand = 1;
+            public const int JaWennChargenBestandNichtExistAusPalettenBestand = 2;
+            public const int UnterBestandAusChargenBestandJaAusPalettenBestandNein = 3;
+            public const int JaAusPalettenBestand = 4;
+            public const int NeinWennChargenBestandNichtExistAusPalettenBestand = 5;
         }
 
-        public enum Pruefungen
+        public static class Pruefungen
         {
-            LagerplatzBelegt = 0
+            public const int LagerplatzBelegt = 0;
         }
 
-        public enum ReservationCheck
+        public static class ReservationCheck
         {
-            No = 0
+            public const int No = 0;
         }
 
-        public enum ReservierungPruefen
+        public static class ReservierungPruefen
         {
-            MitFrage = 0,
-            MitWarnung = 1,
-            AnzeigeNurVerursacherBeiFrage = 2,
-            AnzeigeNurVerursacherBeiWarning = 3
+            public const int MitFrage = 0;
+            public const int MitWarnung = 1;
+            public const int AnzeigeNurVerursacherBeiFrage = 2;
+            public const int AnzeigeNurVerursacherBeiWarning = 3;
         }
 
-        public enum RestLaufzeitPruefen
+        public static class RestLaufzeitPruefen
         {
-            None = 0
+            public const int None = 0;
         }
 
         public enum ScanModus
@@ -386,10 +392,10 @@ namespace belnetor.MDE.Device.App
             Scan2Go = 0
         }
 
-        public enum SeriennummernWareneinsatzModus
+        public static class SeriennummernWareneinsatzModus
         {
-            BelegKopfAnzeigen = 0,
-            BelegPosAnzeigen = 1
+            public const int BelegKopfAnzeigen = 0;
+            public const int BelegPosAnzeigen = 1;
         }
 
         public enum ShowControllOnlineKommissionierung
@@ -400,71 +406,71 @@ namespace belnetor.MDE.Device.App
             ShowSpeichernOhneStart = 3
         }
 
-        public enum SollChargenMode
+        public static class SollChargenMode
         {
-            Optional = 0
+            public const int Optional = 0;
         }
 
-        public enum SollbelegSperrArt
+        public static class SollbelegSperrArt
         {
-            PositionImmerSperren = 0
+            public const int PositionImmerSperren = 0;
         }
 
-        public enum StammTyp
+        public static class StammTyp
         {
-            LIVEUnterschrift = 0,
-            LIVEVeOrganisation = 1
+            public const int LIVEUnterschrift = 0;
+            public const int LIVEVeOrganisation = 1;
         }
 
-        public enum StuecklistenTyp
+        public static class StuecklistenTyp
         {
-            Unterposition = 0
+            public const int Unterposition = 0;
         }
 
-        public enum Stuecklistentyp
+        public static class Stuecklistentyp
         {
-            EingangBatch = 0,
-            EingangBatchEinlagerung = 1,
-            EingangBatchAuslagerung = 2,
-            Ressorcenliste = 3,
-            Fertigungsliste = 4
+            public const int EingangBatch = 0;
+            public const int EingangBatchEinlagerung = 1;
+            public const int EingangBatchAuslagerung = 2;
+            public const int Ressorcenliste = 3;
+            public const int Fertigungsliste = 4;
         }
 
-        public enum VeReservierungPruefen
+        public static class VeReservierungPruefen
         {
-            none = 0
+            public const int none = 0;
         }
 
-        public enum VeZuFertigungsauftragReservierungPruefen
+        public static class VeZuFertigungsauftragReservierungPruefen
         {
-            None = 0,
-            WitMeldung = 1,
-            WitJaNeinFrage = 2
+            public const int None = 0;
+            public const int WitMeldung = 1;
+            public const int WitJaNeinFrage = 2;
         }
 
-        public enum VeZuUnverarbeitetenBelegenPruefen
+        public static class VeZuUnverarbeitetenBelegenPruefen
         {
-            none = 0,
-            withMessage = 1,
-            withJaNeinFrage = 2
+            public const int none = 0;
+            public const int withMessage = 1;
+            public const int withJaNeinFrage = 2;
         }
 
-        public enum VorschlagAufSollPosition
+        public static class VorschlagAufSollPosition
         {
-            Nein = 0
+            public const int Nein = 0;
         }
 
-        public enum ZielbelegDrucken
+        public static class ZielbelegDrucken
         {
-            Nein = 0,
-            Ja = 1,
-            Bearbeitung = 2,
-            Abschluss = 3
+            public const int Nein = 0;
+            public const int Ja = 1;
+            public const int Bearbeitung = 2;
+            public const int Abschluss = 3;
         }
 
-        public enum ZielbelegFortsetzenMode
+        public static class ZielbelegFortsetzenMode
         {
-            AusKeinemBeleg = 0
+            public const int AusKeinemBeleg = 0;
         }
     }
 }

@@ -24,7 +24,7 @@ namespace belnetor.MDE.Device.App
 
         public void Init()
         {
-            if (Konfigurator.PlatformDetector.GetPlatform() != Konfigurator.Platform.WindowsCE && Konfigurator.PlatformDetector.GetPlatform() != Konfigurator.Platform.Windows)
+            if (Konfigurator.PlatformDetector.GetPlatform() != Konfigurator.Platform.WindowsCE && Konfigurator.PlatformDetector.GetPlatform() != Konfigurator.Platform.PocketPC)
             {
                 return;
             }

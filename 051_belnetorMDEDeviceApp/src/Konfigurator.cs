@@ -20,7 +20,7 @@ using Process = belnetor.MDE.InstallCAB.Process;
 
 namespace belnetor.MDE.Device.App
 {
-    public class Konfigurator
+    public partial class Konfigurator
     {
         #region Defines
         public static bool IstTestVersion = false;

@@ -542,11 +542,11 @@ namespace belnetor.MDE.Device.App
                     if (readInput.Length >= 20)
                     {
                         StringBuilder barCode = new StringBuilder(readInput);
-                        BarCode.BarCode.Parse(barCode);
+                        BarCode.Parse(barCode);
                         AiSchemaDetails EANDeatil = null;
 
 
-                        EANDeatil = BarCode.BarCode.GetEan("00");
+                        EANDeatil = BarCode.GetEan("00");
 
                         if (EANDeatil != null && EANDeatil.Inhalt != string.Empty)
                             readInput = EANDeatil.Inhalt;

@@ -15,7 +15,7 @@ namespace belnetor.MDE.Device.App
         public short MandantID;
         public short BelegIahr;
         public string Erfasser = string.Empty;
-        public IFormatProvider DateFormat = CultureInfo.CurrentCulture;
+        public IFormatProvider DateFormat = new CultureInfo("en-US", true);
 
         public Mandant(short mandantID, short belegJahr, DBManager dbManager)
         {
@@ -34,11 +34,6 @@ namespace belnetor.MDE.Device.App
             DataRow r = dt.Rows[0];
             return new Structurs.MandantEigenschaft(eigenschaft, (short)jahr, MandantID, Text(r, "Bezeichnung"), Text(r, "Wert"),
                 Convert.ToInt16(Value(r, "Typ", (short)0)), Convert.ToInt16(Value(r, "Cache", (short)0)), Convert.ToInt32(Value(r, "Attribs", 0)), true);
-        }
-
-        public Structurs.MandantEigenschaft MandantEigenschaft(Enumerations.MandantEigenschaftBDE eigenschaft, int jahr)
-        {
-            return MandantEigenschaft((int)eigenschaft, jahr);
         }
 
         /// <summary>First value of <paramref name="field"/> in <paramref name="table"/> where <paramref name="where"/> holds; else <paramref name="defaultValue"/>.</summary>

@@ -13,7 +13,7 @@ namespace belnetor.MDE.Device.App
     /// <summary>
     /// Summary description for Messages.
     /// </summary>
-    public class Messages
+    public partial class Messages
     {
         #region Members -------------------------------------------
 

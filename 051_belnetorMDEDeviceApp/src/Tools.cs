@@ -21,7 +21,7 @@ namespace belnetor.MDE.Device.App
 	/// Shared helper for one client (mandant). It holds the database manager, caches settings from
 	/// abaMdeGrundlagen and lazily creates the storage-location helper.
 	/// </summary>
-	public class Tools
+	public partial class Tools
     {
         #region TrennSymbol
 

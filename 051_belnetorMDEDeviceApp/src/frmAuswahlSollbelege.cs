@@ -715,7 +715,7 @@ namespace belnetor.MDE.Device.App
                         }
                         else
                         {
-                            string strQuery = "SELECT abaMDEBelege.Mandant ,abaMDEBelege.MachineID ,abaMDEBelege.SessionID ,abaMDEBelege.MdeBelID ,abaMDEBelege.ReferenzBelID ,abaMDEBelege.Referenznummer ,abaMDEBelege.Liefertermin ,abaMDEBelege.VorgangID ,abaMDEBelege.FaBelId ,abaMDEBelege.BelIdKHK ,abaMDEBelege.Projektnummer ,abaMDEBelege.ProjektMatchcode ,abaMDEBelege.Bestellnummer ,abaMDEBelege.FarbeID ,COALESCE(KHKKontokorrent.Matchcode, abaMDEBelege.Matchcode) as Matchcode " 
+                            string strQuery = "SELECT abaMDEBelege.Mandant ,abaMDEBelege.MachineID ,abaMDEBelege.SessionID ,abaMDEBelege.MdeBelID ,abaMDEBelege.ReferenzBelID ,abaMDEBelege.Referenznummer ,abaMDEBelege.Liefertermin ,abaMDEBelege.VorgangID ,abaMDEBelege.FABelID ,abaMDEBelege.BelIdKHK ,abaMDEBelege.Projektnummer ,abaMDEBelege.ProjektMatchcode ,abaMDEBelege.Bestellnummer ,abaMDEBelege.FarbeID ,COALESCE(KHKKontokorrent.Matchcode, abaMDEBelege.Matchcode) as Matchcode " 
                                             + "FROM abaMDEBelege " 
                                             + "LEFT JOIN KHKKontokorrent ON (abaMDEBelege.Mandant = KHKKontokorrent.Mandant AND KHKKontokorrent.Kto = abaMDEBelege.Empfaenger)";
 
@@ -740,7 +740,7 @@ namespace belnetor.MDE.Device.App
                     }
                     else
                     {
-                        string strQuery = "SELECT abaMDEBelege.Mandant ,abaMDEBelege.MachineID ,abaMDEBelege.SessionID ,abaMDEBelege.MdeBelID ,abaMDEBelege.ReferenzBelID ,abaMDEBelege.Referenznummer ,abaMDEBelege.Liefertermin ,abaMDEBelege.VorgangID ,abaMDEBelege.FaBelId ,abaMDEBelege.BelIdKHK ,abaMDEBelege.Projektnummer ,abaMDEBelege.ProjektMatchcode ,abaMDEBelege.Bestellnummer ,abaMDEBelege.FarbeID ,COALESCE(KHKKontokorrent.Matchcode, abaMDEBelege.Matchcode) as Matchcode " 
+                        string strQuery = "SELECT abaMDEBelege.Mandant ,abaMDEBelege.MachineID ,abaMDEBelege.SessionID ,abaMDEBelege.MdeBelID ,abaMDEBelege.ReferenzBelID ,abaMDEBelege.Referenznummer ,abaMDEBelege.Liefertermin ,abaMDEBelege.VorgangID ,abaMDEBelege.FABelID ,abaMDEBelege.BelIdKHK ,abaMDEBelege.Projektnummer ,abaMDEBelege.ProjektMatchcode ,abaMDEBelege.Bestellnummer ,abaMDEBelege.FarbeID ,COALESCE(KHKKontokorrent.Matchcode, abaMDEBelege.Matchcode) as Matchcode " 
                                             + "FROM abaMDEBelege " 
                                             + "LEFT JOIN KHKKontokorrent ON (abaMDEBelege.Mandant = KHKKontokorrent.Mandant AND KHKKontokorrent.Kto = abaMDEBelege.Empfaenger)";
                        
@@ -782,7 +782,7 @@ namespace belnetor.MDE.Device.App
                         string strQuery = "SELECT Mandant ,MachineID ,SessionID ,MdeBelID ,ReferenzBelID ,VorgangID ,Referenznummer ,Liefertermin ,FaBelId ,BelIdKHK ,Projektnummer ,ProjektMatchcode ,Bestellnummer ,Endtermin ,FarbeID ,Matchcode " 
                                             + "FROM abaMDEBelege"; 
                         string strFilter = " WHERE " + GetQueryFilter2SollBelege();
-                        strFilter = strFilter + " ORDER BY abaMDEBelege.ReferenzBelID,abaMDEBelege.FaBelId ,abaMDEBelege.BelIdKHK,abaMDEBelege.Projektnummer ,abaMDEBelege.ProjektMatchcode,abaMDEBelege.Referenznummer,abaMDEBelege.Bestellnummer";
+                        strFilter = strFilter + " ORDER BY abaMDEBelege.ReferenzBelID,abaMDEBelege.FABelID ,abaMDEBelege.BelIdKHK,abaMDEBelege.Projektnummer ,abaMDEBelege.ProjektMatchcode,abaMDEBelege.Referenznummer,abaMDEBelege.Bestellnummer";
                         query = strQuery + strFilter;
                     }
                 }
@@ -798,7 +798,7 @@ namespace belnetor.MDE.Device.App
                     string strQuery = "SELECT Mandant ,MachineID ,SessionID ,MdeBelID ,ReferenzBelID ,VorgangID ,Referenznummer ,Liefertermin ,FaBelId ,BelIdKHK ,Projektnummer ,ProjektMatchcode ,Bestellnummer ,Endtermin ,FarbeID ,Matchcode " 
                                         + "FROM abaMDEBelege"; 
                     string strFilter = " WHERE " + GetQueryFilter2SollBelege();
-                    strFilter = strFilter + " ORDER BY abaMDEBelege.ReferenzBelID,abaMDEBelege.FaBelId ,abaMDEBelege.BelIdKHK,abaMDEBelege.Projektnummer ,abaMDEBelege.ProjektMatchcode,abaMDEBelege.Referenznummer,abaMDEBelege.Bestellnummer";
+                    strFilter = strFilter + " ORDER BY abaMDEBelege.ReferenzBelID,abaMDEBelege.FABelID ,abaMDEBelege.BelIdKHK,abaMDEBelege.Projektnummer ,abaMDEBelege.ProjektMatchcode,abaMDEBelege.Referenznummer,abaMDEBelege.Bestellnummer";
                     query = strQuery + strFilter;
                 }
             }

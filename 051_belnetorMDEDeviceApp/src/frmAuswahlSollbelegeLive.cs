@@ -584,7 +584,7 @@ namespace belnetor.MDE.Device.App
                 // and FaBelId int, FarbeID int, Referenznummer, plus Liefertermin and Matchcode,
                 // or Endtermin and ProjektMatchcode for PPS loading.
                 sSQL = "SELECT abaMDEBelege.Mandant ,abaMDEBelege.MachineID ,abaMDEBelege.SessionID ,abaMDEBelege.MdeBelID ,abaMDEBelege.ReferenzBelID" +
-                                        " ,abaMDEBelege.Referenznummer ,abaMDEBelege.Liefertermin ,abaMDEBelege.VorgangID ,abaMDEBelege.FaBelId ,abaMDEBelege.BelIdKHK" +
+                                        " ,abaMDEBelege.Referenznummer ,abaMDEBelege.Liefertermin ,abaMDEBelege.VorgangID ,abaMDEBelege.FABelID ,abaMDEBelege.BelIdKHK" +
                                         " ,abaMDEBelege.Projektnummer ,abaMDEBelege.ProjektMatchcode ,abaMDEBelege.Bestellnummer ,abaMDEBelege.FarbeID ," +
                                     " COALESCE(KHKKontokorrent.Matchcode, abaMDEBelege.Matchcode) as Matchcode" +
                                     " FROM abaMDEBelege" +
@@ -622,7 +622,7 @@ namespace belnetor.MDE.Device.App
                             "Bestellnummer ,Endtermin ,FarbeID ,Matchcode FROM abaMDEBelege";
                 string filter = " WHERE " + GetQueryFilter2SollBelege() +
                      " ORDER BY abaMDEBelege.ReferenzBelID" +
-                     ",abaMDEBelege.FaBelId ,abaMDEBelege.BelIdKHK" +
+                     ",abaMDEBelege.FABelID ,abaMDEBelege.BelIdKHK" +
                      ",abaMDEBelege.Projektnummer ,abaMDEBelege.ProjektMatchcode" +
                      ",abaMDEBelege.Referenznummer,abaMDEBelege.Bestellnummer";
                 sSQL = sSQL + filter;

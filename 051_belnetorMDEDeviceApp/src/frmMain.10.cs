@@ -932,7 +932,7 @@ namespace belnetor.MDE.Device.App
             // The fragments are joined without spaces before "AND", so the text runs straight into
             // the previous value.
             string query = "SELECT RessourceNummer FROM KHKPpsFaBelegePositionen " +
-                            "WHERE BelID = " + _session.aktuellerBeleg.ChargeWareneinsatz.FaBelId.ToString() +
+                            "WHERE BelID = " + _session.aktuellerBeleg.ChargeWareneinsatz.FABelID.ToString() +
                             "AND Mandant = " + _mandantId.ToString() +
                             "AND RessourceNummer = " + Tools.Str2Sql(pal.MasterPosition.Artikelnummer);
 

@@ -673,7 +673,7 @@ namespace belnetor.MDE.Device.App
       }
       if (_session.aktuellerBeleg.Belegart.IstSollBeleg == true && _session.aktuellerBeleg.Belegart.MitMischpaletteErstellen)
       {
-        if (_tools.Grundlage((int)Grundlage.Productions_Identifikation).Exist)
+        if (_tools.Grundlage((int)Enumerations.Grundlage.Productions_Identifikation).Exist)
           this.BelPosMenuMischpaletteErstellen.Enabled = true;
         else
           this.BelPosMenuMischpaletteErstellen.Enabled = false;

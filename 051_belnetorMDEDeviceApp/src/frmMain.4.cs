@@ -158,7 +158,7 @@ namespace belnetor.MDE.Device.App
                     neuBelPos.BelegJahr = _mandant.BelegIahr;
                     //Position nicht beibehalten
                     neuBelPos.IstPositionNichtBeibehalten = true;
-                    BelegPositionReferenz refPos = neuBelPos.InitBelegPositionReferenz(0, 0, 0, 0, 0, string.Empty, string.Empty, 0, string.Empty, string.Empty, 0);
+                    BelegPositionReferenz refPos = neuBelPos.InitBelegPositionReferenz(0, 0, 0, 0, 0, string.Empty, string.Empty, 0, string.Empty, string.Empty, 0, true);
                     continue;
                 }
 
@@ -173,8 +173,8 @@ namespace belnetor.MDE.Device.App
                     neuBelPos.BelegJahr = _mandant.BelegIahr;
                     //Position nicht beibehalten
                     neuBelPos.IstPositionNichtBeibehalten = true;
-                    BelegPositionReferenz refPos = neuBelPos.InitBelegPositionReferenz(0, 0, 0, 0, 0, string.Empty, string.Empty, 0, string.Empty, string.Empty, 0);
-                    BelegPositionReferenzPal refPal = refPos.NewPaletteRefPos(0, 0, 0, 0, 0, 0, 0);
+                    BelegPositionReferenz refPos = neuBelPos.InitBelegPositionReferenz(0, 0, 0, 0, 0, string.Empty, string.Empty, 0, string.Empty, string.Empty, 0, true);
+                    BelegPositionReferenzPal refPal = refPos.NewPaletteRefPos(0, 0, 0, 0, 0, 0, 0, true);
                     refPal.Bruttogewicht = bruttogewicht;
                     refPal.Nettogewicht = nettogewicht;
                     refPal.Taragewicht = taragewicht;
@@ -322,10 +322,10 @@ namespace belnetor.MDE.Device.App
 
 
                         //Position erstellen
-                        BelegPositionReferenz neuBelPosRefPos = neuBelPos.InitBelegPositionReferenz(0, 0, 0, 0, 0, string.Empty, string.Empty, 0, string.Empty, string.Empty, 0);
+                        BelegPositionReferenz neuBelPosRefPos = neuBelPos.InitBelegPositionReferenz(0, 0, 0, 0, 0, string.Empty, string.Empty, 0, string.Empty, string.Empty, 0, true);
                         // Only a reference to the pallet number is added. The pallet itself is
                         // built on the server.
-                        BelegPositionReferenzPal neuBelPosRefPosPal = neuBelPosRefPos.AddPaletteRefPos(0, neuNVE, 0, 0, 0, 0, 0);
+                        BelegPositionReferenzPal neuBelPosRefPosPal = neuBelPosRefPos.AddPaletteRefPos(0, neuNVE, 0, 0, 0, 0, 0, true);
                         //hier wird die Palette in der neuBelPosRefPosPal angelegt
                         //Keine Palettenobjekt muessen erstellt werden, da diese komplett auf dem Server gemacht werden.
 
@@ -346,7 +346,7 @@ namespace belnetor.MDE.Device.App
                         neuBelPosRefPosPal.AnzahlLagen = anzahlLagen;
 
                         //User-Exit durchführen
-                        bool usrExitOK = executeEvents2(neuBelPos, "initPositionOnlineKommissionierung");
+                        bool usrExitOK = executeEvents2(neuBelPos, "initPositionOnlineKommissionierung", null);
                         if (!usrExitOK && neuBelPos != null)
                         {
                             _session.aktuellerBeleg.DeleteBelegPosition(neuBelPos.Index);
@@ -369,7 +369,7 @@ namespace belnetor.MDE.Device.App
             if (neuBelPos != null && neuBelPos.NVE == 0)
             {
                 //User-Exit durchführen
-                ExitOK = executeEvents2(neuBelPos, "initPositionOnlineKommissionierung");
+                ExitOK = executeEvents2(neuBelPos, "initPositionOnlineKommissionierung", null);
                 // A rejected end position is deleted and null is returned, with no new prompt.
                 if (!ExitOK && neuBelPos != null)
                 {
@@ -604,7 +604,7 @@ namespace belnetor.MDE.Device.App
                 // location. The -1 arguments are passed as they stand.
                 if (transporteinheitLagerID > 0)
                 {
-                    aktualisierenLPBelPos(transporteinheitLagerID, -1, -1);
+                    aktualisierenLPBelPos(transporteinheitLagerID, -1, -1, true);
                 }
             }
 
@@ -709,7 +709,7 @@ namespace belnetor.MDE.Device.App
                 //eine neue Position anlegen
                 _session.aktuellerBeleg.ChargeWareneinsatz.Artikelnummer = artikelnummer == string.Empty ? "0" : artikelnummer;
                 _session.aktuellerBeleg.ChargeWareneinsatz.Charge = "0";
-                _session.aktuellerBeleg.ChargeWareneinsatz.FaBelId = fertigungsauftrag;
+                _session.aktuellerBeleg.ChargeWareneinsatz.FABelID = fertigungsauftrag;
                 _session.aktuellerBeleg.ChargeWareneinsatz.Arbeitsplatznummer = "";
             }
             else
@@ -748,7 +748,7 @@ namespace belnetor.MDE.Device.App
 
                 _session.aktuellerBeleg.ChargeWareneinsatz.Artikelnummer = charge.Artikel;
                 _session.aktuellerBeleg.ChargeWareneinsatz.Charge = charge.Charge;
-                _session.aktuellerBeleg.ChargeWareneinsatz.FaBelId = charge.USER_FaBelID;
+                _session.aktuellerBeleg.ChargeWareneinsatz.FABelID = charge.USER_FaBelID;
                 _session.aktuellerBeleg.ChargeWareneinsatz.Arbeitsplatznummer = charge.USER_MaschinenNr;
             }
 

@@ -257,7 +257,7 @@ namespace belnetor.MDE.Device.App
                     s.WEArtikelnummer = belPos.Artikelnummer;
                     s.WECharge = belPosRefCh.Charge;
                     s.MachineID = belPos.MachineID;
-                    s.FABelID = _session.aktuellerBeleg.ChargeWareneinsatz.FaBelId;
+                    s.FABelID = _session.aktuellerBeleg.ChargeWareneinsatz.FABelID;
                     s.Arbeitsplatznummer = _session.aktuellerBeleg.ChargeWareneinsatz.Arbeitsplatznummer;
 
                     chargenWareneinsatz.InitChargenWareneinsatz(s);

@@ -269,7 +269,7 @@ namespace belnetor.MDE.Device.App
                 {                
                     // Unknown articles keep the raw input text so the position can still be
                     // created.
-                    _belegPosition = _session.aktuellerBeleg.InitBelegPosition(eingabetext,artikel);
+                    _belegPosition = _session.aktuellerBeleg.InitBelegPosition(artikel, eingabetext);
                 }
             }
         

@@ -16,7 +16,7 @@ namespace belnetor.MDE.Device.App
 
         private void getFaBelegPosition(int mandantID, int ReferenzBelID, int ReferenzBelPosID, bool IstRusten)
         {
-            string str = Conversions.ToString(Strings.String(6, '*'));
+            string str = Conversions.ToString(Strings.String("*", 6).String);
             if (_arbeitsgangMode == Enumerations.Arbeitsgang.Begin)
             {
                 lblBeginStatusText.Text = str;
@@ -108,7 +108,7 @@ namespace belnetor.MDE.Device.App
         /// </summary>
         private void getFaBelegeAGPositionen(int mandantID, int ReferenzBelID, int ReferenzBelPosID, bool IstRusten)
         {
-            string str = Conversions.ToString(Strings.String(6, '*'));
+            string str = Conversions.ToString(Strings.String("*", 6).String);
             if (_arbeitsgangMode == Enumerations.Arbeitsgang.Begin)
             {
                 lblBeginStatusText.Text = str;
@@ -526,7 +526,7 @@ namespace belnetor.MDE.Device.App
         {
             string SqlCmd = "";
 
-            lblPause.Text = Conversions.ToString(Strings.String(72, '*'));
+            lblPause.Text = Conversions.ToString(Strings.String("*", 72).String);
             string matchCode = getMitarbeiterNummer(cboPauseMitarbeiter.Text);
             SqlCmd = " SELECT MachineID,MdeRueckmeldungID  ,ReferenzBelID,ReferenzBelPosID,DatumZeitStart,PauseStart " +
                      " FROM abaMdeRueckMeldungen " +
@@ -563,7 +563,7 @@ namespace belnetor.MDE.Device.App
         {
             string SqlCmd = "";
 
-            lblPause.Text = Conversions.ToString(Strings.String(71, ('*')));
+            lblPause.Text = Conversions.ToString(Strings.String("*", 71).String);
 
             string matchCode = getMitarbeiterNummer(cboPauseMitarbeiter.Text);
             SqlCmd = " SELECT MachineID,MdeRueckmeldungID  ,ReferenzBelID,ReferenzBelPosID,DatumZeitStart,PauseStart " +

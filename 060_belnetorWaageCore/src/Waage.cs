@@ -75,7 +75,8 @@ namespace belnetor.Waage.Core
 
     /// <summary>
     /// A scale on the network. Protocol (one line per request and per answer, ASCII, invariant
-    /// numbers): requests "TARA t", "WIEGEN t", "ZAEHLEN ref t", "REFERENZ n ref t", "ZUWIEGEN",
+    /// numbers): requests "TARA t", "WIEGEN f", "ZAEHLEN ref f", "REFERENZ n ref f", "ZUWIEGEN f t"
+    /// (t a weight, f 1 = tare first),
     /// "STATUS"; answer "OK brutto netto tara referenzgewicht anzahl" or "ERROR message".
     /// </summary>
     public class Waage
@@ -105,24 +106,27 @@ namespace belnetor.Waage.Core
             return Send("TARA " + Num(tara));
         }
 
-        public WaageReply Wiegen(decimal tara, int protokolId, string memo, string machineID, long mdeBelID, int mdeBelPosID)
+        /// <summary>Reads the weight; with <paramref name="tara"/> the scale tares first.</summary>
+        public WaageReply Wiegen(bool tara, int protokolId, string memo, string machineID, long mdeBelID, int mdeBelPosID)
         {
-            return Send("WIEGEN " + Num(tara));
+            return Send("WIEGEN " + Flag(tara));
         }
 
-        public WaageReply Zaehlen(decimal referenzGewicht, decimal tara, string memo, string machineID, long mdeBelID, int mdeBelPosID)
+        /// <summary>Counts pieces by <paramref name="referenzGewicht"/> (weight of one piece, text in the user's culture).</summary>
+        public WaageReply Zaehlen(string referenzGewicht, bool tara, string memo, string machineID, long mdeBelID, int mdeBelPosID)
         {
-            return Send("ZAEHLEN " + Num(referenzGewicht) + " " + Num(tara));
+            return Send("ZAEHLEN " + Num(ParseNumber(referenzGewicht)) + " " + Flag(tara));
         }
 
-        public WaageReply ReferenzAnzahl(int referenzAnzahl, decimal referenzGewicht, decimal tara)
+        /// <summary>Sets the reference: <paramref name="referenzAnzahl"/> pieces weigh <paramref name="referenzGewicht"/>.</summary>
+        public WaageReply ReferenzAnzahl(decimal referenzAnzahl, string referenzGewicht, bool tara)
         {
-            return Send("REFERENZ " + referenzAnzahl.ToString(CultureInfo.InvariantCulture) + " " + Num(referenzGewicht) + " " + Num(tara));
+            return Send("REFERENZ " + Num(referenzAnzahl) + " " + Num(ParseNumber(referenzGewicht)) + " " + Flag(tara));
         }
 
         public WaageReply Zuwiegen(bool tara, decimal taraWert, string memo, string machineID, long mdeBelID, int mdeBelPosID)
         {
-            return Send("ZUWIEGEN");
+            return Send("ZUWIEGEN " + Flag(tara) + " " + Num(taraWert));
         }
 
         /// <summary>Reads the scale every <paramref name="intervalMs"/> ms and raises NotificationRecieved.</summary>
@@ -143,6 +147,15 @@ namespace belnetor.Waage.Core
         }
 
         static string Num(decimal d) { return d.ToString(CultureInfo.InvariantCulture); }
+
+        static string Flag(bool b) { return b ? "1" : "0"; }
+
+        static decimal ParseNumber(string s)
+        {
+            decimal d;
+            if (string.IsNullOrEmpty(s)) return 0;
+            return decimal.TryParse(s, NumberStyles.Number, CultureInfo.CurrentCulture, out d) ? d : decimal.Parse(s, CultureInfo.InvariantCulture);
+        }
 
         private WaageReply Send(string request)
         {

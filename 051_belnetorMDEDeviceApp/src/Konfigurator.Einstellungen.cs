@@ -1,0 +1,11 @@
+namespace belnetor.MDE.Device.App
+{
+    public partial class Konfigurator
+    {
+        // Values of document type (Belegart) settings; listed in /work/team/mde-enums.md.
+        public enum EinstellungMengeAenderbarModus { Aenderbar = 0, PalettenMenge = 1, mitmengenbegrenzungnachoben = 2, mitmengenbegrenzungnachunten = 3 }
+        public enum EinstellungChargenAnalysenModus { Keine = 0, BisherigeChargen = 1, NeueCharge = 2 }
+        public enum EinstellungEtikettierung { KeinErstellen = 0 }
+        public enum EinstellungArtikelZuLagerplatzModus { Artikel = 0, Palette = 1 }
+    }
+}
