@@ -76,10 +76,15 @@ namespace belnetor.GeplanteAufgaben
         {
             // Tasks refused by CanEnqueue are dropped without a log entry.
             if (!task.CanEnqueue()) return;
+            // Marked before TryAdd: the consumer may run and finish the task before TryAdd returns,
+            // and its reset must not be overwritten (the task would stay InQueue and never run again).
+            var statusPipeline = task.StatusPipeline;
+            task.StatusPipeline = ExecutionStatusEnum.InQueue;
             if (_processingQueue.TryAdd(task)) {
-                task.StatusPipeline = ExecutionStatusEnum.InQueue;
                 TaskExecutionInQueue?.Invoke(task);
                 logger.Info("Task added to queue " + task.ConnectionName + ":" + task.Name);
+            } else {
+                task.StatusPipeline = statusPipeline;
             }
         }
 

@@ -1,5 +1,5 @@
 using System;
-using System.Collections.Concurrent;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Net;
@@ -30,7 +30,7 @@ namespace GeplanteAufgaben.Tests
         private static readonly Lazy<HttpClient> client = new Lazy<HttpClient>(start);
         public static SmtpSink.Server Mail { get; private set; }
         public static DataConnection Db { get; private set; }
-        public static readonly BlockingCollection<JObject> Reports = new BlockingCollection<JObject>();
+        private static readonly List<JObject> reports = new List<JObject>();
 
         public static HttpClient Client { get { return client.Value; } }
 
@@ -68,7 +68,7 @@ namespace GeplanteAufgaben.Tests
             WebApp.Start<Startup>(baseUrl);
 
             var hub = new HubConnection(baseUrl + "client/signalr", false);
-            hub.CreateHubProxy("TaskExecutionReportHub").On<JObject>("ExecutionReport", r => Reports.Add(r));
+            hub.CreateHubProxy("TaskExecutionReportHub").On<JObject>("ExecutionReport", r => { lock (reports) reports.Add(r); });
             hub.Start().Wait(TimeSpan.FromSeconds(30));
             Assert.Equal(ConnectionState.Connected, hub.State);
             return new HttpClient { BaseAddress = new Uri(baseUrl) };
@@ -91,14 +91,19 @@ namespace GeplanteAufgaben.Tests
             return tasks.OfType<JObject>().FirstOrDefault(t => (string)t["name"] == name);
         }
 
-        /// <summary>The next report for the task with the status (others are skipped), within 30 s.</summary>
-        public static JObject NextReport(string taskName, string status)
+        /// <summary>
+        /// Waits up to 30 s until the hub has pushed count reports with the status for the task (in
+        /// any order: the queue report may come after the run's own reports) and returns the last.
+        /// </summary>
+        public static JObject WaitForReport(string taskName, string status, int count = 1)
         {
-            var until = DateTime.Now.AddSeconds(30);
-            JObject r;
-            while (Reports.TryTake(out r, until - DateTime.Now > TimeSpan.Zero ? until - DateTime.Now : TimeSpan.Zero))
-                if ((string)r["taskName"] == taskName && (string)r["status"] == status) return r;
-            throw new Xunit.Sdk.XunitException("no report " + status + " for " + taskName);
+            for (var until = DateTime.Now.AddSeconds(30); DateTime.Now < until; Thread.Sleep(100))
+            {
+                List<JObject> found;
+                lock (reports) found = reports.Where(r => (string)r["taskName"] == taskName && (string)r["status"] == status).ToList();
+                if (found.Count >= count) return found[count - 1];
+            }
+            throw new Xunit.Sdk.XunitException("no report " + status + " (" + count + ") for " + taskName);
         }
 
         /// <summary>Waits up to 30 s for a mail with the subject in the sink.</summary>

@@ -35,8 +35,8 @@ namespace GeplanteAufgaben.Tests
             Assert.Equal("scheduler@localhost", mail.From);
             Assert.Equal(new[] { "admin@localhost" }, mail.To);
             Assert.Equal("Hallo Welt", mail.Body.TrimEnd());
-            NextReport("Mail1", status(ExecutionStatusEnum.Running));
-            var done = NextReport("Mail1", status(ExecutionStatusEnum.OK));
+            WaitForReport("Mail1", status(ExecutionStatusEnum.Running), 2); // both progress reports of the handler
+            var done = WaitForReport("Mail1", status(ExecutionStatusEnum.OK));
             Assert.Equal(Conn, (string)done["connectionName"]);
 
             // Next run a minute later; enqueue runs it now.
@@ -44,8 +44,8 @@ namespace GeplanteAufgaben.Tests
             Assert.Equal((int)ExecutionStatusEnum.OK, (int)task["status"]);
             Assert.True((DateTime)task["nextExecutionDate"] > DateTime.Now.AddSeconds(30));
             Assert.Equal(HttpStatusCode.OK, Client.PostAsync("api/tasks/enqueue/" + Conn + "/Mail1", null).Result.StatusCode);
-            NextReport("Mail1", status(ExecutionStatusEnum.InQueue));
-            NextReport("Mail1", status(ExecutionStatusEnum.OK));
+            WaitForReport("Mail1", status(ExecutionStatusEnum.InQueue), 2);
+            WaitForReport("Mail1", status(ExecutionStatusEnum.OK), 2);
             WaitForMail("Tagesbericht", 2);
 
             using (var db = Db.GetDbConnection())
@@ -72,9 +72,9 @@ namespace GeplanteAufgaben.Tests
             AddTask(new { name = "Unbekannt", bezeichnung = "Fehlt", handler = "belnetor.GeplanteAufgaben, belnetor.GeplanteAufgaben.Jobs.NoSuchJob",
                 triggerType = (int)TriggerTypeEnum.Secondly, triggerMinute = 1, istAktiv = true, deaktivierungAbwaertszaehler = 2 });
 
-            var first = NextReport("Unbekannt", status(ExecutionStatusEnum.Error));
+            var first = WaitForReport("Unbekannt", status(ExecutionStatusEnum.Error));
             Assert.Contains("NoSuchJob", (string)first["message"]);
-            NextReport("Unbekannt", status(ExecutionStatusEnum.Error));
+            WaitForReport("Unbekannt", status(ExecutionStatusEnum.Error), 2);
 
             var mail = WaitForMail("Geplante Aufgabe deaktiviert.");
             Assert.Contains("'Unbekannt' für Verbindung '" + Conn + "' deaktiviert!", mail.Body);
@@ -97,7 +97,7 @@ namespace GeplanteAufgaben.Tests
                 triggerType = (int)TriggerTypeEnum.Minutely, triggerMinute = 60, istAktiv = true, deaktivierungAbwaertszaehler = 5,
                 verarbeitungszeitueberschreitung = 1000 });
 
-            var report = NextReport("Haengt", status(ExecutionStatusEnum.Error));
+            var report = WaitForReport("Haengt", status(ExecutionStatusEnum.Error));
             Assert.StartsWith("Ausführung wurde vom Timeout-Ueberwacher als abgebrochen gemeldet.", (string)report["message"]);
             Assert.EndsWith("ms.", (string)report["message"]);
             Assert.False(HangingJob.Finished);

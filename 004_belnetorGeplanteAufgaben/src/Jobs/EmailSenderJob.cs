@@ -34,7 +34,7 @@ namespace belnetor.GeplanteAufgaben.Jobs
                 EnableSsl = config.EnableSsl,
             })
             {
-                smtp.Send(config.From, config.To, _task.Bezeichnung, _task.Parameter);
+                smtp.Send(config.From, config.To, _task.Bezeichnung, _task.Parameter ?? "");
             }
             LogEvent(_task, NLog.LogLevel.Info, "E-Mail an " + config.To + " gesendet.", null);
 
