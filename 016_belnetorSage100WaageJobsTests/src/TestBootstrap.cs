@@ -22,7 +22,7 @@ namespace belnetor.Sage100.Waage.Jobs.Tests {
 
       // Both the SQL and Office Line logins point at the same database.
       var testDataConnection = new DataConnection {
-        Server = @"sql-server.example",
+        Server = TestSettings.SqlServer,
         Database = "Lannelia",
         ManId = 1,
         OLDatabase = "Lannelia",

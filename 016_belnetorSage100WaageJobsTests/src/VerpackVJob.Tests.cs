@@ -14,7 +14,7 @@ namespace belnetor.Sage100.Waage.Jobs.Tests {
       mand.MainDevice.GenericConnection.ExecuteNonQuery("SET DATEFORMAT dmy;");
       // This reads real files from the local folder with the .xml extension, so results depend on
       // what is there.
-      var job = new ImportVerpackVJob(mand, @"C:\temp", @".xml");
+      var job = new ImportVerpackVJob(mand, TestSettings.ImportFolder, @".xml");
       job.Execute();
     }
     [TestMethod]
@@ -23,7 +23,7 @@ namespace belnetor.Sage100.Waage.Jobs.Tests {
 
       mand.MainDevice.GenericConnection.ExecuteNonQuery("SET DATEFORMAT dmy;");
       // This upload uses its own folder, separate from the import folder.
-      var job = new UploadVerpackVJob(mand, @"C:\temp\WaageUpload", @".xml");
+      var job = new UploadVerpackVJob(mand, TestSettings.UploadFolder, @".xml");
       job.Execute();
     }
 

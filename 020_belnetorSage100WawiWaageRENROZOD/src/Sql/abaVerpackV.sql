@@ -22,6 +22,7 @@ CREATE TABLE abaVerpackVStatistik (
     AnzahlTU1 int NOT NULL DEFAULT 0,
     AnzahlTU2 int NOT NULL DEFAULT 0,
     Datum datetime NULL,
-    Datei nvarchar(260) NULL
+    Datei nvarchar(260) NULL,
+    IstGedruckt smallint NOT NULL DEFAULT 0
 )
 GO

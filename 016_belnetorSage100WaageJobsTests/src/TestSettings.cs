@@ -1,0 +1,41 @@
+using System;
+using System.Configuration;
+using System.Data.SqlClient;
+using System.IO;
+using System.Linq;
+using System.Text.RegularExpressions;
+
+namespace belnetor.Sage100.Waage.Jobs.Tests {
+  /// <summary>
+  /// Where the tests run: the SQL Server (appSetting SqlServer; unset, the SQL Server stand-in is
+  /// started in this process with the database Lannelia from the output's Sql scripts) and the
+  /// scale's folders (appSettings ImportFolder/UploadFolder, else below the temp folder).
+  /// </summary>
+  public static class TestSettings {
+    static readonly Lazy<string> sqlServer = new Lazy<string>(StartSqlServer);
+
+    public static string SqlServer => ConfigurationManager.AppSettings["SqlServer"] ?? sqlServer.Value;
+    public static string ImportFolder => ConfigurationManager.AppSettings["ImportFolder"] ?? Path.Combine(Path.GetTempPath(), "Waage");
+    public static string UploadFolder => ConfigurationManager.AppSettings["UploadFolder"] ?? Path.Combine(Path.GetTempPath(), "Waage", "WaageUpload");
+
+    static string StartSqlServer() {
+      var server = SqlServerStandIn.Server.Start(0, Path.Combine(Path.GetTempPath(), "waage-tests-" + Guid.NewGuid().ToString("N")));
+      var address = "127.0.0.1," + server.Port;
+      Environment.SetEnvironmentVariable("SAGEDE_SQLSERVER", address);
+      Run(server.ConnectionString("master"), "CREATE DATABASE Lannelia");
+      var dir = Path.Combine(Path.GetDirectoryName(typeof(TestSettings).Assembly.Location), "Sql");
+      foreach (var file in Directory.GetFiles(dir, "*.sql", SearchOption.AllDirectories).OrderBy(f => f))
+        Run(server.ConnectionString("Lannelia"), File.ReadAllText(file));
+      return address;
+    }
+
+    static void Run(string connectionString, string sql) {
+      using (var c = new SqlConnection(connectionString)) {
+        c.Open();
+        foreach (var batch in Regex.Split(sql, @"^\s*GO\s*$", RegexOptions.Multiline | RegexOptions.IgnoreCase).Where(b => b.Trim() != ""))
+          using (var cmd = new SqlCommand(batch, c))
+            cmd.ExecuteNonQuery();
+      }
+    }
+  }
+}
