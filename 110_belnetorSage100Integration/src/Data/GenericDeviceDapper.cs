@@ -16,10 +16,13 @@ namespace belnetor.Sage100.Integration.Data
                 return reader.Read();
         }
 
-        /// <summary>The query's rows; dispose the reader before the next command on the device.</summary>
+        /// <summary>The query's rows, read into memory so the device's connection is free for other commands meanwhile.</summary>
         public static IDataReader ExecuteReader(this GenericDevice device, string sql, object param = null)
         {
-            return device.GenericConnection.Connection.ExecuteReader(sql, param, device.GenericConnection.Transaction);
+            var table = new DataTable();
+            using (IDataReader reader = device.GenericConnection.Connection.ExecuteReader(sql, param, device.GenericConnection.Transaction))
+                table.Load(reader);
+            return table.CreateDataReader();
         }
     }
 }

@@ -1,7 +1,9 @@
 ' Stand-in for the ERP host's macro worker (runs a macro process by its alias name): finds the
-' MacroProcessBase class of that name among the loaded assemblies and the application folder's *.dll.
+' MacroProcessBase class of that name among the loaded assemblies and the *.dll of the application
+' folder and of the calling assembly's folder.
 Imports System.IO
 Imports System.Reflection
+Imports System.Runtime.CompilerServices
 Imports Sagede.OfficeLine.Engine
 Imports Sagede.OfficeLine.Shared.RealTimeData.MacroProcess
 Imports Sagede.Shared.RealTimeData.Common
@@ -27,12 +29,14 @@ Namespace Sagede.Shared.RealTimeData
         End Function
 
         ''' <summary>Runs the process named processName; throws when no process has that name.</summary>
+        <MethodImpl(MethodImplOptions.NoInlining)>
         Public Shared Function Execute(mandant As Mandant, processName As String, parameters As NamedParameters, ByRef cancel As Boolean, ByRef cancelMessage As String) As NamedParameters
             Dim process = Processes(AppDomain.CurrentDomain.GetAssemblies()).FirstOrDefault(Function(p) p.ProcessName = processName)
             If process Is Nothing Then
                 Dim loaded = AppDomain.CurrentDomain.GetAssemblies().Where(Function(a) Not a.IsDynamic).Select(Function(a) a.GetName().Name).ToList()
                 Dim candidates As New List(Of Assembly)
-                For Each f In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.dll").Where(Function(x) Not loaded.Contains(Path.GetFileNameWithoutExtension(x)))
+                Dim folders = {AppDomain.CurrentDomain.BaseDirectory, Path.GetDirectoryName(Assembly.GetCallingAssembly().Location)}.Distinct()
+                For Each f In folders.SelectMany(Function(folder) Directory.GetFiles(folder, "*.dll")).Where(Function(x) Not loaded.Contains(Path.GetFileNameWithoutExtension(x)))
                     Try
                         candidates.Add(Assembly.LoadFrom(f))
                     Catch ex As BadImageFormatException
