@@ -10,7 +10,7 @@ Imports Sagede.OfficeLine.Interop90
 Public Class PalManagerImport
     Implements lorroNix.PalManagerImport
 
-    Private _realObject As PalettenManagerImport
+    Private WithEvents _realObject As PalettenManagerImport
 
 
     Public Sub New()
@@ -24,7 +24,7 @@ Public Class PalManagerImport
     Public Sub Initialize(ByVal man As OLSysIInterop90.Mandant, ByVal behaviourConfig As lorroNix.BehaviorConfig, ByVal silentMode As Boolean) Implements lorroNix.PalManagerImport.Initialize
         ' Each call replaces any previously created manager. The Mandant passed in must be the
         ' Interop90 Mandant class for the cast to succeed.
-        Me._realObject = New PalettenManagerImport(DirectCast(man, Mandant).GetRealObject, Nothing, silentMode)
+        Me._realObject = New PalettenManagerImport(DirectCast(man, Mandant).GetRealObject, DirectCast(behaviourConfig, BehaviorConfig)?.GetRealObject, silentMode)
     End Sub
 
     Public Sub ImportPalette(ByVal palette As lorroNix.abaPalette) Implements lorroNix.PalManagerImport.ImportPalette
@@ -81,6 +81,14 @@ Public Class PalManagerImport
 
     Public Event MessageBox As lorroNix.__PalManagerImport_MessageBoxEventHandler Implements lorroNix.PalManagerImport.MessageBox
     Public Event Progress As lorroNix.__PalManagerImport_ProgressEventHandler Implements lorroNix.PalManagerImport.Progress
+
+    Private Sub _realObject_MessageBox(sender As Object, e As Sagede.OfficeLine.Wawi.Basic.MessageBoxEventArgs) Handles _realObject.MessageBox
+        RaiseEvent MessageBox(e.MessageNumber, e.Data, e.Result)
+    End Sub
+
+    Private Sub _realObject_Progress(sender As Object, e As belnetor.OfficeLine.Integration.ProgressEventArgs) Handles _realObject.Progress
+        RaiseEvent Progress(e.Process, e.Processes, e.Tick, e.Ticks, e.CurrentStatus, e.Abort)
+    End Sub
 
     Function bPreparePrint(ByVal palette As lorroNix.abaPalette, ByVal belid As Integer, ByVal erfassungsart As OLAbfITool90.AbfErfassungsart, ByVal bericht As String, ByVal drucker As String, ByVal anzahlEtiketten As Short, ByVal preview As Boolean) As Boolean Implements lorroNix.PalManagerImport.bPreparePrint
         Sagede.Core.Tools.COMInteropHelper.HandleString(bericht)

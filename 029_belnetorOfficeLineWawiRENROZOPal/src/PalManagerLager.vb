@@ -10,7 +10,7 @@ Imports Sagede.OfficeLine.Interop90
 Public Class PalManagerLager
     Implements lorroNix.PalManagerLager
 
-    Private _realObject As PalettenManagerLager
+    Private WithEvents _realObject As PalettenManagerLager
 
 
     Public Sub New()
@@ -24,6 +24,14 @@ Public Class PalManagerLager
 
     Public Event MessageBox As lorroNix.__PalManagerLager_MessageBoxEventHandler Implements lorroNix.PalManagerLager.MessageBox
     Public Event Progress As lorroNix.__PalManagerLager_ProgressEventHandler Implements lorroNix.PalManagerLager.Progress
+
+    Private Sub _realObject_MessageBox(sender As Object, e As Sagede.OfficeLine.Wawi.Basic.MessageBoxEventArgs) Handles _realObject.MessageBox
+        RaiseEvent MessageBox(e.MessageNumber, e.Data, e.Result)
+    End Sub
+
+    Private Sub _realObject_Progress(sender As Object, e As belnetor.OfficeLine.Integration.ProgressEventArgs) Handles _realObject.Progress
+        RaiseEvent Progress(e.Process, e.Processes, e.Tick, e.Ticks, e.CurrentStatus, e.Abort)
+    End Sub
 
     ''' <summary>
     ''' lZiellagerPlatzId is passed on ByRef. A value the engine writes back reaches the COM caller

@@ -10,7 +10,7 @@ Imports Sagede.OfficeLine.Interop90
 Public Class PalManagerManuell
     Implements lorroNix.PalManagerManuell
 
-    Private _realObject As PalettenManagerManuell
+    Private WithEvents _realObject As PalettenManagerManuell
 
 
     Public Sub New()
@@ -24,7 +24,7 @@ Public Class PalManagerManuell
     Public Sub Initialize(ByVal man As OLSysIInterop90.Mandant, ByVal behaviourConfig As lorroNix.BehaviorConfig, ByVal silentMode As Boolean) Implements lorroNix.PalManagerManuell.Initialize
         ' Uses the same fixed tracking arguments as PalManagerLager.Initialize, and the machine
         ' name is read at each call.
-        Me._realObject = New PalettenManagerManuell(DirectCast(man, Mandant).GetRealObject, Nothing, belnetor.OfficeLine.Integration.TrackingEventType.PalettenPreisaenderungsauftrag, "", 0, System.Environment.MachineName, silentMode)
+        Me._realObject = New PalettenManagerManuell(DirectCast(man, Mandant).GetRealObject, DirectCast(behaviourConfig, BehaviorConfig)?.GetRealObject, belnetor.OfficeLine.Integration.TrackingEventType.PalettenPreisaenderungsauftrag, "", 0, System.Environment.MachineName, silentMode)
     End Sub
 
     Public Sub AddPalette(ByVal palette As lorroNix.abaPalette) Implements lorroNix.PalManagerManuell.AddPalette
@@ -71,6 +71,14 @@ Public Class PalManagerManuell
 
     Public Event MessageBox As lorroNix.__PalManagerManuell_MessageBoxEventHandler Implements lorroNix.PalManagerManuell.MessageBox
     Public Event Progress As lorroNix.__PalManagerManuell_ProgressEventHandler Implements lorroNix.PalManagerManuell.Progress
+
+    Private Sub _realObject_MessageBox(sender As Object, e As Sagede.OfficeLine.Wawi.Basic.MessageBoxEventArgs) Handles _realObject.MessageBox
+        RaiseEvent MessageBox(e.MessageNumber, e.Data, e.Result)
+    End Sub
+
+    Private Sub _realObject_Progress(sender As Object, e As belnetor.OfficeLine.Integration.ProgressEventArgs) Handles _realObject.Progress
+        RaiseEvent Progress(e.Process, e.Processes, e.Tick, e.Ticks, e.CurrentStatus, e.Abort)
+    End Sub
 
     ''' <summary>
     ''' Unlike PalManagerImport.bPreparePrint, this calls PreparePrint with seven arguments and no

@@ -53,7 +53,7 @@ Public Class ExportHelper
         ' which instance this wrapper holds. Both arguments must be the .NET interop wrapper
         ' classes: CType fails for any other COM implementation, and Nothing fails at
         ' GetRealObject.
-        Paletten.ExportHelper.ExportBelegPaletten(CType(oMan, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, CType(oBeleg, Sagede.OfficeLine.Wawi.BelegEngine.Interop90.AbfBeleg).GetRealObject)
+        Paletten.ExportHelper.ExportBelegPaletten(CType(oMan, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, CType(oBeleg, Sagede.OfficeLine.Wawi.BelegEngine.Interop90.AbfBeleg).GetRealObject, bCultureInvariant)
     End Sub
 
     ''' <summary>

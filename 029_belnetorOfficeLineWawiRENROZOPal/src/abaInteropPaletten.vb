@@ -948,6 +948,7 @@ Public Class abaPalettePositionen
 
     Public Overloads Sub AddWithKey(palPos As lorroNix.abaPalettePos, key As String) Implements lorroNix.abaPalettePositionen.AddWithKey
         Sagede.Core.Tools.COMInteropHelper.HandleString(key)
+        CType(palPos, abaPalettePos).GetRealObject.CollectionKey = key
         _realObject.Add(CType(palPos, abaPalettePos).GetRealObject)
     End Sub
 

@@ -281,7 +281,7 @@ Public Class jallaRexPos
     End Property
 
     Public Function CloneWithParent(ByVal oParentPal As lorroNix.abaPalette) As lorroNix.jallaRexPos Implements lorroNix.jallaRexPos.CloneWithParent
-        Return New jallaRexPos(_realObject.Clone)
+        Return New jallaRexPos(_realObject.Clone(DirectCast(oParentPal, abaPalette).GetRealObject))
     End Function
 
     Public Property bIstMDE() As Boolean Implements lorroNix.jallaRexPos.bIstMDE

@@ -163,7 +163,11 @@ Public Class PalettenInventurManager : Implements lorroNix.IPalInvManager
 
     Public Event Progress As lorroNix.__IPalInvManager_ProgressEventHandler Implements lorroNix.IPalInvManager.Progress
 
-    Private _realObject As PalettenManagerInventur
+    Private WithEvents _realObject As PalettenManagerInventur
+
+    Private Sub _realObject_Progress(sender As Object, e As belnetor.OfficeLine.Integration.ProgressEventArgs) Handles _realObject.Progress
+        RaiseEvent Progress(e.Process, e.Processes, e.Tick, e.Ticks, e.CurrentStatus, e.Abort)
+    End Sub
 
     ''' <summary>
     ''' COM creates the object through this constructor and leaves _realObject as Nothing.
