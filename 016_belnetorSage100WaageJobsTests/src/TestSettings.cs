@@ -5,10 +5,11 @@ using System.IO;
 using System.Linq;
 using System.Text.RegularExpressions;
 
-namespace belnetor.Sage100.Waage.Jobs.Tests {
+namespace belnetor.Sage100 {
   /// <summary>
-  /// Where the tests run: the SQL Server (appSetting SqlServer; unset, the SQL Server stand-in is
-  /// started in this process with the database Lannelia from the output's Sql scripts) and the
+  /// Where the Sage 100 MSTest projects (016, 017, 019) run: the SQL Server (appSetting SqlServer;
+  /// unset, the SQL Server stand-in is started in this process with the databases of the appSetting
+  /// StandInDatabases, each made from the output's Sql scripts, then its TestData scripts) and the
   /// scale's folders (appSettings ImportFolder/UploadFolder, else below the temp folder).
   /// </summary>
   public static class TestSettings {
@@ -19,13 +20,18 @@ namespace belnetor.Sage100.Waage.Jobs.Tests {
     public static string UploadFolder => ConfigurationManager.AppSettings["UploadFolder"] ?? Path.Combine(Path.GetTempPath(), "Waage", "WaageUpload");
 
     static string StartSqlServer() {
-      var server = SqlServerStandIn.Server.Start(0, Path.Combine(Path.GetTempPath(), "waage-tests-" + Guid.NewGuid().ToString("N")));
+      var server = SqlServerStandIn.Server.Start(0, Path.Combine(Path.GetTempPath(), "sage100-mstest-" + Guid.NewGuid().ToString("N")));
       var address = "127.0.0.1," + server.Port;
       Environment.SetEnvironmentVariable("SAGEDE_SQLSERVER", address);
-      Run(server.ConnectionString("master"), "CREATE DATABASE Lannelia");
-      var dir = Path.Combine(Path.GetDirectoryName(typeof(TestSettings).Assembly.Location), "Sql");
-      foreach (var file in Directory.GetFiles(dir, "*.sql", SearchOption.AllDirectories).OrderBy(f => f))
-        Run(server.ConnectionString("Lannelia"), File.ReadAllText(file));
+      var bin = Path.GetDirectoryName(typeof(TestSettings).Assembly.Location);
+      var scripts = Directory.GetFiles(Path.Combine(bin, "Sql"), "*.sql", SearchOption.AllDirectories).OrderBy(f => f).ToList();
+      if (Directory.Exists(Path.Combine(bin, "TestData")))
+        scripts.AddRange(Directory.GetFiles(Path.Combine(bin, "TestData"), "*.sql").OrderBy(f => f));
+      foreach (var db in (ConfigurationManager.AppSettings["StandInDatabases"] ?? "").Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries)) {
+        Run(server.ConnectionString("master"), "CREATE DATABASE " + db.Trim());
+        foreach (var file in scripts)
+          Run(server.ConnectionString(db.Trim()), File.ReadAllText(file));
+      }
       return address;
     }
 
