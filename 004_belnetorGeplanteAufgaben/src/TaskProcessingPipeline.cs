@@ -213,6 +213,11 @@ namespace belnetor.GeplanteAufgaben
                 {
                     logger.Error("Data exception: " + dex.Message);
                 }
+                catch (MandantInstantinateException)
+                {
+                    // Ends the consumer, so the fatal-failure event fires (see startConsumerInternal).
+                    throw;
+                }
                 catch (Exception exc)
                 {
                     logger.Fatal("Task execution fatal failure");

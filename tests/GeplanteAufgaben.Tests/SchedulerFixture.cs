@@ -27,6 +27,9 @@ namespace GeplanteAufgaben.Tests
     public static class SchedulerFixture
     {
         public const string Conn = "mandant1";
+        /// <summary>A connection whose ERP database ("fehlt") does not exist: its Mandant cannot be opened.</summary>
+        public const string ConnOhneSage = "ohnesage";
+        public static readonly List<Exception> FatalFailures = new List<Exception>();
         private static readonly Lazy<HttpClient> client = new Lazy<HttpClient>(start);
         public static SmtpSink.Server Mail { get; private set; }
         public static DataConnection Db { get; private set; }
@@ -47,9 +50,15 @@ namespace GeplanteAufgaben.Tests
             var sql = SqlServerStandIn.Server.Start(0, Path.Combine(dir, "sql"));
             AppDomain.CurrentDomain.ProcessExit += (s, e) => { Mail.Dispose(); sql.Dispose(); Directory.Delete(dir, true); };
 
+            // The Sage stand-in opens its Mandant in the SQL Server stand-in.
+            Environment.SetEnvironmentVariable("SAGEDE_SQLSERVER", "127.0.0.1," + sql.Port);
             var global = new DataConnection { Name = "global", Server = "127.0.0.1," + sql.Port, Database = "master", User = "sa", Password = "x", OLPassword = "", DmsPassword = "", ManId = 1 };
             using (var db = global.GetDbConnection())
-                db.Execute("CREATE DATABASE aufgaben");
+                db.Execute("CREATE DATABASE aufgaben; CREATE DATABASE ohnesage");
+            global.Database = "ohnesage";
+            using (var db = global.GetDbConnection())
+                foreach (var script in Directory.GetFiles(Path.Combine(binDir, "Sql"), "*.sql"))
+                    db.Execute(File.ReadAllText(script));
             global.Database = "aufgaben";
             using (var db = global.GetDbConnection())
             {
@@ -60,6 +69,9 @@ namespace GeplanteAufgaben.Tests
             ConnectionsManager.Instance.AttachGlobalConnection(global);
             Db = new DataConnection { Name = Conn, Server = global.Server, Database = "aufgaben", User = "sa", Password = "x", OLPassword = "", DmsPassword = "", ManId = 1 };
             ConnectionsManager.Instance.AddConnection(Db);
+            ConnectionsManager.Instance.AddConnection(new DataConnection { Name = ConnOhneSage, Server = global.Server, Database = "ohnesage", User = "sa", Password = "x",
+                OLDatabase = "fehlt", OLPassword = "", DmsPassword = "", ManId = 1 });
+            Startup.FatalFailure += e => { lock (FatalFailures) FatalFailures.Add(e); };
 
             var l = new TcpListener(IPAddress.Loopback, 0);
             l.Start();
@@ -75,13 +87,13 @@ namespace GeplanteAufgaben.Tests
         }
 
         /// <summary>Adds the task through POST api/tasks/{conn}; fields are the Task's properties.</summary>
-        public static void AddTask(object task)
+        public static void AddTask(object task, string conn = Conn)
         {
             var json = JObject.FromObject(task);
-            json["connectionName"] = Conn;
+            json["connectionName"] = conn;
             json["mandant"] = 1;
             json["startDatum"] = DateTime.Now;
-            var response = Client.PostAsync("api/tasks/" + Conn, new StringContent(json.ToString(), Encoding.UTF8, "application/json")).Result;
+            var response = Client.PostAsync("api/tasks/" + conn, new StringContent(json.ToString(), Encoding.UTF8, "application/json")).Result;
             Assert.Equal(HttpStatusCode.OK, response.StatusCode);
         }
 
