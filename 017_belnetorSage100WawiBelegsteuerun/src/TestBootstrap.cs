@@ -27,7 +27,7 @@ namespace belnetor.Sage100.Wawi.Belegsteuerung.Tests
 
             var dataConnection = new DataConnection
             {
-                Server = "localhost",
+                Server = TestSettings.SqlServer,
                 Database = "OLDemoReweAbfD",
                 ManId = 123,
                 OLDatabase = "OLDemoReweAbfD1",
