@@ -19,7 +19,7 @@ Public Class WiederBelegeDatabase
         Environment.SetEnvironmentVariable("SAGEDE_SQLSERVER", "127.0.0.1," & _server.Port)
         Execute("master", "CREATE DATABASE WiederBelege")
         Dim folder = Path.GetDirectoryName(GetType(WiederBelegeDatabase).Assembly.Location)
-        For Each script In Directory.GetFiles(Path.Combine(folder, "Sql", "Tables"), "*.sql").Concat(Directory.GetFiles(Path.Combine(folder, "Sql"), "aba*.sql"))
+        For Each script In Directory.GetFiles(Path.Combine(folder, "Sql", "Tables"), "*.sql").Concat({"abaVkBelegeDatum", "abaEkBelegeDatum", "abaTmpBelegeFehler"}.Select(Function(t) Path.Combine(folder, "Sql", t & ".sql")))
             Execute("WiederBelege", File.ReadAllText(script))
         Next
         _session = ApplicationEngine.CreateSession("WiederBelege", ApplicationToken.Abf, Nothing, New NamePasswordCredential("Sage", ""), SessionBehavior.None)

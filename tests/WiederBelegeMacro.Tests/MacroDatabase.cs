@@ -23,7 +23,7 @@ namespace WiederBelegeMacro.Tests
             Environment.SetEnvironmentVariable("SAGEDE_SQLSERVER", "127.0.0.1," + _server.Port);
             Execute("master", "CREATE DATABASE WiederBelege");
             string folder = Path.GetDirectoryName(typeof(MacroDatabase).Assembly.Location);
-            foreach (string script in Directory.GetFiles(Path.Combine(folder, "Sql", "Tables"), "*.sql").Concat(Directory.GetFiles(Path.Combine(folder, "Sql"), "aba*.sql")))
+            foreach (string script in Directory.GetFiles(Path.Combine(folder, "Sql", "Tables"), "*.sql").Concat(new[] { "abaVkBelegeDatum", "abaEkBelegeDatum", "abaTmpBelegeFehler" }.Select(t => Path.Combine(folder, "Sql", t + ".sql"))))
                 Execute("WiederBelege", File.ReadAllText(script));
             _session = ApplicationEngine.CreateSession("WiederBelege", ApplicationToken.Abf, null, new NamePasswordCredential("Sage", ""), SessionBehavior.None);
             Mandant = _session.CreateMandant(1);
