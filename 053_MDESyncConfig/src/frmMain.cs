@@ -778,13 +778,13 @@ namespace MDESyncConfig
         }
 
         /// <summary>
-        /// Runs from InitializeConfig, before the admin login dialog, so AdminSqlLogin here is
-        /// whatever the MdeSyncConfig constructor supplies, not the login entered at startup.
+        /// Runs from InitializeConfig, before the admin login dialog, so the installed server name
+        /// is asked from the service login (the admin login does not exist yet).
         /// </summary>
         private static void SetDefaultValues(MdeSyncConfig syncConfig)
         {
             //-- Ermittle software- und instanznamen und setze Defaults
-            syncConfig.ServiceSqlLogin.SqlServerName = syncConfig.AdminSqlLogin.getSqlServerNameInstalled();
+            syncConfig.ServiceSqlLogin.SqlServerName = syncConfig.ServiceSqlLogin.getSqlServerNameInstalled();
             //-- Versuche aktuelle IP-Adresse zu ermitteln und setze Defaults
             syncConfig.IPAddress = syncConfig.GetCurrentIPAddress();
             // Fallback when no current address is found, so IPAddress is never null after
