@@ -115,6 +115,44 @@ namespace WiederBelegeMacro.Tests
             Assert.Equal("", result.TryGetItem("_NextBelegdatum").Value);
         }
 
+        private static NamedParameters First(int belId)
+        {
+            var p = new NamedParameters();
+            p.Add("_Method", "CalculateFirstBelegdatum");
+            p.Add("_Erfassungsart", (int)Erfassungsart.Verkauf);
+            p.Add("_BelID", belId);
+            p.Add("_Belegdatum", new DateTime(2027, 1, 1));
+            p.Add("_LastBelegdatum", "");
+            p.Add("_IntervallIndex", 2);
+            p.Add("_Detail1", 1);
+            p.Add("_Detail2", 0);
+            p.Add("_Detail3", 0);
+            p.Add("_Vertragsbeginn", new DateTime(2027, 1, 1));
+            p.Add("_Vertragsende", new DateTime(2027, 12, 31));
+            p.Add("_EndeDatum", new DateTime(2027, 12, 31));
+            p.Add("_Zeitperiode", 1);
+            p.Add("_Ausgabetext", "Januar 2027");
+            p.Add("_Standardtext", "");
+            p.Add("_NextBelegdatum", new DateTime(2027, 1, 15));
+            p.Add("_IstAutoBelegtext", true);
+            return p;
+        }
+
+        [Fact]
+        public void FirstDateIsKeptForAnUnchangedTemplateAndRefusedForANewOne()
+        {
+            // Templates other than outgoing invoices are looked up in the purchase table.
+            _db.Execute("WiederBelege", "INSERT INTO abaEkBelegeDatum (Mandant, BelegID, BelegArt, BelegDatum, IntervallIndex, Detail1, Periode, Standardtext) VALUES (1, 70, 'EBE', '2027-01-01', 2, 1, 1, '')");
+            var kept = Run("MacroProcessIntervall", First(70), out _, out _);
+            Assert.Equal(new DateTime(2027, 1, 15), DateTime.Parse((string)kept.TryGetItem("_NextBelegdatum").Value));
+            Assert.Equal("Januar 2027", kept.TryGetItem("_Ausgabetext").Value);
+
+            var refused = Run("MacroProcessIntervall", First(71), out bool cancel, out _);
+            Assert.False(cancel);
+            Assert.Equal("", refused.TryGetItem("_NextBelegdatum").Value);
+            Assert.Equal("", refused.TryGetItem("_Ausgabetext").Value);
+        }
+
         [Fact]
         public void CreateBelegeIsRefusedByTheLicenceCheck()
         {
