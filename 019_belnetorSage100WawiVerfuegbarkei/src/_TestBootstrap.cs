@@ -22,7 +22,7 @@ namespace belnetor.Sage100.Wawi.Verfuegbarkeit.Tests
             // Verbindung zur Test-Datenbank
             DataConnection testDataConnection = new DataConnection
             {
-                Server = "localhost\\MSSQL2022",
+                Server = TestSettings.SqlServer,
                 Database = "belnetorTest90",
                 ManId = 123,
                 OLDatabase = "belnetorTest90",

@@ -1,5 +1,6 @@
 ' Stand-in for the ERP host SDK's production order (Sagede.OfficeLine.Pps.Fertigungsauftrag):
-' the order's document handle and its article, read from the host table KHKPpsFertigungsauftraege.
+' the order's document handle, its article and quantity, read from and saved to the host table
+' KHKPpsFertigungsauftraege.
 Namespace Sagede.OfficeLine.Pps.Fertigungsauftrag
 
     Public Class Fertigungsauftrag
@@ -26,6 +27,19 @@ Namespace Sagede.OfficeLine.Pps.Fertigungsauftrag
                 AuspraegungID = r.GetInt32("AuspraegungID")
                 Menge = r.GetDecimal("Menge")
             End Using
+            Return True
+        End Function
+
+        ''' <summary>Writes a new order; it gets its document handle first.</summary>
+        Public Function Save() As Boolean
+            If BelegHandle = 0 Then BelegHandle = Mandant.GetTan("KHKPpsFertigungsauftraege")
+            Dim cmd = Mandant.MainDevice.GenericConnection.CreateSqlStringCommand("INSERT INTO KHKPpsFertigungsauftraege (Mandant, FaBelID, Artikelnummer, AuspraegungID, Menge) VALUES (@Mandant, @FaBelID, @Art, @Ausp, @Menge)")
+            cmd.AppendInParameter("Mandant", GetType(Short), Mandant.Id)
+            cmd.AppendInParameter("FaBelID", GetType(Integer), BelegHandle)
+            cmd.AppendInParameter("Art", GetType(String), Artikelnummer)
+            cmd.AppendInParameter("Ausp", GetType(Integer), AuspraegungID)
+            cmd.AppendInParameter("Menge", GetType(Decimal), Menge)
+            cmd.ExecuteNonQuery()
             Return True
         End Function
 

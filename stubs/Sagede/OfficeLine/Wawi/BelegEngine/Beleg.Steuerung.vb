@@ -1,6 +1,6 @@
 ' Stand-in for the ERP host SDK's document engine (Sagede.OfficeLine.Wawi.BelegEngine.Beleg and
 ' BelegPosition): starting a new document, its account, renumbering, the accounting handles and
-' value date, and the line's quantity kind, origin line and number. Values are held only.
+' value date, and the line's quantity kind, origin line, number, manual price flag and add-in values. Values are held only.
 Imports Sagede.OfficeLine.Wawi.BelegBasic
 
 Namespace Sagede.OfficeLine.Wawi.BelegEngine
@@ -46,6 +46,9 @@ Namespace Sagede.OfficeLine.Wawi.BelegEngine
         Private _vkUrsprungsHandle As Integer
 
         Public Property Mengenart As ArtikelMengenart
+        Public Property IstEinzelpreisManuell As Boolean
+        ''' <summary>Values add-ins keep with the line.</summary>
+        Public ReadOnly Property ParameterBag As New Sagede.OfficeLine.Shared.ParameterBag
 
         ''' <summary>The line this one was made from; a line not made from another is its own origin.</summary>
         Public Property VKUrsprungsHandle As Integer
