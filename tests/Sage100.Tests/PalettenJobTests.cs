@@ -110,5 +110,22 @@ INSERT INTO abaPalettenPositionen (Mandant, PalPosID, PalID, Position, Artikelnu
                 }
             }
         }
+    
+        [Fact]
+        public void ApplicatorImportRefusesToRunWhileAnotherImportHoldsItsSemaphore()
+        {
+            var db = CreatePalettenDatabase();
+            fx.Run(db, "INSERT INTO abaPalEtiApplikatorPaletten (Mandant, MaschinenNr, Artikelnummer, PlatzID, Menge) VALUES (1, 'M1', 'A100', 7, 1)");
+            using (var man = fx.OpenMandant(db))
+            {
+                using (man.MultiUserServiceMain.AquireSemaphore(ApplicatorJob.SemaNameApplicatorImport, "", Sagede.Core.MultiUser.SemaphoreLockMode.Instant))
+                    Assert.Throws<Sagede.OfficeLine.Shared.OfficeLineException>(() => new ApplicatorJob(man).Execute());
+                using (var c = Open(db))
+                    Assert.Equal(0, c.ExecuteScalar<int>("select count(*) from abaPaletten"));
+                new ApplicatorJob(man).Execute();
+                using (var c = Open(db))
+                    Assert.Equal(1, c.ExecuteScalar<int>("select count(*) from abaPaletten"));
+            }
+        }
     }
 }
