@@ -214,9 +214,11 @@ namespace belnetor.MDE.Device.App
                 // Test on PlatformID
                 switch (Environment.OSVersion.Platform)
                 {
-                    // Only these four PlatformID values are mapped. Any other value leaves
-                    // Platform.Unknown, and then GetCurrentDirectory returns "" and GetDeviceID
-                    // keeps its "nicht definiert" text before hashing.
+                    // Only these PlatformID values are mapped; a desktop under Mono (Unix) runs
+                    // in the Win32NT desktop mode. Any other value leaves Platform.Unknown, and
+                    // then GetCurrentDirectory returns "" and GetDeviceID keeps its "nicht
+                    // definiert" text before hashing.
+                    case PlatformID.Unix:
                     case PlatformID.Win32NT:
                         // version is Windows 2000 or XP
                         platform = Platform.Win32NT;

@@ -1,5 +1,5 @@
-/* Stand-in for the Windows CE system library coredll.dll (and toolhelp.dll, and the desktop's
- * winmm.dll PlaySound) for the handheld app "MDE Belege" and its updater "MDE Install" on Mono/Linux.
+/* Stand-in for the Windows CE system library coredll.dll (and toolhelp.dll, and for the desktop
+ * mode winmm.dll PlaySound and Wtsapi32.dll WTSQuerySessionInformation) for the handheld app "MDE Belege" and its updater "MDE Install" on Mono/Linux.
  * Built into libcoredll.so; the exes' .config maps the DLL names here with <dllmap>.
  * Only the calls the code makes. Processes are real Linux processes (fork/exec, waitpid, kill;
  * a handle is the process id); an .exe is started with mono. The device clock is kept as an offset
@@ -348,3 +348,12 @@ BOOL Process32First(intptr_t h, unsigned char *pe)
 }
 
 BOOL Process32Next(intptr_t h, unsigned char *pe) { return put_entry(h, pe); }
+
+/* ---- Wtsapi32 (desktop mode): no terminal-server session, so the client name is empty ---- */
+static const uint16_t empty_wide[1] = { 0 };
+BOOL WTSQuerySessionInformation(void *server, int32_t session, int32_t infoClass, void **buffer, uint32_t *bytes)
+{
+    if (buffer) *buffer = (void *)empty_wide;
+    if (bytes) *bytes = sizeof empty_wide;
+    return TRUE;
+}
