@@ -228,11 +228,7 @@ Public Class BelegReferenzenHelper
 	End Property
 	#End Region
 
-    ''' <summary>
-    ''' belId is Short in these four members, so they accept only -32768 to 32767. LockBeleg and
-    ''' AddZusatzkostenToBeleg take Integer ids.
-    ''' </summary>
-    Public Function ReferenzBelegLoaded(belId As Short, erfassungsart As OLAbfITool90.AbfErfassungsart) As Boolean Implements ZkBelegRefHelper.ReferenzBelegLoaded
+    Public Function ReferenzBelegLoaded(belId As Integer, erfassungsart As OLAbfITool90.AbfErfassungsart) As Boolean Implements ZkBelegRefHelper.ReferenzBelegLoaded
 		Return _realObject.ReferenzBelegLoaded(belId, erfassungsart)
     End Function
 
@@ -240,7 +236,7 @@ Public Class BelegReferenzenHelper
 	''' Returns Nothing when no reference document with this id and capture type is loaded.
 	''' Otherwise it returns a new AbfBeleg wrapper on every call.
 	''' </summary>
-	Public Function GetLoadedReferenzBeleg(belId As Short, erfassungsart As OLAbfITool90.AbfErfassungsart) As OLAbfIBeleg90.AbfBeleg Implements ZkBelegRefHelper.GetLoadedReferenzBeleg
+	Public Function GetLoadedReferenzBeleg(belId As Integer, erfassungsart As OLAbfITool90.AbfErfassungsart) As OLAbfIBeleg90.AbfBeleg Implements ZkBelegRefHelper.GetLoadedReferenzBeleg
 		Dim realItem As Sagede.OfficeLine.Wawi.BelegEngine.Beleg = _realObject.GetLoadedReferenzBeleg(belId, erfassungsart)
 		If realItem Is Nothing Then
 			Return Nothing
@@ -251,7 +247,7 @@ Public Class BelegReferenzenHelper
     ''' <summary>
     ''' Returns Nothing when the real load yields no document.
     ''' </summary>
-    Public Function LoadReferenzBeleg(man As OLSysIInterop90.Mandant, belId As Short, erfassungsart As OLAbfITool90.AbfErfassungsart) As OLAbfIBeleg90.AbfBeleg Implements ZkBelegRefHelper.LoadReferenzBeleg
+    Public Function LoadReferenzBeleg(man As OLSysIInterop90.Mandant, belId As Integer, erfassungsart As OLAbfITool90.AbfErfassungsart) As OLAbfIBeleg90.AbfBeleg Implements ZkBelegRefHelper.LoadReferenzBeleg
 		Dim realItem As Sagede.OfficeLine.Wawi.BelegEngine.Beleg = _realObject.LoadReferenzBeleg(CType(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, belId, erfassungsart)
 		If realItem Is Nothing Then
 			Return Nothing
@@ -259,7 +255,7 @@ Public Class BelegReferenzenHelper
 		Return New Sagede.OfficeLine.Wawi.BelegEngine.Interop90.AbfBeleg(realItem)
 	End Function
 
-    Public Function CloseReferenzBeleg(belId As Short, erfassungsart As OLAbfITool90.AbfErfassungsart) As Boolean Implements ZkBelegRefHelper.CloseReferenzBeleg
+    Public Function CloseReferenzBeleg(belId As Integer, erfassungsart As OLAbfITool90.AbfErfassungsart) As Boolean Implements ZkBelegRefHelper.CloseReferenzBeleg
 		Return _realObject.CloseReferenzBeleg(belId, erfassungsart)
 	End Function
 

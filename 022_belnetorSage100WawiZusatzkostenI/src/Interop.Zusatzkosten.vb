@@ -250,7 +250,7 @@ Public Class ZusatzkostenReferenzErfassungItem
     End Property
 
     Public Function GetReferenzKey(zr As zalreTec.abaZkRefErfItem) As String
-        Return belnetor.Sage100.Wawi.Zusatzkosten.Entities.ZusatzkostenReferenz.GetReferenzKey(DirectCast(zr, ZusatzkostenReferenz).GetRealObject)
+        Return belnetor.Sage100.Wawi.Zusatzkosten.Entities.ZusatzkostenReferenz.GetReferenzKey(DirectCast(zr, ZusatzkostenReferenzErfassungItem).GetRealObject)
     End Function
 
     Public Function GetZusatzkostenByZielReferenz(oZr As zalreTec.abaZkReferenz) As zalreTec.abaZkRefErfZkCol
