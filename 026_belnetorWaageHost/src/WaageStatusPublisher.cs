@@ -75,7 +75,7 @@ namespace belnetor.Waage.Host {
                 message = reply.Message
             };
 
-            if (reply.MessageType != Core.MessageType.ERROR) {
+            if (reply.MessageType != Core.MessageType.Error) {
                 dto.error = false;
                 dto.readweightReply = new WeightReplyDto {
                     bruttoWeight = reply.GewichtLesenReply.Bruttogewicht,

@@ -42,9 +42,24 @@ namespace belnetor.Waage.Core
     {
         /// <summary>
         /// The scale <paramref name="waageId"/> of the client from abaWaage; null if there is no such
-        /// scale. The connection must be open; it is used only here.
+        /// scale. A closed connection is opened for the read and closed again; the scale keeps it
+        /// to write its weighings to abaWaageProtokoll.
         /// </summary>
         public static Waage GetWaage(string user, IDbConnection connection, int manId, int waageId)
+        {
+            bool opened = connection.State != ConnectionState.Open;
+            if (opened) connection.Open();
+            try
+            {
+                return Read(user, connection, manId, waageId);
+            }
+            finally
+            {
+                if (opened) connection.Close();
+            }
+        }
+
+        static Waage Read(string user, IDbConnection connection, int manId, int waageId)
         {
             using (IDbCommand cmd = connection.CreateCommand())
             {
@@ -56,7 +71,8 @@ namespace belnetor.Waage.Core
                     if (!r.Read()) return null;
                     return new Waage(user, Convert.ToInt32(r["WaageId"]), Convert.ToString(r["IPAdresse"]), Convert.ToInt32(r["Port"]))
                     {
-                        Decimalstellen = Convert.ToInt32(r["Decimalstellen"]),
+                        Connection = connection,
+                        Decimalstellen = Convert.ToInt16(r["Decimalstellen"]),
                         Masseneinheit = Convert.ToString(r["Masseneinheit"]),
                         MaxGewicht = Convert.ToDecimal(r["MaxGewicht"])
                     };
@@ -64,7 +80,7 @@ namespace belnetor.Waage.Core
             }
         }
 
-        static void AddParameter(IDbCommand cmd, string name, object value)
+        internal static void AddParameter(IDbCommand cmd, string name, object value)
         {
             IDbDataParameter p = cmd.CreateParameter();
             p.ParameterName = name;
@@ -74,10 +90,14 @@ namespace belnetor.Waage.Core
     }
 
     /// <summary>
-    /// A scale on the network. Protocol (one line per request and per answer, ASCII, invariant
-    /// numbers): requests "TARA t", "WIEGEN f", "ZAEHLEN ref f", "REFERENZ n ref f", "ZUWIEGEN f t"
-    /// (t a weight, f 1 = tare first),
-    /// "STATUS"; answer "OK brutto netto tara referenzgewicht anzahl" or "ERROR message".
+    /// A scale on the network. Protocol (one line per request and per answer over one TCP connection,
+    /// UTF-8, invariant numbers): requests "TARA t" (set the tare, 0 clears it), "WIEGEN f" (read;
+    /// f 1 = net of the tare, 0 = gross), "ZAEHLEN f ref" (count by the reference ref), "REFERENZ n f ref"
+    /// (n pieces lie on the scale: their piece weight becomes reference ref), "ZUWIEGEN f t" (the
+    /// weight added since the last reading; f 1 = set tare t first), "STATUS" (the display);
+    /// ref is the rest of the line: a name the scale keeps a piece weight under, or a piece weight.
+    /// Answer "OK brutto netto tara referenzgewicht anzahl" or "ERROR message".
+    /// Weighings (WIEGEN, ZAEHLEN, ZUWIEGEN) are written to abaWaageProtokoll.
     /// </summary>
     public class Waage
     {
@@ -95,7 +115,10 @@ namespace belnetor.Waage.Core
         }
 
         public int WaageId { get; private set; }
-        public int Decimalstellen { get; set; }
+        public short Decimalstellen { get; set; }
+
+        /// <summary>Where the weighings are logged (abaWaageProtokoll); none without.</summary>
+        internal IDbConnection Connection { get; set; }
         public string Masseneinheit { get; set; }
         public decimal MaxGewicht { get; set; }
 
@@ -109,24 +132,59 @@ namespace belnetor.Waage.Core
         /// <summary>Reads the weight; with <paramref name="tara"/> the scale tares first.</summary>
         public WaageReply Wiegen(bool tara, int protokolId, string memo, string machineID, long mdeBelID, int mdeBelPosID)
         {
-            return Send("WIEGEN " + Flag(tara));
+            return Protokollieren(Send("WIEGEN " + Flag(tara)), protokolId, memo, machineID, mdeBelID, mdeBelPosID);
         }
 
-        /// <summary>Counts pieces by <paramref name="referenzGewicht"/> (weight of one piece, text in the user's culture).</summary>
+        /// <summary>Counts pieces by the reference <paramref name="referenzGewicht"/> (its name, or the weight of one piece).</summary>
         public WaageReply Zaehlen(string referenzGewicht, bool tara, string memo, string machineID, long mdeBelID, int mdeBelPosID)
         {
-            return Send("ZAEHLEN " + Num(ParseNumber(referenzGewicht)) + " " + Flag(tara));
+            return Protokollieren(Send("ZAEHLEN " + Flag(tara) + " " + Referenz(referenzGewicht)), 0, memo, machineID, mdeBelID, mdeBelPosID);
         }
 
-        /// <summary>Sets the reference: <paramref name="referenzAnzahl"/> pieces weigh <paramref name="referenzGewicht"/>.</summary>
+        /// <summary>Sets the reference: the <paramref name="referenzAnzahl"/> pieces on the scale give the piece weight kept as <paramref name="referenzGewicht"/>.</summary>
         public WaageReply ReferenzAnzahl(decimal referenzAnzahl, string referenzGewicht, bool tara)
         {
-            return Send("REFERENZ " + Num(referenzAnzahl) + " " + Num(ParseNumber(referenzGewicht)) + " " + Flag(tara));
+            return Send("REFERENZ " + Num(referenzAnzahl) + " " + Flag(tara) + " " + Referenz(referenzGewicht));
         }
 
         public WaageReply Zuwiegen(bool tara, decimal taraWert, string memo, string machineID, long mdeBelID, int mdeBelPosID)
         {
-            return Send("ZUWIEGEN " + Flag(tara) + " " + Num(taraWert));
+            return Protokollieren(Send("ZUWIEGEN " + Flag(tara) + " " + Num(taraWert)), 0, memo, machineID, mdeBelID, mdeBelPosID);
+        }
+
+        /// <summary>Logs a weighing the scale answered; the log's errors reach the caller.</summary>
+        private WaageReply Protokollieren(WaageReply reply, int speicherplatz, string memo, string machineID, long mdeBelID, int mdeBelPosID)
+        {
+            if (Connection == null || reply.MessageType != MessageType.OK) return reply;
+            bool opened = Connection.State != ConnectionState.Open;
+            if (opened) Connection.Open();
+            try
+            {
+                using (IDbCommand cmd = Connection.CreateCommand())
+                {
+                    cmd.CommandText = "INSERT INTO abaWaageProtokoll (WaageId, MachineId, Speicherplatz, MdeBelID, MdeBelPosID, Memo, Benutzer, Bruttogewicht, Nettogewicht, Taragewicht, ReferenzGewicht, Anzahl, Datum) " +
+                        "VALUES (@WaageId, @MachineId, @Speicherplatz, @MdeBelID, @MdeBelPosID, @Memo, @Benutzer, @Brutto, @Netto, @Tara, @Referenz, @Anzahl, GETDATE())";
+                    GewichtLesenReply g = reply.GewichtLesenReply;
+                    WaageProviderFactory.AddParameter(cmd, "@WaageId", WaageId);
+                    WaageProviderFactory.AddParameter(cmd, "@MachineId", machineID ?? string.Empty);
+                    WaageProviderFactory.AddParameter(cmd, "@Speicherplatz", speicherplatz);
+                    WaageProviderFactory.AddParameter(cmd, "@MdeBelID", mdeBelID);
+                    WaageProviderFactory.AddParameter(cmd, "@MdeBelPosID", mdeBelPosID);
+                    WaageProviderFactory.AddParameter(cmd, "@Memo", memo ?? string.Empty);
+                    WaageProviderFactory.AddParameter(cmd, "@Benutzer", _user ?? string.Empty);
+                    WaageProviderFactory.AddParameter(cmd, "@Brutto", g.Bruttogewicht);
+                    WaageProviderFactory.AddParameter(cmd, "@Netto", g.Nettogewicht);
+                    WaageProviderFactory.AddParameter(cmd, "@Tara", g.Taragewicht);
+                    WaageProviderFactory.AddParameter(cmd, "@Referenz", g.ReferenzGewicht);
+                    WaageProviderFactory.AddParameter(cmd, "@Anzahl", g.Anzahl);
+                    cmd.ExecuteNonQuery();
+                }
+            }
+            finally
+            {
+                if (opened) Connection.Close();
+            }
+            return reply;
         }
 
         /// <summary>Reads the scale every <paramref name="intervalMs"/> ms and raises NotificationRecieved.</summary>
@@ -150,11 +208,13 @@ namespace belnetor.Waage.Core
 
         static string Flag(bool b) { return b ? "1" : "0"; }
 
-        static decimal ParseNumber(string s)
+        /// <summary>A reference as sent: a piece weight typed in the user's culture goes invariant, a name as it is (on one line).</summary>
+        static string Referenz(string s)
         {
             decimal d;
-            if (string.IsNullOrEmpty(s)) return 0;
-            return decimal.TryParse(s, NumberStyles.Number, CultureInfo.CurrentCulture, out d) ? d : decimal.Parse(s, CultureInfo.InvariantCulture);
+            if (string.IsNullOrEmpty(s)) return string.Empty;
+            if (decimal.TryParse(s, NumberStyles.Number, CultureInfo.CurrentCulture, out d)) return Num(d);
+            return s.Replace('\r', ' ').Replace('\n', ' ');
         }
 
         private WaageReply Send(string request)
@@ -165,10 +225,10 @@ namespace belnetor.Waage.Core
                 using (NetworkStream s = client.GetStream())
                 {
                     s.ReadTimeout = 10000;
-                    StreamWriter w = new StreamWriter(s, Encoding.ASCII) { NewLine = "\n" };
+                    StreamWriter w = new StreamWriter(s, new UTF8Encoding(false)) { NewLine = "\n" };
                     w.WriteLine(request);
                     w.Flush();
-                    return Parse(new StreamReader(s, Encoding.ASCII).ReadLine());
+                    return Parse(new StreamReader(s, Encoding.UTF8).ReadLine());
                 }
             }
             catch (Exception ex)
