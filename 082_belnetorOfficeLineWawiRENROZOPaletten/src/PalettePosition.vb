@@ -18,6 +18,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
             Seriennummern = New SeriennummernEintragCollection()
             MengeVKUmrechnung = 1D : MengeEKUmrechnung = 1D : MengeLagerUmrechnung = 1D : MengeVPUmrechnung = 1D
             MengeHandelseinheitUmrechnung = 1D : MengeVerbrauchereinheitUmrechnung = 1.0R
+            MengeBasisNKS = 6 : MengeLagerNks = 6
             GUID = System.Guid.NewGuid().ToString()
         End Sub
 

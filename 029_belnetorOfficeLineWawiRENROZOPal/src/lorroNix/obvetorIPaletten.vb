@@ -10,31 +10,21 @@ Namespace Global.lorroNix
 
 #Region "Interop Connector"
 
-    ''' <summary>
-    ''' The scope GUID and name tie this embedded type to same-named types in other assemblies.
-    ''' Changing either string ends that equivalence.
-    ''' </summary>
-    <TypeIdentifier("9d9c36dc-45db-49b4-a6f5-ba18619d7c22", "lorroNix.__PalManagerImport_MessageBoxEventHandler")>
     Public Delegate Sub __PalManagerImport_MessageBoxEventHandler(<[In], Out> ByRef lMsg As Integer, <[In], Out, MarshalAs(UnmanagedType.Struct)> ByRef vntData As Object, <[In], Out> ByRef nResult As System.Int16)
     ''' <summary>
     ''' bAbort is the only by-reference parameter here. Setting it in the handler is how a
     ''' subscriber hands an abort request back to the caller.
     ''' </summary>
-    <TypeIdentifier("9d9c36dc-45db-49b4-a6f5-ba18619d7c22", "lorroNix.__PalManagerImport_ProgressEventHandler")>
     Public Delegate Sub __PalManagerImport_ProgressEventHandler(<[In]> ByVal nProcess As System.Int16, <[In]> ByVal nProcesses As System.Int16, <[In]> ByVal lTick As Integer, <[In]> ByVal lTicks As Integer, <[In], MarshalAs(UnmanagedType.BStr)> ByVal sCurrentStatus As String, <[In], Out> ByRef bAbort As Boolean)
 
     ''' <summary>
     ''' The Lager and Manuell delegates repeat the Import signatures exactly. A handler written for
     ''' one family therefore fits all three.
     ''' </summary>
-    <TypeIdentifier("9d9c36dc-45db-49b4-a6f5-ba18619d7c22", "lorroNix.__PalManagerLager_MessageBoxEventHandler")>
     Public Delegate Sub __PalManagerLager_MessageBoxEventHandler(<[In], Out> ByRef lMsg As Integer, <[In], Out, MarshalAs(UnmanagedType.Struct)> ByRef vntData As Object, <[In], Out> ByRef nResult As System.Int16)
-    <TypeIdentifier("9d9c36dc-45db-49b4-a6f5-ba18619d7c22", "lorroNix.__PalManagerLager_ProgressEventHandler")>
     Public Delegate Sub __PalManagerLager_ProgressEventHandler(<[In]> ByVal nProcess As System.Int16, <[In]> ByVal nProcesses As System.Int16, <[In]> ByVal lTick As Integer, <[In]> ByVal lTicks As Integer, <[In], MarshalAs(UnmanagedType.BStr)> ByVal sCurrentStatus As String, <[In], Out> ByRef bAbort As Boolean)
 
-    <TypeIdentifier("9d9c36dc-45db-49b4-a6f5-ba18619d7c22", "lorroNix.__PalManagerManuell_MessageBoxEventHandler")>
     Public Delegate Sub __PalManagerManuell_MessageBoxEventHandler(<[In], Out> ByRef lMsg As Integer, <[In], Out, MarshalAs(UnmanagedType.Struct)> ByRef vntData As Object, <[In], Out> ByRef nResult As System.Int16)
-    <TypeIdentifier("9d9c36dc-45db-49b4-a6f5-ba18619d7c22", "lorroNix.__PalManagerManuell_ProgressEventHandler")>
     Public Delegate Sub __PalManagerManuell_ProgressEventHandler(<[In]> ByVal nProcess As System.Int16, <[In]> ByVal nProcesses As System.Int16, <[In]> ByVal lTick As Integer, <[In]> ByVal lTicks As Integer, <[In], MarshalAs(UnmanagedType.BStr)> ByVal sCurrentStatus As String, <[In], Out> ByRef bAbort As Boolean)
 
 
@@ -44,8 +34,7 @@ Namespace Global.lorroNix
     ''' </summary>
     <ComImport(),
         InterfaceType(ComInterfaceType.InterfaceIsIDispatch),
-        Guid("69D139AE-1A19-49AC-8B51-D13172BCB662"),
-        TypeIdentifier()>
+        Guid("69D139AE-1A19-49AC-8B51-D13172BCB662")>
     Public Interface __PalettenManager
         ''' <summary>
         ''' PreserveSig keeps the raw HRESULT convention for the source, so no exception is thrown
@@ -61,17 +50,13 @@ Namespace Global.lorroNix
     ''' Events declared here attach to the __PalettenManager source interface. Each event name must
     ''' match a member of that interface with the same signature.
     ''' </summary>
-    <ComImport(),
-        ComEventInterface(GetType(__PalettenManager), GetType(__PalettenManager)),
-        TypeIdentifier("9d9c36dc-45db-49b4-a6f5-ba18619d7c22", "lorroNix.__PalettenManager_Event")>
+    <ComEventInterface(GetType(__PalettenManager), GetType(__PalettenManager))>
     Public Interface __PalettenManager_Event
         Event MessageBox As __PalettenManager_MessageBoxEventHandler
         Event Progress As __PalettenManager_ProgressEventHandler
     End Interface
 
-    <TypeIdentifier("9d9c36dc-45db-49b4-a6f5-ba18619d7c22", "lorroNix.__PalettenManager_MessageBoxEventHandler")>
     Public Delegate Sub __PalettenManager_MessageBoxEventHandler(<[In], Out> ByRef lMsg As Integer, <[In], Out, MarshalAs(UnmanagedType.Struct)> ByRef vntData As Object, <[In], Out> ByRef nResult As System.Int16)
-    <TypeIdentifier("9d9c36dc-45db-49b4-a6f5-ba18619d7c22", "lorroNix.__PalettenManager_ProgressEventHandler")>
     Public Delegate Sub __PalettenManager_ProgressEventHandler(<[In]> ByVal nProcess As System.Int16, <[In]> ByVal nProcesses As System.Int16, <[In]> ByVal lTick As Integer, <[In]> ByVal lTicks As Integer, <[In], MarshalAs(UnmanagedType.BStr)> ByVal sCurrentStatus As String, <[In], Out> ByRef bAbort As Boolean)
 
 
@@ -80,8 +65,7 @@ Namespace Global.lorroNix
     ''' slots, and reordering members would call the wrong slot.
     ''' </summary>
     <ComImport(),
-        Guid("FB1A0109-1774-41CD-9DDD-76038A0A551C"),
-        TypeIdentifier()>
+        Guid("FB1A0109-1774-41CD-9DDD-76038A0A551C")>
     Public Interface _obvetorCharge
         <DispId(1745027075)>
         Property charge As <MarshalAs(UnmanagedType.BStr)> String
@@ -101,8 +85,7 @@ Namespace Global.lorroNix
 
 
     <ComImport(),
-        Guid("E65BE50F-696C-4201-AF5D-CD785AE71ED9"),
-        TypeIdentifier()>
+        Guid("E65BE50F-696C-4201-AF5D-CD785AE71ED9")>
     Public Interface _obvetorChargen
         Inherits IEnumerable
 
@@ -140,8 +123,7 @@ Namespace Global.lorroNix
 
 
     <ComImport(),
-        Guid("CE8596A1-893D-4E22-8190-D8B15ECFF456"),
-        TypeIdentifier()>
+        Guid("CE8596A1-893D-4E22-8190-D8B15ECFF456")>
     Public Interface _obvetorIFA
         <DispId(1073938432)>
         Property moMsg As <MarshalAs(UnmanagedType.Interface)> OLAbfIBasic90.AbfMessage
@@ -177,8 +159,7 @@ Namespace Global.lorroNix
 
 
     <ComImport(),
-        Guid("171EE0BC-85D5-42D7-83C4-1D99F3D0BEAB"),
-        TypeIdentifier()>
+        Guid("171EE0BC-85D5-42D7-83C4-1D99F3D0BEAB")>
     Public Interface _obvetorKomBeleg
         ''' <summary>
         ''' This property is read-only through this interface, so callers receive the mixed pallet

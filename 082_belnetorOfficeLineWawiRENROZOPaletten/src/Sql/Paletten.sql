@@ -167,3 +167,15 @@ CREATE TABLE abaTransporteinheiten (
     PRIMARY KEY (Mandant, Transporteinheit)
 )
 GO
+-- Label configurations: one value per row for the article (Kto '') or a customer/supplier account;
+-- Artikelnummer '' holds the company defaults.
+CREATE TABLE abaEtikettenConfig (
+    Mandant smallint NOT NULL,
+    Artikelnummer varchar(50) NOT NULL,
+    AuspraegungID int NOT NULL,
+    Kto varchar(20) NOT NULL,
+    Name varchar(80) NOT NULL,
+    Wert nvarchar(255) NULL,
+    PRIMARY KEY (Mandant, Artikelnummer, AuspraegungID, Kto, Name)
+)
+GO

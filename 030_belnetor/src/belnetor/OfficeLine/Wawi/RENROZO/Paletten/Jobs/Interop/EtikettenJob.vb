@@ -1325,7 +1325,7 @@ Public Class EtikettenJob
                                          oChargenRealObject, oSerienNrRealObject,
                                          cMengeBasisManuell,
                                          lAnzahlIEKartonProLageManuell, lAnzahlLagenManuell,
-                                         bIstAnbruchPalette, sLfdNummerInFA, lSchichtID,
+                                         bIstAnbruchPalette, sLfdNummerInCharge, sLfdNummerInFA, lSchichtID,
                                          oLadungstraegerRealObject, colLagentrennerRealObject,
                                          colUserDefinedPropertiesPalRealObj, colUserDefinedPropertiesPalPosRealObj)
 

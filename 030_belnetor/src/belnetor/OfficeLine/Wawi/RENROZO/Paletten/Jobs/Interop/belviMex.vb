@@ -238,7 +238,7 @@ Implements IPalRueckmeldungen
 
     Public Overloads Function GetEnumerator() As System.Collections.IEnumerator Implements belviMex.IPalRueckmeldungen.GetEnumerator
         If _realCollection Is Nothing Then
-            ' Not supported
+            _realCollection = New belnetor.OfficeLine.Wawi.RENROZO.Paletten.Jobs.PalettenRueckmeldungen
         End If
         Return Me.GetEnumerator1()
     End Function
@@ -252,7 +252,7 @@ Implements IPalRueckmeldungen
     Public Overloads Sub Add(ByVal Item As belviMex.IPalRueckmeldung) Implements belviMex.IPalRueckmeldungen.Add
         If Item Is Nothing Then Throw New ArgumentNullException("IPalRueckmeldung")
         If _realCollection Is Nothing Then
-            ' Not supported
+            _realCollection = New belnetor.OfficeLine.Wawi.RENROZO.Paletten.Jobs.PalettenRueckmeldungen
         End If
         ' Only this assembly's PalettenRueckmeldung is accepted; other IPalRueckmeldung
         ' implementations throw InvalidCastException. The business entry is what gets stored.
@@ -289,7 +289,7 @@ Implements IPalRueckmeldungen
     Protected Overrides ReadOnly Property GetRealList() As System.Collections.Generic.IList(Of belnetor.OfficeLine.Wawi.RENROZO.Paletten.Jobs.PalettenRueckmeldung)
         Get
             If _realCollection Is Nothing Then
-                ' Not supported
+                _realCollection = New belnetor.OfficeLine.Wawi.RENROZO.Paletten.Jobs.PalettenRueckmeldungen
             End If
             Return _realCollection
         End Get
@@ -826,7 +826,7 @@ Public Class VerarbeitenManager
     ''' into e.Abort after the call. That lets a COM client cancel the running job.
     ''' </summary>
     Private Sub _realObject_Progress(sender As Object, e As belnetor.OfficeLine.Integration.ProgressEventArgs) Handles _realObject.Progress
-        RaiseEvent Progress1(e.Tick, e.Ticks, e.CurrentStatus, e.Abort)
+        RaiseEvent Progress(e.Tick, e.Ticks, e.CurrentStatus, e.Abort)
     End Sub
 
 

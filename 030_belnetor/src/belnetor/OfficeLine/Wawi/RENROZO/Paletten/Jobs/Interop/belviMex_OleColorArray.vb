@@ -151,7 +151,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten.Jobs.Interop
             ' oLt must be the jallaRexPos wrapper from the
             ' belnetor.OfficeLine.Wawi.RENROZO.Paletten.Interop namespace, because it is unwrapped by
             ' DirectCast before the call.
-            belnetor.OfficeLine.Wawi.RENROZO.Paletten.EtikettenConfigDataProvider.SetLadungstraeger(DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, DirectCast(config, EtikettenConfig).GetRealObject, DirectCast(oLt, belnetor.OfficeLine.Wawi.RENROZO.Paletten.Interop.jallaRexPos).GetRealObject)
+            Return belnetor.OfficeLine.Wawi.RENROZO.Paletten.EtikettenConfigDataProvider.SetLadungstraeger(DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, DirectCast(config, EtikettenConfig).GetRealObject, DirectCast(oLt, belnetor.OfficeLine.Wawi.RENROZO.Paletten.Interop.jallaRexPos).GetRealObject)
 
         End Function
 
@@ -165,7 +165,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten.Jobs.Interop
 
             Sagede.Core.Tools.COMInteropHelper.HandleString(sKennzeichen)
 
-            belnetor.OfficeLine.Wawi.RENROZO.Paletten.EtikettenConfigDataProvider.SetLadungstraeger2(DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, DirectCast(config, EtikettenConfig).GetRealObject, sKennzeichen)
+            Return belnetor.OfficeLine.Wawi.RENROZO.Paletten.EtikettenConfigDataProvider.SetLadungstraeger2(DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, DirectCast(config, EtikettenConfig).GetRealObject, sKennzeichen)
 
         End Function
 
@@ -179,7 +179,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten.Jobs.Interop
 
             ' colLt is unwrapped the same way, so the collection must come from the
             ' jallaRexCol wrapper of that namespace.
-            belnetor.OfficeLine.Wawi.RENROZO.Paletten.EtikettenConfigDataProvider.SetLagentrenner(DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, DirectCast(config, EtikettenConfig).GetRealObject, DirectCast(colLt, belnetor.OfficeLine.Wawi.RENROZO.Paletten.Interop.jallaRexCol).GetRealObject)
+            Return belnetor.OfficeLine.Wawi.RENROZO.Paletten.EtikettenConfigDataProvider.SetLagentrenner(DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, DirectCast(config, EtikettenConfig).GetRealObject, DirectCast(colLt, belnetor.OfficeLine.Wawi.RENROZO.Paletten.Interop.jallaRexCol).GetRealObject)
         End Function
 
         ''' <summary>
@@ -192,7 +192,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten.Jobs.Interop
 
             Sagede.Core.Tools.COMInteropHelper.HandleString(sKennzeichen)
 
-            belnetor.OfficeLine.Wawi.RENROZO.Paletten.EtikettenConfigDataProvider.SetLagentrenner2(DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, DirectCast(config, EtikettenConfig).GetRealObject, sKennzeichen)
+            Return belnetor.OfficeLine.Wawi.RENROZO.Paletten.EtikettenConfigDataProvider.SetLagentrenner2(DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, DirectCast(config, EtikettenConfig).GetRealObject, sKennzeichen)
 
         End Function
 
