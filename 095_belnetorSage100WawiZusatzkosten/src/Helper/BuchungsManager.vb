@@ -122,11 +122,11 @@ Namespace belnetor.Sage100.Wawi.Zusatzkosten.Helper
             Return ok
         End Function
 
-        ''' <summary>The release bookings stored with the posting entry, with their release postings.</summary>
+        ''' <summary>The release bookings stored with the posting entry (all of the entry when erfassungsId is 0), with their release postings.</summary>
         Public Sub ReadAufloesungsbuchungenFromBuchungserfassung(erfassungTan As Integer, erfassungsId As Integer)
             _buchungen.Clear()
             Aufloesungen.Clear()
-            For Each b In ZusatzkostenRueckstellungenData.ReadBuchungen(_mandant, "ErfassungTan = @p1 AND ErfassungsId = @p2", erfassungTan, erfassungsId)
+            For Each b In ZusatzkostenRueckstellungenData.ReadBuchungen(_mandant, "ErfassungTan = @p1" & If(erfassungsId = 0, "", " AND ErfassungsId = @p2"), erfassungTan, erfassungsId)
                 Dim r = ZusatzkostenRueckstellungenData.Get(Of ZusatzkostenRueckstellungenItem)(_mandant, b.RueckstellungId, False)
                 _buchungen.Add(b)
                 Aufloesungen.Add(NeueBuchung(If(r Is Nothing, "", r.Gegenkonto), If(Buchung Is Nothing, "", Buchung.Konto), b.BetragEw, b.Buchungsdatum, "Auflösung Rückstellung " & If(r Is Nothing, "", r.Kostenart)))
