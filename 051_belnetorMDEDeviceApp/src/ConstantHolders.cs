@@ -67,7 +67,8 @@ namespace belnetor.MDE.Device.App
         public static class Sonstige
         {
             public const string Ziellagerplatz = "Ziellagerplatz";
-            public const string Mitarbeiter_Globaler_Platzhalter = "*";
+            /// <summary>The administrator entry of the operator list (text 39 of resource "*", as the login compares it).</summary>
+            public static string Mitarbeiter_Globaler_Platzhalter { get { return Strings.String("*", 39).String; } }
         }
     }
 

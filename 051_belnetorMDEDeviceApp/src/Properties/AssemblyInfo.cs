@@ -1,0 +1,4 @@
+using System.Runtime.CompilerServices;
+
+// The device app's tests call its internal classes (ActivityLog, CustomCertificatePolicy).
+[assembly: InternalsVisibleTo("MdeDevice.Tests")]
