@@ -69,7 +69,9 @@ namespace belnetor.MDE.Device.App {
 
     [XmlRoot(ElementName = "GetAliasListResponse", Namespace = "http://tempuri.org/")]
     public class GetAliasListResponse {
-        [XmlElement(Namespace = "http://tempuri.org/", Order = 0)]
+        // The service host (Mono's WCF) writes list items in the data-contract arrays namespace.
+        [XmlArray(Namespace = "http://tempuri.org/", Order = 0)]
+        [XmlArrayItem(Namespace = "http://schemas.microsoft.com/2003/10/Serialization/Arrays")]
         public string[] GetAliasListResult;
     }
 
@@ -101,7 +103,8 @@ namespace belnetor.MDE.Device.App {
         public string alias;
         [XmlElement(Namespace = "http://tempuri.org/", Order = 1)]
         public string storageProcedure;
-        [XmlElement(Namespace = "http://tempuri.org/", Order = 2)]
+        [XmlArray(Namespace = "http://tempuri.org/", Order = 2)]
+        [XmlArrayItem(Namespace = "http://tempuri.org/")]
         public SqlParameter[] parameters;
 
         public ExecuteSpRequest() {
