@@ -15,23 +15,25 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
         ''' <summary>Applies the stored values of one level onto the configuration; False when none are stored.</summary>
         Private Shared Function Anwenden(mandant As Mandant, config As EtikettenConfig, artikelnummer As String, auspraegungId As Integer, kto As String) As Boolean
             Dim props = EtikettenConfig.Werte().ToDictionary(Function(p) p.Name, StringComparer.OrdinalIgnoreCase)
-            Dim gefunden = False
+            Dim zeilen As New List(Of KeyValuePair(Of String, String))
             Using r = Cmd(mandant, "SELECT Name, Wert FROM abaEtikettenConfig WHERE Mandant = @Mandant AND Artikelnummer = @p0 AND AuspraegungID = @p1 AND Kto = @p2", artikelnummer, auspraegungId, kto).ExecuteReader()
                 While r.Read()
-                    gefunden = True
-                    Dim name = r.GetString("Name"), wert = r.GetString("Wert")
-                    If name = "Ladungstraeger" Then
-                        SetLadungstraeger2(mandant, config, wert)
-                    ElseIf name = "Lagentrenner" Then
-                        SetLagentrenner2(mandant, config, wert)
-                    ElseIf props.ContainsKey(name) Then
-                        Dim p = props(name)
-                        Dim typ = If(p.PropertyType.IsEnum, [Enum].GetUnderlyingType(p.PropertyType), p.PropertyType)
-                        p.SetValue(config, Convert.ChangeType(wert, typ, CultureInfo.InvariantCulture), Nothing)
-                    End If
+                    zeilen.Add(New KeyValuePair(Of String, String)(r.GetString("Name"), r.GetString("Wert")))
                 End While
             End Using
-            Return gefunden
+            For Each z In zeilen
+                Dim name = z.Key, wert = z.Value
+                If name = "Ladungstraeger" Then
+                    SetLadungstraeger2(mandant, config, wert)
+                ElseIf name = "Lagentrenner" Then
+                    SetLagentrenner2(mandant, config, wert)
+                ElseIf props.ContainsKey(name) Then
+                    Dim p = props(name)
+                    Dim typ = If(p.PropertyType.IsEnum, [Enum].GetUnderlyingType(p.PropertyType), p.PropertyType)
+                    p.SetValue(config, Convert.ChangeType(wert, typ, CultureInfo.InvariantCulture), Nothing)
+                End If
+            Next
+            Return zeilen.Count > 0
         End Function
 
         Private Shared Sub Speichern(mandant As Mandant, config As EtikettenConfig, kto As String, namen As IEnumerable(Of String))

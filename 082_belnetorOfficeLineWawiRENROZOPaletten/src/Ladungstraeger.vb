@@ -1,5 +1,6 @@
 ' Own package belnetor.OfficeLine.Wawi.RENROZO.Paletten: load carriers (pallet boards, boxes) and
-' layer separators booked with a pallet or a document; master data in abaLadungstraeger.
+' layer separators booked with a pallet or a document; master data in abaLadungstraeger. A carrier
+' made for a pallet is that pallet's carrier.
 Imports Sagede.OfficeLine.Engine
 Imports belnetor.OfficeLine.Integration.Paletten
 
@@ -16,6 +17,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
             AnzahlFaktor = 1
             GewichtsFaktor = 1D
             RowGuid = System.Guid.NewGuid().ToString()
+            If palette IsNot Nothing AndAlso typ = PalettenEnum.Ladungstraegertyp.Ladungstraeger Then palette.Ladungstraeger = Me
         End Sub
 
         Public ReadOnly Property Mandant As Mandant

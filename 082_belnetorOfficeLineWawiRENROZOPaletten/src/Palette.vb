@@ -91,11 +91,11 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
             RFID = New RFID().GetRFID_SSCC96(Mandant, PalId, Errors)
         End Sub
 
-        ''' <summary>The sum of the lines' weights.</summary>
+        ''' <summary>Net and gross weight of the lines; the carrier's weight is the tare, counted into the gross weight.</summary>
         Public Sub RecalcGewichte()
-            Nettogewicht = Positionen.OfType(Of PalettePosition)().Sum(Function(p) p.Nettogewicht)
-            Bruttogewicht = Positionen.OfType(Of PalettePosition)().Sum(Function(p) p.Bruttogewicht)
             If Ladungstraeger IsNot Nothing Then Taragewicht = Ladungstraeger.Gewicht * Math.Max(1, Ladungstraeger.Anzahl)
+            Nettogewicht = Positionen.OfType(Of PalettePosition)().Sum(Function(p) p.Nettogewicht)
+            Bruttogewicht = Positionen.OfType(Of PalettePosition)().Sum(Function(p) p.Bruttogewicht) + Taragewicht
         End Sub
 
         Public Overrides Function ToString() As String

@@ -44,6 +44,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
         ''' <summary>The stored pallet with its lines and batches; Nothing when there is none.</summary>
         Public Shared Function Load(mandant As Mandant, versandeinheit As String, belegjahr As Short) As Palette
             Dim pal As Palette = Nothing
+            Dim kz As String, anzahl As Integer
             Using r = Cmd(mandant, "SELECT * FROM abaPaletten WHERE Mandant = @Mandant AND Versandeinheit = @p0 AND Belegjahr = @p1", versandeinheit, belegjahr).ExecuteReader()
                 If Not r.Read() Then Return Nothing
                 pal = New Palette(mandant, r.GetString("Versandeinheit"), r.GetInt16("Belegjahr"))
@@ -69,13 +70,13 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
                 pal.PalettenEtikettenJob = r.GetInt32("PalettenEtikettenJob")
                 pal.ProdAuftragNummer = r.GetInt32("ProdAuftragNummer")
                 pal.RFID = r.GetString("RFID")
-                Dim kz = r.GetString("Ladungstraeger")
-                If kz <> "" Then
-                    pal.Ladungstraeger = New Ladungstraeger(mandant, PalettenEnum.Ladungstraegertyp.Ladungstraeger, pal)
-                    LadungstraegerDataProvider.LoadLadungstraeger(mandant, pal.Ladungstraeger, kz)
-                    pal.Ladungstraeger.Anzahl = r.GetInt32("LadungstraegerAnzahl")
-                End If
+                kz = r.GetString("Ladungstraeger")
+                anzahl = r.GetInt32("LadungstraegerAnzahl")
             End Using
+            If kz <> "" Then
+                LadungstraegerDataProvider.LoadLadungstraeger(mandant, New Ladungstraeger(mandant, PalettenEnum.Ladungstraegertyp.Ladungstraeger, pal), kz)
+                pal.Ladungstraeger.Anzahl = anzahl
+            End If
             Using r = Cmd(mandant, "SELECT * FROM abaPalettenPositionen WHERE Mandant = @Mandant AND Versandeinheit = @p0 AND Belegjahr = @p1 ORDER BY StID", versandeinheit, belegjahr).ExecuteReader()
                 While r.Read()
                     Dim pos As New PalettePosition(mandant, pal.Errors)

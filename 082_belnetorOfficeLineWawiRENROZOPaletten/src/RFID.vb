@@ -1,6 +1,6 @@
 ' Own package belnetor.OfficeLine.Wawi.RENROZO.Paletten: the pallet's NVE as SSCC-96 RFID tag (EPC
 ' tag data standard): header 0x31, filter (3 bits), partition (3 bits), company prefix and serial
-' reference (extension digit + pallet number) in 58 bits split by the partition, 25 bits unallocated.
+' reference (extension digit + pallet number) in 58 bits split by the partition, 24 bits unallocated.
 Imports System.Numerics
 Imports Sagede.OfficeLine.Engine
 Imports Sagede.OfficeLine.Shared
@@ -10,7 +10,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
     Public Class RFID
 
         Public Const Header As Integer = &H31
-        ''' <summary>Filter value for a shipping unit.</summary>
+        ''' <summary>The filter value written into the tag.</summary>
         Public Const FilterValue As Integer = 2
 
         ' partition -> (company prefix bits, digits)
@@ -33,7 +33,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
             wert = (wert << 3) Or p
             wert = (wert << PrefixBits(p)) Or BigInteger.Parse(prefix)
             wert = (wert << (58 - PrefixBits(p))) Or BigInteger.Parse(serial)
-            wert = wert << 25
+            wert = wert << 24
             Return wert.ToString("X25").Substring(1)
         End Function
 
@@ -62,9 +62,9 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
             header = h.ToString("X2")
             filterValue = CInt((wert >> 85) And 7).ToString()
             partition = p.ToString()
-            companyPrefix = ((wert >> (25 + serialBits)) And ((BigInteger.One << PrefixBits(p)) - 1)).ToString().PadLeft(PrefixDigits(p), "0"c)
-            serialNumber = ((wert >> 25) And ((BigInteger.One << serialBits) - 1)).ToString().PadLeft(17 - PrefixDigits(p), "0"c)
-            unallocated = (wert And ((BigInteger.One << 25) - 1)).ToString()
+            companyPrefix = ((wert >> (24 + serialBits)) And ((BigInteger.One << PrefixBits(p)) - 1)).ToString().PadLeft(PrefixDigits(p), "0"c)
+            serialNumber = ((wert >> 24) And ((BigInteger.One << serialBits) - 1)).ToString().PadLeft(17 - PrefixDigits(p), "0"c)
+            unallocated = (wert And ((BigInteger.One << 24) - 1)).ToString()
         End Sub
 
         ''' <summary>A company prefix for SSCC-96 has 6 to 12 digits.</summary>
