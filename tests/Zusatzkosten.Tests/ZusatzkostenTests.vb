@@ -183,6 +183,9 @@ Public Class ZusatzkostenTests
         Assert.Equal("IMPORT", bereiche.LoadItem(_man, bereich.lID).sBereich)
         bereiche.DeleteItem(_man, bereich.lID)
         Assert.Null(bereiche.LoadItem(_man, bereich.lID))
+
+        _db.Execute("Zusatzkosten", "INSERT INTO KHKVersandarten (Mandant, Versandart, Versender) VALUES (1, 'SPED', 'K72000')")
+        Assert.Equal("K72000", New Facade.ZusatzkostenDivDataprovider().LookupVersandartVersender(_man, "SPED"))
     End Sub
 
     <Fact>
