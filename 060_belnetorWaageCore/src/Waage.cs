@@ -116,11 +116,11 @@ namespace belnetor.Waage.Core
 
         public int WaageId { get; private set; }
         public short Decimalstellen { get; set; }
+        public string Masseneinheit { get; set; }
+        public decimal MaxGewicht { get; set; }
 
         /// <summary>Where the weighings are logged (abaWaageProtokoll); none without.</summary>
         internal IDbConnection Connection { get; set; }
-        public string Masseneinheit { get; set; }
-        public decimal MaxGewicht { get; set; }
 
         public event EventHandler<WaageNotificationEventArgs> NotificationRecieved;
 
@@ -129,7 +129,7 @@ namespace belnetor.Waage.Core
             return Send("TARA " + Num(tara));
         }
 
-        /// <summary>Reads the weight; with <paramref name="tara"/> the scale tares first.</summary>
+        /// <summary>Reads the weight: net of the tare with <paramref name="tara"/>, else gross; logged under <paramref name="protokolId"/> (the memory slot of the scale code).</summary>
         public WaageReply Wiegen(bool tara, int protokolId, string memo, string machineID, long mdeBelID, int mdeBelPosID)
         {
             return Protokollieren(Send("WIEGEN " + Flag(tara)), protokolId, memo, machineID, mdeBelID, mdeBelPosID);
