@@ -1,4 +1,3 @@
-Imports System.Runtime.CompilerServices
 Imports Sagede.OfficeLine.Rewe.Buchungsautomat
 
 Namespace belnetor.Sage100.Wawi.Zusatzkosten.Entities
@@ -41,6 +40,7 @@ Namespace belnetor.Sage100.Wawi.Zusatzkosten.Entities
         Inherits StammdatenItem
         Implements IKeyedItem
 
+        Private ReadOnly _key As String = Guid.NewGuid().ToString()
         Public Property RueckstellungId As Integer
         Public Property ErfassungTan As Integer
         Public Property ErfassungsId As Integer
@@ -51,7 +51,7 @@ Namespace belnetor.Sage100.Wawi.Zusatzkosten.Entities
 
         Public ReadOnly Property CollectionKey As String Implements IKeyedItem.CollectionKey
             Get
-                Return RueckstellungId & "|" & RuntimeHelpers.GetHashCode(Me)
+                Return RueckstellungId & "|" & _key
             End Get
         End Property
 
@@ -65,11 +65,12 @@ Namespace belnetor.Sage100.Wawi.Zusatzkosten.Entities
     Public Class BuchungsItem
         Implements IKeyedItem
 
+        Private ReadOnly _key As String = Guid.NewGuid().ToString()
         Public Property Buchung As Buchung
 
         Public ReadOnly Property CollectionKey As String Implements IKeyedItem.CollectionKey
             Get
-                Return RuntimeHelpers.GetHashCode(Me).ToString()
+                Return _key
             End Get
         End Property
 
