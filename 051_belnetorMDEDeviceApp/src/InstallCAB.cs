@@ -9,6 +9,7 @@ namespace belnetor.MDE.Device.App
         /// Laid out field by field like the native PROCESS_INFORMATION structure; CreateProcess
         /// fills it, and the handles it returns must be closed by the caller.
         /// </summary>
+        [StructLayout(LayoutKind.Sequential)]
         public class ProcessInfo
         {
             public IntPtr hProcess;

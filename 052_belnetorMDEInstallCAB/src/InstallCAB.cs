@@ -11,6 +11,7 @@ namespace belnetor.MDE.InstallCAB
         /// <summary>
         /// Keep the field order as is, because CreateProcess fills these four values in this order.
         /// </summary>
+        [StructLayout(LayoutKind.Sequential)]
         public class ProcessInfo
         {
             public IntPtr hProcess;
