@@ -77,6 +77,27 @@ Public Class ZusatzkostenTests
     End Sub
 
     <Fact>
+    Public Sub PriceListOfTheCreditorsZoneGivesTheUnitPriceOfTheTierReached()
+        _db.Execute("Zusatzkosten", "INSERT INTO abaZkArten (Mandant, Id, Kostenart, Aktiv, MitRueckstellung, Preisfindung, Zuordnungsart, Umlageverfahren) VALUES (1, 0, 'FRPL', 1, 0, 2, 0, 0)")
+        _db.Execute("Zusatzkosten", "INSERT INTO abaZkKredZonen (Mandant, Id, Kreditor, Zone) VALUES (1, 901, 'K73000', 'Z1')")
+        _db.Execute("Zusatzkosten", "INSERT INTO abaZkKredZonenPreislisten (Mandant, Id, ZonenId, GueltigVon, Preiseinheit) VALUES (1, 901, 901, '2020-01-01', 2), (1, 902, 901, '2099-01-01', 2)")
+        _db.Execute("Zusatzkosten", "INSERT INTO abaZkKredZonenPreislistenPos (Mandant, Id, PreislistenId, Kostenart, AbMenge, Einzelpreis) VALUES " &
+                    "(1, 901, 901, 'FRPL', 0, 5), (1, 902, 901, 'FRPL', 500, 4), (1, 903, 902, 'FRPL', 0, 9)")
+        Dim beleg = _db.NeuerBeleg({100D, 1D, 0D}, {500D, 5D, 0D})
+        Dim manager As New Facade.ZusatzkostenManager()
+        Dim zk = manager.oInitBelegZusatzkosten(_man, New BelegI.AbfBeleg(beleg))
+        Dim fracht = manager.oAddBelegZusatzkostenItem(_man, New BelegI.AbfBeleg(beleg), "FRPL", zk)
+        Assert.False(fracht.bMitRahmenvertrag)
+        fracht.sKreditor = "K73000"
+        Assert.True(manager.bRecalcZusatzkosten(_man, zk, New BelegI.AbfBeleg(beleg)))
+        ' Value 600 reaches the tier from 500 of the list valid today: 4 per 100.
+        Assert.True(fracht.bMitRahmenvertrag)
+        Assert.Equal(4D, fracht.cBetrag)
+        Assert.Equal(100, fracht.lPreisquotient)
+        Assert.Equal(24D, fracht.cGesamtBetragEW)
+    End Sub
+
+    <Fact>
     Public Sub ValidationFindsSplitDifferencesAndUnknownCreditors()
         Dim beleg = _db.NeuerBeleg({0D, 1D, 0D})
         Dim manager As New Facade.ZusatzkostenManager()
