@@ -79,6 +79,7 @@ namespace MdeSyncConfig.Tests
                     var tables = install.Names(db, "SELECT name FROM sys.tables");
                     Assert.Subset(tables.ToHashSet(), new[] { "abaSysSyncTables", "abaMdeBrowser", "abaMdeBrowserFields", "abaSysMessages", "abaSysStrings", "abaEigenschaften" }.ToHashSet());
                     Assert.Contains("abaGetInsertsSQLite", install.Names(db, "SELECT name FROM sys.objects"));
+                    Assert.Equal(new[] { "abaEigenschaften", "abaSysMessages", "abaSysStrings" }, install.Names(db, "SELECT article FROM abaSysSyncTables WHERE app = 'mde' ORDER BY article"));
                 }
                 Assert.DoesNotContain("abaSysMessages", install.Names("MDEGlobal", "SELECT name FROM sys.tables"));
             }

@@ -16,3 +16,9 @@ BEGIN
     )
 END
 GO
+-- The device reads abaEigenschaften from its own database, which is built from the 'mde' rows of abaSysSyncTables.
+IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'abaEigenschaften')
+BEGIN
+    INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'abaEigenschaften', 0)
+END
+GO

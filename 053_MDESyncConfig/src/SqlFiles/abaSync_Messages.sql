@@ -13,3 +13,9 @@ BEGIN
     )
 END
 GO
+-- The device reads abaSysMessages from its own database, which is built from the 'mde' rows of abaSysSyncTables.
+IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'abaSysMessages')
+BEGIN
+    INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'abaSysMessages', 0)
+END
+GO

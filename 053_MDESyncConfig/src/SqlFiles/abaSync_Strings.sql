@@ -10,3 +10,9 @@ BEGIN
     )
 END
 GO
+-- The device reads abaSysStrings from its own database, which is built from the 'mde' rows of abaSysSyncTables.
+IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'abaSysStrings')
+BEGIN
+    INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'abaSysStrings', 0)
+END
+GO
