@@ -134,7 +134,7 @@ Public Class ArtikelRueckmeldungCol
 
         Get
             If _realObject Is Nothing Then
-                _realObject = Nothing
+                _realObject = New belnetor.OfficeLine.Wawi.RENROZO.PPS.ArtikelRueckmeldungCol()
             End If
 
             Return _realObject

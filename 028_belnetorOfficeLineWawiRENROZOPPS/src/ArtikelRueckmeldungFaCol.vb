@@ -19,6 +19,7 @@ Public Class ArtikelRueckmeldungFaCol
     Public Sub New()
 
         MyBase.New()
+        _realObject = New belnetor.OfficeLine.Wawi.RENROZO.PPS.ArtikelRueckmeldungFaCol()
     End Sub
 
     Public Sub New(ByVal realObject As belnetor.OfficeLine.Wawi.RENROZO.PPS.ArtikelRueckmeldungFaCol)
@@ -131,7 +132,7 @@ Public Class ArtikelRueckmeldungFaCol
 
         Get
             If _realObject Is Nothing Then
-                _realObject = Nothing
+                _realObject = New belnetor.OfficeLine.Wawi.RENROZO.PPS.ArtikelRueckmeldungFaCol()
             End If
 
             Return _realObject

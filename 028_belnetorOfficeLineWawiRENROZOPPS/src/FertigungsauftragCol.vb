@@ -92,7 +92,7 @@ Public Class FertigungsauftragCol
     Protected Overrides ReadOnly Property GetRealList As System.Collections.Generic.IList(Of belnetor.OfficeLine.Wawi.RENROZO.PPS.braraLia)
         Get
             If _realObject Is Nothing Then
-                _realObject = Nothing
+                _realObject = New belnetor.OfficeLine.Wawi.RENROZO.PPS.FertigungsauftragCol()
             End If
 
             Return _realObject

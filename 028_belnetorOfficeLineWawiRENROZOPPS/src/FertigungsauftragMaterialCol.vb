@@ -32,7 +32,7 @@ Public Class FertigungsauftragMaterialCol
   End Function
 
 
-  Public Shadows ReadOnly Property Item(ByVal index As Integer) As brileVo.abaFaMaterial Implements brileVo._abaFAMaterialCol.Item
+  Public Shadows ReadOnly Property Item(ByVal index As Integer) As brileVo.rendaTroMaterial Implements brileVo._abaFAMaterialCol.Item
     Get
       Return MyBase.Item(index)
     End Get
@@ -43,11 +43,11 @@ Public Class FertigungsauftragMaterialCol
   ''' The item must be this assembly's FertigungsauftragMaterial wrapper. Any other implementation
   ''' of the interface fails the DirectCast, and Nothing fails on GetRealObject.
   ''' </summary>
-  Public Sub Add(ByVal item As brileVo.abaFaMaterial) Implements brileVo._abaFAMaterialCol.Add
+  Public Sub Add(ByVal item As brileVo.rendaTroMaterial) Implements brileVo._abaFAMaterialCol.Add
     Me._realObject.Add(DirectCast(item, FertigungsauftragMaterial).GetRealObject)
   End Sub
 
-  Public Sub AddWithKey(ByVal Item As brileVo.abaFaMaterial, ByVal key As String) Implements brileVo._abaFAMaterialCol.AddWithKey
+  Public Sub AddWithKey(ByVal Item As brileVo.rendaTroMaterial, ByVal key As String) Implements brileVo._abaFAMaterialCol.AddWithKey
     ' The key is written onto the wrapped item before Add, so it stays set even if Add throws.
     DirectCast(Item, FertigungsauftragMaterial).GetRealObject.CollectionKey = key
     Me._realObject.Add(DirectCast(Item, FertigungsauftragMaterial).GetRealObject)
@@ -59,7 +59,7 @@ Public Class FertigungsauftragMaterialCol
     End Get
   End Property
 
-  Public Function ItemByKey(ByVal key As Integer) As brileVo.abaFaMaterial Implements brileVo._abaFAMaterialCol.ItemByKey
+  Public Function ItemByKey(ByVal key As Integer) As brileVo.rendaTroMaterial Implements brileVo._abaFAMaterialCol.ItemByKey
     ' Every call returns a new wrapper, so two lookups of the same item give different COM
     ' objects.
     Return New FertigungsauftragMaterial(Me._realObject.Item(key))
@@ -87,7 +87,7 @@ Public Class FertigungsauftragMaterialCol
   Protected Overrides ReadOnly Property GetRealList() As Collections.Generic.IList(Of Wawi.RENROZO.PPS.FertigungsauftragMaterial)
     Get
       If Me._realObject Is Nothing Then
-        Me._realObject = Nothing
+        Me._realObject = New belnetor.OfficeLine.Wawi.RENROZO.PPS.FertigungsauftragMaterialCol()
       End If
       Return Me._realObject
     End Get

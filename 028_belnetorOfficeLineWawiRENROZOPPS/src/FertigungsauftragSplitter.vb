@@ -59,7 +59,7 @@ Public Class FertigungsauftragSplitter
     Me._realObject.SplitPrepare(Factor, teilerModus)
   End Sub
 
-  Public ReadOnly Property FaBelege() As brileVo.abaFaCol Implements brileVo._FertigungsauftragSplitter.FaBelege
+  Public ReadOnly Property FaBelege() As brileVo.rendaTroCol Implements brileVo._FertigungsauftragSplitter.FaBelege
     Get
       ' Every read wraps the current order list in a new FertigungsauftragCol.
       Return New FertigungsauftragCol(Me._realObject.FaBelege)

@@ -35,10 +35,10 @@ Public Class LagerbestaendeHistorieBuchung
 
 
   ''' <summary>
-  ''' All three arguments are ignored.
+  ''' Reads the booking for the article feedback.
   ''' </summary>
   Public Sub Initialize(ByVal BuchungsID As Integer, ByVal Modus As Short, ByVal Parent As brileVo.ArtikelRueckmeldung) Implements brileVo._LagerbestHistBuchung.Initialize
-    ' Dieser Typ is intern und kann nicht initialisiert werden
+    Me._realObject = New belnetor.OfficeLine.Wawi.RENROZO.PPS.LagerbestaendeHistorieBuchung(BuchungsID, Modus, CType(Parent, ArtikelRueckmeldung).GetRealObject)
   End Sub
 
   Public ReadOnly Property MengeBasis() As Decimal Implements brileVo._LagerbestHistBuchung.MengeBasis

@@ -19,6 +19,7 @@ Public Class LagerbestaendeHistorieBuchungCol
 #Region "Constructor"
 
   Public Sub New()
+    Me._realObject = New belnetor.OfficeLine.Wawi.RENROZO.PPS.LagerbestaendeHistorieBuchungCol()
   End Sub
 
   Public Sub New(ByVal realObject As belnetor.OfficeLine.Wawi.RENROZO.PPS.LagerbestaendeHistorieBuchungCol)
@@ -110,7 +111,7 @@ Public Class LagerbestaendeHistorieBuchungCol
   Protected Overrides ReadOnly Property GetRealList() As System.Collections.Generic.IList(Of Wawi.RENROZO.PPS.LagerbestaendeHistorieBuchung)
     Get
       If Me._realObject Is Nothing Then
-        Me._realObject = Nothing
+        Me._realObject = New belnetor.OfficeLine.Wawi.RENROZO.PPS.LagerbestaendeHistorieBuchungCol()
       End If
       Return Me._realObject
     End Get

@@ -5,5 +5,8 @@ CREATE TABLE KHKPpsFertigungsauftraege (
     Artikelnummer varchar(20) NOT NULL,
     AuspraegungID int NOT NULL DEFAULT 0,
     Menge decimal(21,6) NOT NULL DEFAULT 0,
+    Istmenge decimal(21,6) NOT NULL DEFAULT 0,
+    Status smallint NOT NULL DEFAULT 0,
+    Lagerkennung varchar(20) NOT NULL DEFAULT '',
     PRIMARY KEY (Mandant, FaBelID)
 )
