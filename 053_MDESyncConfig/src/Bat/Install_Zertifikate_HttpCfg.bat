@@ -6,5 +6,5 @@
 file="${URLACL_FILE:-${TMPDIR:-/tmp}/urlacl.txt}"
 touch "$file" || exit 1
 grep -q "^https://+:$2/ " "$file" && { echo "URL reservation add failed, Error: 183 (https://+:$2/ already reserved)" >&2; exit 183; }
-echo "https://+:$2/ user=$USERDOMAIN\\$1 sslcert=0.0.0.0:$2" >> "$file"
+printf '%s\n' "https://+:$2/ user=$1 sslcert=0.0.0.0:$2" >> "$file"
 echo "URL reservation successfully added: https://+:$2/ for $1"
