@@ -9,7 +9,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
 
     Public Class RFID
 
-        Public Const Header As Integer = &H31
+        Public Const HeaderSscc96 As Integer = &H31
         ''' <summary>The filter value written into the tag.</summary>
         Public Const FilterValue As Integer = 2
 
@@ -28,7 +28,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
             End If
             Dim p = Array.IndexOf(PrefixDigits, prefix.Length)
             Dim serial = nve.Substring(0, 1) & nve.Substring(1 + prefix.Length, NveSerialLength(prefix))
-            Dim wert As BigInteger = Header
+            Dim wert As BigInteger = HeaderSscc96
             wert = (wert << 3) Or FilterValue
             wert = (wert << 3) Or p
             wert = (wert << PrefixBits(p)) Or BigInteger.Parse(prefix)
@@ -49,7 +49,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
                 Return
             End If
             Dim h = CInt(wert >> 88)
-            If h <> Header Then
+            If h <> HeaderSscc96 Then
                 errors.AppendError(3001, "Kein SSCC-96-Tag: " & tag)
                 Return
             End If

@@ -1,0 +1,120 @@
+Imports Sagede.OfficeLine.Wawi.BelegEngine
+
+''' <summary>Pallets: created with lines and batches, saved and read back, on a document, stock per bin (facade lorroNix).</summary>
+<Collection("Paletten")>
+Public Class PalettenTests
+
+    Private ReadOnly _f As PalettenFixture
+
+    Public Sub New(f As PalettenFixture)
+        _f = f
+    End Sub
+
+    Private Function NeuerManager() As lorroNix.PalManagerManuell
+        Dim verhalten = _f.Erzeugen(Of lorroNix.BehaviorConfig)("lorroNix.BehaviorConfig")
+        verhalten.Create(_f.Man)
+        Dim manager = _f.Erzeugen(Of lorroNix.PalManagerManuell)("lorroNix.PalManagerManuell")
+        manager.Initialize(_f.Man, verhalten, True)
+        Return manager
+    End Function
+
+    Private Shared Function Charge(c As OLAbfILager90.ChargenEintrag) As Sagede.OfficeLine.Wawi.LagerEngine.ChargenEintrag
+        Return DirectCast(c, Sagede.OfficeLine.Wawi.LagerEngine.Interop90.ChargenEintrag).GetRealObject()
+    End Function
+
+    <Fact>
+    Public Sub Palette_mit_Positionen_und_Chargen_wird_gespeichert_und_geladen()
+        Dim manager = NeuerManager()
+        Dim pal = manager.GetNewPalette("", 0)
+        Dim pos = pal.oAddPosition("A-100", 0)
+        pos.SetMenge(480D, 0)
+        pos.chargen.Add("CH-1", 300D)
+        pos.chargen.Add("CH-2", 180D)
+        pal.oAddPosition("B-200", 0).SetMenge(24D, 0)
+        Assert.True(pal.bSetKunde("D10000"))
+        pal.lLagerPlatzID = 7
+        manager.ExecuteAfterOL()
+        Assert.Equal(0, manager.oErrors.Count)
+
+        Dim geladen = NeuerManager().GetPalette(pal.sVersandeinheit, pal.nBelegjahr)
+        Assert.Equal(pal.sVersandeinheit, geladen.sVersandeinheit)
+        Assert.Equal("D10000", geladen.sKunde)
+        Assert.True(geladen.bIstInBestand)
+        Assert.Equal(7, geladen.lLagerPlatzID)
+        Assert.Equal(2, geladen.Positionen.Count)
+        Dim erste = geladen.Positionen.Item(0)
+        Assert.Equal("A-100", erste.sArtikelnummer)
+        Assert.Equal(480D, erste.cMengeBasis)
+        Assert.Equal({"CH-1", "CH-2"}, {Charge(erste.chargen(0)).Charge, Charge(erste.chargen(1)).Charge})
+        Assert.Equal(180D, Charge(erste.chargen(1)).Menge)
+        Assert.Equal(24D, geladen.Positionen.Item(1).cMengeBasis)
+    End Sub
+
+    <Fact>
+    Public Sub Palette_mit_unbekanntem_Artikel_wird_nicht_gespeichert()
+        Dim manager = NeuerManager()
+        Dim pal = manager.GetNewPalette("", 0)
+        pal.oAddPosition("X-999", 0).SetMenge(5D, 0)
+        manager.ExecuteAfterOL()
+        Assert.True(manager.oErrors.Count > 0)
+        Assert.Null(NeuerManager().GetPalette(pal.sVersandeinheit, pal.nBelegjahr))
+    End Sub
+
+    <Fact>
+    Public Sub Chargen_muessen_die_Menge_der_Position_ergeben()
+        Dim manager = NeuerManager()
+        Dim pal = manager.GetNewPalette("", 0)
+        Dim pos = pal.oAddPosition("A-100", 0)
+        pos.SetMenge(100D, 0)
+        pos.chargen.Add("CH-1", 60D)
+        manager.ExecuteAfterOL()
+        Assert.True(manager.oErrors.Count > 0)
+        Assert.Null(NeuerManager().GetPalette(pal.sVersandeinheit, pal.nBelegjahr))
+    End Sub
+
+    <Fact>
+    Public Sub Bestand_je_Lagerplatz()
+        Dim manager = NeuerManager()
+        Dim pal = manager.GetNewPalette("", 0)
+        pal.oAddPosition("B-200", 0).SetMenge(36D, 0)
+        pal.lLagerPlatzID = 31
+        manager.ExecuteAfterOL()
+        Dim daten = _f.Erzeugen(Of lorroNix.PalettenDataProvider)("lorroNix.PalettenDataProvider")
+        Dim aufPlatz = daten.GetBestand(_f.Man, "B-200", 0, 31, 0D, Nothing, Nothing, 0, lorroNix.PalettenPosRefSortModeEnum.NONE)
+        Assert.Equal(1, aufPlatz.Count)
+        Assert.Equal(36D, aufPlatz.Item(0).MengeBasisBestand)
+        Assert.Equal(pal.sVersandeinheit, aufPlatz.Item(0).Versandeinheit)
+        Assert.Equal(0, daten.GetBestand(_f.Man, "B-200", 0, 32, 0D, Nothing, Nothing, 0, lorroNix.PalettenPosRefSortModeEnum.NONE).Count)
+    End Sub
+
+    <Fact>
+    Public Sub Paletten_auf_einem_Beleg_werden_gebucht_gefunden_und_entnommen()
+        Dim manager = NeuerManager()
+        Dim pal = manager.GetNewPalette("", 0)
+        pal.oAddPosition("A-100", 0).SetMenge(120D, 0)
+        manager.ExecuteAfterOL()
+
+        Dim beleg As New Beleg(_f.Mandant, OLAbfITool90.AbfErfassungsart.olVerkauf) With {.Kennzeichen = "VL", .A0Empfaenger = "D10000"}
+        Dim belPos As New BelegPosition(beleg) With {.Artikelnummer = "A-100", .Menge = 120D, .MengeBasis = 120D}
+        beleg.Positionen.Add(belPos)
+        Dim oBeleg As OLAbfIBeleg90.AbfBeleg = New Sagede.OfficeLine.Wawi.BelegEngine.Interop90.AbfBeleg(beleg)
+        Dim oPos As OLAbfIBeleg90.AbfBelegPosition = New Sagede.OfficeLine.Wawi.BelegEngine.Interop90.AbfBelegPosition(belPos)
+        Dim basis = _f.Erzeugen(Of lorroNix.BasicFunctions)("lorroNix.BasicFunctions")
+        Dim belegManager = basis.goGetPalettenManager(_f.Man, oBeleg)
+        belegManager.AddPalette2Beleg(pal, oBeleg)
+        belegManager.ExecuteBeforeOL()
+        beleg.Save()
+        belegManager.ExecuteAfterOL()
+
+        Dim daten = _f.Erzeugen(Of lorroNix.PalettenDataProvider)("lorroNix.PalettenDataProvider")
+        Assert.Equal(pal.sVersandeinheit, daten.GetPalettenFromBeleg(_f.Man, oBeleg, True).Item(0).sVersandeinheit)
+        Assert.Equal(1, daten.GetPalettenFromBelegPosition(_f.Man, oPos).Count)
+        Assert.Equal(120D, daten.GetPalRosRefsFromBelegPosition(_f.Man, oPos).Item(0).MengeBasisBestand)
+
+        Dim entnehmen = basis.goGetPalettenManager(_f.Man, oBeleg)
+        entnehmen.ExtractPalette(pal.sVersandeinheit, pal.nBelegjahr, 1, oPos)
+        entnehmen.ExecuteAfterOL()
+        Assert.Equal(0, daten.GetPalettenFromBelegPosition(_f.Man, oPos).Count)
+    End Sub
+
+End Class
