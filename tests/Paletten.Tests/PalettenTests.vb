@@ -61,6 +61,22 @@ Public Class PalettenTests
     End Sub
 
     <Fact>
+    Public Sub Fortschritt_und_Rueckfrage_des_Managers_erreichen_den_Host()
+        Dim verhalten = _f.Erzeugen(Of lorroNix.BehaviorConfig)("lorroNix.BehaviorConfig")
+        verhalten.Create(_f.Man)
+        Dim manager = _f.Erzeugen(Of lorroNix.PalManagerManuell)("lorroNix.PalManagerManuell")
+        manager.Initialize(_f.Man, verhalten, False)
+        Dim fortschritt As New List(Of String), meldungen As New List(Of Integer)
+        AddHandler manager.Progress, Sub(nProcess As Short, nProcesses As Short, lTick As Integer, lTicks As Integer, sCurrentStatus As String, ByRef bAbort As Boolean) fortschritt.Add(sCurrentStatus)
+        AddHandler manager.MessageBox, Sub(ByRef lMsg As Integer, ByRef vntData As Object, ByRef nResult As Short) meldungen.Add(lMsg)
+        Dim pal = manager.GetNewPalette("", 0)
+        pal.oAddPosition("X-999", 0).SetMenge(5D, 0)
+        manager.ExecuteAfterOL()
+        Assert.Equal({pal.sVersandeinheit}, fortschritt.ToArray())
+        Assert.Single(meldungen)
+    End Sub
+
+    <Fact>
     Public Sub Chargen_muessen_die_Menge_der_Position_ergeben()
         Dim manager = NeuerManager()
         Dim pal = manager.GetNewPalette("", 0)
