@@ -43,8 +43,8 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
 
         Private Shared Function Lesen(mandant As Mandant, typen As TrackingEventType(), id As Integer, posId As Integer, erfassungsart As Short) As PalettePosReferenceCollection
             Dim col As New PalettePosReferenceCollection()
-            Dim sql = "SELECT * FROM abaPalettenReferenzen WHERE Mandant = @Mandant AND ReferenzTyp IN (" & String.Join(", ", typen.Select(Function(t) CShort(t).ToString())) & ") AND ReferenzID = @p0 AND Erfassungsart = @p1" & If(posId <> 0, " AND ReferenzPosID = @p2", "")
-            Using r = Cmd(mandant, sql, id, erfassungsart, posId).ExecuteReader()
+            Dim sql = "SELECT * FROM abaPalettenReferenzen WHERE Mandant = @Mandant AND ReferenzTyp IN (@p3, @p4) AND ReferenzID = @p0 AND Erfassungsart = @p1" & If(posId <> 0, " AND ReferenzPosID = @p2", "")
+            Using r = Cmd(mandant, sql, id, erfassungsart, posId, CShort(typen.First()), CShort(typen.Last())).ExecuteReader()
                 While r.Read()
                     Dim ref As New PalettePosReference(r.GetString("Versandeinheit"), r.GetInt16("Belegjahr"), r.GetInt32("StID"), "", 0, r.GetString("Charge"))
                     ref.PlatzId = r.GetInt32("PlatzID")
@@ -72,7 +72,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
         End Function
 
         Public Shared Sub ResetPalPosReferencen(mandant As Mandant, belegPosition As BelegPosition)
-            Ausfuehren(mandant, "DELETE FROM abaPalettenReferenzen WHERE Mandant = @Mandant AND ReferenzTyp IN (1, 4) AND ReferenzID = @p0 AND ReferenzPosID = @p1 AND Erfassungsart = @p2", belegPosition.Parent.Handle, belegPosition.Handle, CShort(belegPosition.Erfassungsart))
+            Ausfuehren(mandant, "DELETE FROM abaPalettenReferenzen WHERE Mandant = @Mandant AND ReferenzTyp IN (@p3, @p4) AND ReferenzID = @p0 AND ReferenzPosID = @p1 AND Erfassungsart = @p2", belegPosition.Parent.Handle, belegPosition.Handle, CShort(belegPosition.Erfassungsart), CShort(BelegTypen(0)), CShort(BelegTypen(1)))
         End Sub
 
         Public Shared Sub ResetPalPosReferencen(mandant As Mandant, buchung As LagerplatzBuchung)
@@ -85,7 +85,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
 
         ''' <summary>Marks the line's references as set by hand (or not), so automatic distribution leaves them.</summary>
         Public Shared Sub RenewPalPosReferencen(mandant As Mandant, belegPosition As BelegPosition, setIstManuell As Boolean)
-            Ausfuehren(mandant, "UPDATE abaPalettenReferenzen SET IstManuell = @p3 WHERE Mandant = @Mandant AND ReferenzTyp IN (1, 4) AND ReferenzID = @p0 AND ReferenzPosID = @p1 AND Erfassungsart = @p2", belegPosition.Parent.Handle, belegPosition.Handle, CShort(belegPosition.Erfassungsart), Flag(setIstManuell))
+            Ausfuehren(mandant, "UPDATE abaPalettenReferenzen SET IstManuell = @p3 WHERE Mandant = @Mandant AND ReferenzTyp IN (@p4, @p5) AND ReferenzID = @p0 AND ReferenzPosID = @p1 AND Erfassungsart = @p2", belegPosition.Parent.Handle, belegPosition.Handle, CShort(belegPosition.Erfassungsart), Flag(setIstManuell), CShort(BelegTypen(0)), CShort(BelegTypen(1)))
         End Sub
 
         ''' <summary>Records what the source took from a pallet line.</summary>

@@ -106,10 +106,10 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
         ''' <summary>The pallets a source moved (abaPalettenReferenzen), each once.</summary>
         Friend Shared Function LoadReferenziert(mandant As Mandant, referenzTyp As TrackingEventType(), referenzId As Integer, referenzPosId As Integer, erfassungsart As Short) As PalettenCollection
             Dim col As New PalettenCollection(mandant, Nothing, Nothing)
-            Dim sql = "SELECT DISTINCT Versandeinheit, Belegjahr FROM abaPalettenReferenzen WHERE Mandant = @Mandant AND ReferenzTyp IN (" & String.Join(", ", referenzTyp.Select(Function(t) CShort(t).ToString())) & ") AND ReferenzID = @p0 AND Erfassungsart = @p1" &
+            Dim sql = "SELECT DISTINCT Versandeinheit, Belegjahr FROM abaPalettenReferenzen WHERE Mandant = @Mandant AND ReferenzTyp IN (@p3, @p4) AND ReferenzID = @p0 AND Erfassungsart = @p1" &
                       If(referenzPosId <> 0, " AND ReferenzPosID = @p2", "") & " ORDER BY Versandeinheit"
             Dim keys As New List(Of Tuple(Of String, Short))
-            Using r = Cmd(mandant, sql, referenzId, erfassungsart, referenzPosId).ExecuteReader()
+            Using r = Cmd(mandant, sql, referenzId, erfassungsart, referenzPosId, CShort(referenzTyp.First()), CShort(referenzTyp.Last())).ExecuteReader()
                 While r.Read()
                     keys.Add(Tuple.Create(r.GetString("Versandeinheit"), r.GetInt16("Belegjahr")))
                 End While
