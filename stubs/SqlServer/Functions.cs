@@ -40,7 +40,9 @@ namespace SqlServerStandIn
                 "WHERE m.type = 'table' AND il.origin <> 'pk' AND ii.key = 1 AND ii.cid >= 0",
             "CREATE TEMP VIEW syscolumns AS SELECT name, object_id AS id, column_id AS colid, system_type_id AS xtype, is_nullable AS isnullable FROM sys_columns",
             "CREATE TEMP VIEW information_schema_tables AS SELECT 'dbo' AS TABLE_SCHEMA, name AS TABLE_NAME, CASE type WHEN 'U' THEN 'BASE TABLE' ELSE 'VIEW' END AS TABLE_TYPE FROM sysobjects WHERE type IN ('U', 'V')",
-            "CREATE TEMP VIEW information_schema_columns AS SELECT 'dbo' AS TABLE_SCHEMA, o.name AS TABLE_NAME, c.name AS COLUMN_NAME, c.column_id AS ORDINAL_POSITION, c.type_name AS DATA_TYPE, " +
+            "CREATE TEMP VIEW information_schema_columns AS SELECT 'dbo' AS TABLE_SCHEMA, o.name AS TABLE_NAME, c.name AS COLUMN_NAME, c.column_id AS ORDINAL_POSITION, " +
+                "type_name(c.user_type_id) AS DATA_TYPE, CASE WHEN c.type_name LIKE '%char%' THEN CASE WHEN c.max_length = -1 THEN -1 WHEN c.type_name LIKE 'n%' THEN c.max_length / 2 ELSE c.max_length END END AS CHARACTER_MAXIMUM_LENGTH, " +
+                "CASE WHEN c.precision > 0 THEN c.precision END AS NUMERIC_PRECISION, CASE WHEN c.precision > 0 THEN c.scale END AS NUMERIC_SCALE, " +
                 "CASE c.is_nullable WHEN 1 THEN 'YES' ELSE 'NO' END AS IS_NULLABLE FROM sys_columns c JOIN sysobjects o ON o.id = c.object_id",
         };
     }
