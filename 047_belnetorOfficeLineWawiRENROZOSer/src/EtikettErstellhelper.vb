@@ -107,7 +107,7 @@ Public Class EtikettErstellhelper
     Public ReadOnly Property SeriennummernDestination() As OLAbfILager90.SeriennummernEintraege Implements abaISerienNr90._EtikettErstellHelper.SeriennummernDestination
         Get
             ' Wraps the real object's destination entries in a new collection on every read.
-            Return New SeriennummernEintragCollection(Me._realObject.SeriennummernDestination)
+            Return New Sagede.OfficeLine.Wawi.LagerEngine.Interop90.SeriennummernEintragCollection(Me._realObject.SeriennummernDestination)
         End Get
     End Property
 

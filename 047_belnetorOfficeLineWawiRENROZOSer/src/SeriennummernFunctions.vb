@@ -440,7 +440,7 @@ Public Class SeriennummernFunctions
     Public Function glSeriennummerCountPaletten(ByVal oMan As OLSysIInterop90.Mandant, ByVal sArtikel As String, ByVal lAuspraegungID As Integer, ByVal sSeriennummer As String, ByVal bFreigabeStatusPruefen As Boolean, ByVal lFreigabeStatus As abaIRueckBasic90.abaFREIGABE_STATUS) As Integer Implements abaISerienNr90._SerienNrFunctions.glSeriennummerCountPaletten
         HandleString(sArtikel)
         HandleString(sSeriennummer)
-        belnetor.OfficeLine.Wawi.RENROZO.Seriennummern.SeriennummernFunctions.SeriennummerCountPaletten(CType(oMan, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, sArtikel, lAuspraegungID, sSeriennummer, bFreigabeStatusPruefen, lFreigabeStatus)
+        Return belnetor.OfficeLine.Wawi.RENROZO.Seriennummern.SeriennummernFunctions.SeriennummerCountPaletten(CType(oMan, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, sArtikel, lAuspraegungID, sSeriennummer, bFreigabeStatusPruefen, lFreigabeStatus)
 
     End Function
 

@@ -4,7 +4,7 @@ Imports Sagede.OfficeLine.Engine
 
 ''' <summary>
 ''' Starts the SQL Server stand-in in this process, creates one database from the host's and the
-''' production engines' table scripts with company 1 and signs in. Each test adds its own rows.
+''' production and serial-number engines' table scripts (and the pallet engine's) with company 1 and signs in. Each test adds its own rows.
 ''' </summary>
 Public Class ProduktionFixture
     Implements IDisposable
@@ -24,7 +24,8 @@ Public Class ProduktionFixture
             End Using
         End Using
         Dim ordner = Path.Combine(Path.GetDirectoryName(GetType(ProduktionFixture).Assembly.Location), "Sql")
-        For Each script In Directory.GetFiles(Path.Combine(ordner, "Tables"), "*.sql").Concat(Directory.GetFiles(ordner, "*.sql"))
+        Dim eigene = {"abaPpsGesamtFm.sql", "abaLagerbestaendeHistorie.sql", "abaLagerbestaendeHistorieBuchungen.sql", "Seriennummern.sql", "Paletten.sql"}
+        For Each script In Directory.GetFiles(Path.Combine(ordner, "Tables"), "*.sql").Concat(eigene.Select(Function(n) Path.Combine(ordner, n)))
             Ausfuehren(File.ReadAllText(script))
         Next
         Session = ApplicationEngine.CreateSession("Produktion", ApplicationToken.Abf, Nothing, New Sagede.Shared.Tools.NamePasswordCredential("sa", ""), SessionBehavior.None)
