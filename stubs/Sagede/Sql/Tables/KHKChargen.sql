@@ -10,5 +10,6 @@ CREATE TABLE KHKChargen (
     FaBelId int NULL,
     SchichtID int NULL,
     FreigabeStatus smallint NOT NULL DEFAULT 0,
+    Bestand decimal(21,6) NOT NULL DEFAULT 0,
     PRIMARY KEY (Mandant, Artikel, AuspraegungID, Charge)
 )

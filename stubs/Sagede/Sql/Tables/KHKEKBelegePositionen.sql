@@ -9,5 +9,7 @@ CREATE TABLE KHKEKBelegePositionen (
     Menge decimal(21,6) NOT NULL,
     MengeBasis decimal(21,6) NOT NULL,
     Mengeneinheit varchar(20) NULL,
+    Charge varchar(30) NOT NULL DEFAULT '',
+    Einzelpreis decimal(21,6) NOT NULL DEFAULT 0,
     PRIMARY KEY (Mandant, BelPosID)
 )

@@ -3,5 +3,7 @@ CREATE TABLE KHKPpsArbeitsplaetze (
     Mandant smallint NOT NULL,
     Arbeitsplatznummer varchar(20) NOT NULL,
     USER_PalettenScannen int NOT NULL DEFAULT 0,
+    Kostensatz decimal(21,6) NOT NULL DEFAULT 0,
+    Lohnkostensatz decimal(21,6) NOT NULL DEFAULT 0,
     PRIMARY KEY (Mandant, Arbeitsplatznummer)
 )

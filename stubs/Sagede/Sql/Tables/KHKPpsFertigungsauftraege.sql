@@ -8,5 +8,6 @@ CREATE TABLE KHKPpsFertigungsauftraege (
     Istmenge decimal(21,6) NOT NULL DEFAULT 0,
     Status smallint NOT NULL DEFAULT 0,
     Lagerkennung varchar(20) NOT NULL DEFAULT '',
+    Beendetdatum datetime NULL,
     PRIMARY KEY (Mandant, FaBelID)
 )

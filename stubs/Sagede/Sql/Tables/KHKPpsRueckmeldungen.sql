@@ -8,5 +8,9 @@ CREATE TABLE KHKPpsRueckmeldungen (
     AuspraegungID int NOT NULL DEFAULT 0,
     Menge decimal(21,6) NOT NULL,
     PlatzID int NOT NULL DEFAULT 0,
-    MaterialZugangArt smallint NOT NULL DEFAULT 0
+    MaterialZugangArt smallint NOT NULL DEFAULT 0,
+    Charge varchar(30) NOT NULL DEFAULT '',
+    Arbeitsplatz varchar(20) NULL,
+    Stunden decimal(21,6) NOT NULL DEFAULT 0,
+    Datum datetime NULL
 )
