@@ -9,7 +9,7 @@ Imports Sagede.OfficeLine.Interop90
 <System.Runtime.InteropServices.ProgId("belteBex.MdeEnum")> _
 <System.Runtime.InteropServices.ComDefaultInterface(GetType(belteBex._MdeEnum))> _
 Public Class MdeEnum
-    Inherits belteBex.MdeEnum
+    Implements belteBex.MdeEnum
 
 #Region "Ctor"
     Private _realObject As belnetor.OfficeLine.Wawi.MDE.MdeEnum

@@ -9,7 +9,7 @@ Imports Sagede.OfficeLine.Interop90
 <System.Runtime.InteropServices.ProgId("belteBex.MdeFrachtzettelHelper")> _
 <System.Runtime.InteropServices.ComDefaultInterface(GetType(belteBex._MdeFrachtzettelHelper))> _
 Public Class MdeMdeFrachtzettelHelper
-    Inherits belteBex.MdeFrachtzettelHelper
+    Implements belteBex.MdeFrachtzettelHelper
 
 #Region "Ctor"
     Private _realObject As MdeFrachtzettelHelper

@@ -1,0 +1,130 @@
+' Engine of the MDE documents (belnetor.OfficeLine.Wawi.MDE): MdeBasicFunctions.
+Namespace belnetor.OfficeLine.Wawi.MDE
+
+    Partial Public Class MdeBasicFunctions
+
+        Public Function AddInExist(oMan As Sagede.OfficeLine.Engine.Mandant, sLibrary As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function HatRENROZO() As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function HatPalettenLizenz(man As Sagede.OfficeLine.Engine.Mandant, silentValidation As Boolean) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function PosGetPaletten(man As Sagede.OfficeLine.Engine.Mandant, pos As Sagede.OfficeLine.Wawi.BelegEngine.BelegPosition) As Object
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function LagerPlatzBuchungGetPaletten(man As Sagede.OfficeLine.Engine.Mandant, buchung As belnetor.OfficeLine.Integration.belnetorLagerplatzBuchung) As Object
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function MDEPfad(man As Sagede.OfficeLine.Engine.Mandant) As String
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function MDE_FUELLZEICHEN_TEXT(man As Sagede.OfficeLine.Engine.Mandant) As String
+            Throw New NotImplementedException()
+        End Function
+        Public Property MDE_FUELLZEICHEN_MATCHCODE As String
+        Public Function AbfBelegartEK(man As Sagede.OfficeLine.Engine.Mandant, belegkennzeichen As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Function AbfBelegartVK(man As Sagede.OfficeLine.Engine.Mandant, belegkennzeichen As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Function OLLagerbewegungsart(man As Sagede.OfficeLine.Engine.Mandant, kennzeichen As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Function AbfBelegartBezeichnung(man As Sagede.OfficeLine.Engine.Mandant, belegkennzeichen As String) As String
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function PPSRueckmeldungstypKennzeichen(lTyp As MdeEnum.PPS_RUECK_TYPEN) As String
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function PPSRueckmeldungstypBezeichnung(lTyp As MdeEnum.PPS_RUECK_TYPEN) As String
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function glPPSRueckmeldungsTyp(kennzeichen As String) As MdeEnum.PPS_RUECK_TYPEN
+            Throw New NotImplementedException()
+        End Function
+        Public Function GetDatumAutomatischeVerarbeitung(man As Sagede.OfficeLine.Engine.Mandant, verursacher As String) As Date
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function MdeProtokollAddRecord(man As Sagede.OfficeLine.Engine.Mandant, jobID As Integer, lProtokollTyp As MdeEnum.MDE_PROTOKOLL_TYPEN, machineID As String, mdeSessionID As Integer, mdeBelegId_long As Object, mdeBelegKennzeichen As String, mdeBelegArt As String, zielBelegkennzeichen As String, zielBelegart As String, belegID As Integer, belegnummer As String, belegdatum As Date, belegjahr As Short, empfaenger As String, matchcode As String, anzahl1 As Integer, anzahl2 As Integer, betrag As Decimal, betrag2 As Decimal, wkz As String, fehlerText As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function FaGetVerursacherID(man As Sagede.OfficeLine.Engine.Mandant, faBelID As Integer, verursacherTyp As String) As Integer
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function BelegartLagerbewegungsrichtung(man As Sagede.OfficeLine.Engine.Mandant, belegkennzeichen As String) As Short
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function KonvertMdeKonto(man As Sagede.OfficeLine.Engine.Mandant, empfaenger As String, konvertToKontoFormatMDE As Boolean) As String
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function VorgangEkGetEmpfaenger(man As Sagede.OfficeLine.Engine.Mandant, vorID As Integer) As String
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function VorgangVkGetEmpfaenger(man As Sagede.OfficeLine.Engine.Mandant, vorID As Integer) As String
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function FileCopy(man As Sagede.OfficeLine.Engine.Mandant, filename As String, destination As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Sub FileDelete(man As Sagede.OfficeLine.Engine.Mandant, filename As String)
+            Throw New NotImplementedException()
+        End Sub
+        Public Shared Function BelegartMitPalettenErfassung(man As Sagede.OfficeLine.Engine.Mandant, beleg As Sagede.OfficeLine.Wawi.BelegEngine.Beleg) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function BelegartMitPalettenErfassung2(man As Sagede.OfficeLine.Engine.Mandant, belegkennzeichen As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function ReadMdeFileInTable(man As Sagede.OfficeLine.Engine.Mandant, sessionID As Integer, mdeBelegArt As String, filename As String, addIn As Object, errors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function TransporteinheitExist(man As Sagede.OfficeLine.Engine.Mandant, nte As String) As Object
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function TransporteinheitSchliessen(man As Sagede.OfficeLine.Engine.Mandant, nte As String, errors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function TransporteinheitErstellen(man As Sagede.OfficeLine.Engine.Mandant, nte As String, ziellagerplatzID As Integer, kennzeichen As String, fahrer As String, errors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function OverFieldSize(man As Sagede.OfficeLine.Engine.Mandant, table As String, field As String, value As String, fehlerString As String, raiseErr As Boolean) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function MdeSollbelegExist(oMan As Sagede.OfficeLine.Engine.Mandant, lReferenzBelId As Integer, sReferenzTyp As String, bSammelbeleg As Boolean, bStatusAll As Boolean, sMdeBelegArt As String, sFilterClause As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function MdeSollbelegPosExist(oMan As Sagede.OfficeLine.Engine.Mandant, lReferenzBelPosId As Integer, lReferenzBelPosStId As Integer, sReferenzTyp As String, bStatusAll As Boolean, sMdeBelegArt As String, sFilterClause As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function glGetOLZielbelegID(man As Sagede.OfficeLine.Engine.Mandant, mdeBelegArt As String, referenzBelId As Integer, arg3 As Object) As Object
+            Throw New NotImplementedException()
+        End Function
+        Public Sub SetDatumAutomatischeVerarbeitung(man As Sagede.OfficeLine.Engine.Mandant, verursacher As String, datum As Date)
+            Throw New NotImplementedException()
+        End Sub
+        Public Shared Function MdeReplaceBezVersandeinheit(man As Sagede.OfficeLine.Engine.Mandant, expression As String) As String
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function TryCommitTrans(man As Sagede.OfficeLine.Engine.Mandant, errors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function GetArtikelPickPlatzID(oMan As Sagede.OfficeLine.Engine.Mandant, sArtikel As String) As Integer
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function CheckDruckprozess(oMan As Sagede.OfficeLine.Engine.Mandant, lDruckprozess As Integer, nDrucktyp As Short, bAutoverarbeiten As Boolean) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function CheckDruckprozesse(oMan As Sagede.OfficeLine.Engine.Mandant, bAutoverarbeiten As Boolean, oErrors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Shared Function DruckprozessOL(oMan As Sagede.OfficeLine.Engine.Mandant, sBelegkennzeichen As String, sFormularvariante As String, lErfassungsart As Sagede.OfficeLine.Wawi.Tools.Erfassungsart, bAutoverarbeiten As Boolean) As Integer
+            Throw New NotImplementedException()
+        End Function
+
+    End Class
+
+End Namespace

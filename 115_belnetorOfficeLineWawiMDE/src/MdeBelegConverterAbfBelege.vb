@@ -1,0 +1,46 @@
+' Engine of the MDE documents (belnetor.OfficeLine.Wawi.MDE): MdeBelegConverterAbfBelege.
+Namespace belnetor.OfficeLine.Wawi.MDE
+
+    Partial Public Class MdeBelegConverterAbfBelege
+
+        Public Event MessageBox(sender As Object, e As Sagede.OfficeLine.Wawi.Basic.MessageBoxEventArgs)
+        Public Event MeterInit(sender As Object, e As Sagede.OfficeLine.Engine.TaskMeterInitEventArgs)
+        Public Event MeterRemove(sender As Object, e As System.EventArgs)
+        Public Event MeterUpdate(sender As Object, e As Sagede.OfficeLine.Engine.TaskMeterUpdateEventArgs)
+        Public Event StatusSet(sender As Object, e As Sagede.OfficeLine.Engine.TaskStatusSetEventArgs)
+        Public Event StatusReset(sender As Object, e As System.EventArgs)
+        Public Property Belegjahr As Short
+        Public Property MdeBelegart As MdeBelegart
+        Public Property Erfassungsart As Sagede.OfficeLine.Wawi.Tools.Erfassungsart
+        Public Property ModeAutoFreigabe As MdeEnum.MDE_BELEGFREIGABE_AUTO_IMPORT_MODES
+        Public Property SuppressMessages As Boolean
+        Public Property MdeProtokoll As MdeProtokoll
+        Public Property Errors As Sagede.OfficeLine.Shared.ApplicationStateInfo
+        Public Property MdeBeleg As MdeBeleg
+        Public Property TimestampText As String
+        Public Property TimestampsEnabled As Boolean
+        Public Property TimestampLocation As MdeEnum.MDE_TIMESTAMP_LOCATIONS
+        Public Property TimestampFilename As String
+        Public Property TimestampDir As String
+        Public Property PrintAbfBelege As List(Of Sagede.OfficeLine.Wawi.BelegEngine.Beleg)
+        Public Property PrintMdeBelege As MdeBelege
+        Public Property Filter As belnetor.OfficeLine.Shared.FilterCollection
+        Public Function Initialize(man As Sagede.OfficeLine.Engine.Mandant, belegjahr As Short, mdeBelegart As String, lErfassungsart As Sagede.OfficeLine.Wawi.Tools.Erfassungsart, lModeAutoFreigabe As MdeEnum.MDE_BELEGFREIGABE_AUTO_IMPORT_MODES, suppressMessages As Boolean, oMsg As Sagede.OfficeLine.Wawi.Basic.Message, oErrors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Function SetMdeBelegart(mdeBelegart As String, arg1 As Object) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Function BelegFreigabeAbf(sBelIdList As String, lPosMode As MdeEnum.MDE_BELEGFREIGABE_POS_MODES, sPosIdList As String, bAllBelege As Boolean, sMachineID4Beleg As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Function BelegFreigabeAbfDelete(referenzBelId As Integer) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Sub Dispose()
+            Throw New NotImplementedException()
+        End Sub
+
+    End Class
+
+End Namespace

@@ -1,0 +1,108 @@
+' Engine of the MDE documents (belnetor.OfficeLine.Wawi.MDE): MdeBelegPosition.
+Namespace belnetor.OfficeLine.Wawi.MDE
+
+    Partial Public Class MdeBelegPosition
+
+        Public Property MachineID As String
+        Public Property SessionId As Integer
+        Public Property MdeBelID As Object
+        Public Property MdeBelPosId As Integer
+        Public Property Artikelnummer As String
+        Public Property Parent As MdeBeleg
+        Public Property AenderungsNummer As Integer
+        Public Property PosIndex As Integer
+        Public Property AuspraegungID As Integer
+        Public Property lPosType As MdeEnum.aoMdePositionsTypen
+        Public Property EANNummer As String
+        Public Property Bezeichnung1 As String
+        Public Property Bezeichnung2 As String
+        Public Property Menge As Decimal
+        Public Property MengeBasis As Decimal
+        Public Property MengeVerarbeitet As Decimal
+        Public Property Mengeneinheit As String
+        Public Property MengeArt As Short
+        Public Property LagerplatzID As Integer
+        Public Property Einzelpreis As Decimal
+        Public Property Rabatt As Decimal
+        Public Property Rabattbetrag As Decimal
+        Public Property Nachweispflicht As Short
+        Public Property Chargenpflicht As Short
+        Public Property MdePosReferenzen As MdePosReferenzen
+        Public Property SollbelegBelPosId As Integer
+        Public Property Gesamtpreis As Decimal
+        Public Property HerkunftsLPKennung As Integer
+        Public Property FarbeID As Integer
+        Public Property MengeFaktor As Decimal
+        Public Property MdeBelPosStID As Integer
+        Public Property StuecklistenTyp As MdeEnum.MdeStuecklistenTypen
+        Public Property Stueckliste As MdePositionStuecklisten
+        Public Property Memo As String
+        Public Property Status As Short
+        Public Property RowGuid As String
+        Public Property Errors As Sagede.OfficeLine.Shared.ApplicationStateInfo
+        Public Property UserProperties As New Sagede.OfficeLine.Engine.UserDefinedFieldCollection
+        Public Property CollectionKey As String
+        Public Property UserDefinedProperty(name As String) As Object
+            Get
+                Return UserProperties(name).Value
+            End Get
+            Set(value As Object)
+                UserProperties(name).Value = value
+            End Set
+        End Property
+        Public Property istFehler As Boolean
+        Public Property istWarnung As Boolean
+        Public Function Warnungen(del As String) As String
+            Throw New NotImplementedException()
+        End Function
+        Public Function Fehler(del As String) As String
+            Throw New NotImplementedException()
+        End Function
+        Public Sub ClearFehler(unterobjekte As Boolean)
+            Throw New NotImplementedException()
+        End Sub
+        Public Property addMdePositionReferenz As Object
+        Public Function addMdePositionStuecklistenItem(oMdePosSt As MdeBelegPosition) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Function InitArtikel(artikel As String, auspraegungID As Integer, istArtikelnummer As Boolean) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Function Save(lSaveMode As MdeEnum.MDE_SAVE_MODE, aenderungsNummer As Integer) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Function SaveFehler(overwrite As Boolean) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Function Load(machId As String, sessionID As Integer, belegIDAsLong As Object, belPosID As Integer, lSaveMode As MdeEnum.MDE_SAVE_MODE, aenderungsNummer As Integer) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Sub Clear()
+            Throw New NotImplementedException()
+        End Sub
+        Public Function Initialize(man As Sagede.OfficeLine.Engine.Mandant) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Function Delete(useOwnTrans As Boolean) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Sub CopyValues(source As MdeBelegPosition, deepCopy As Boolean, onlyInfos As Boolean)
+            Throw New NotImplementedException()
+        End Sub
+        Public Function Equal(pos As MdeBelegPosition) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Sub SetParentMdeBeleg(parent As MdeBeleg)
+            Throw New NotImplementedException()
+        End Sub
+        Public Sub Dispose()
+            Throw New NotImplementedException()
+        End Sub
+        Public Function GetMenge(lMengeArt As OLSysIInterop90.AbfMengenEnum) As Decimal
+            Throw New NotImplementedException()
+        End Function
+        Public Property Eigenschaften As MdeObjektEigenschaften
+
+    End Class
+
+End Namespace
