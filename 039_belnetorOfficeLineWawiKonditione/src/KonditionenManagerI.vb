@@ -82,6 +82,7 @@ Public Class KonditionenManagerI
 
     Public Sub ShowLicense(ByVal Man As OLSysIInterop90.Mandant, _
                        ByVal errors As OLSysIInterop90.ErrorCollection) Implements _KonditionenManager.ShowLicense
+        belnetor.Sage100.Wawi.Konditionen.KonditionenManagerAccess.ShowLicense(DirectCast(Man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, DirectCast(errors, Sagede.OfficeLine.Interop90.ErrorCollection).GetRealObject)
     End Sub
 
     Public Function gbBelegPositionHatBedarfsdeckerEinkauf(ByVal oMan As OLSysIInterop90.Mandant, _
