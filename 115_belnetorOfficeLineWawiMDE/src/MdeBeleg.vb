@@ -10,7 +10,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Event StatusReset(sender As Object, e As System.EventArgs)
         Public Property MachineID As String
         Public Property SessionId As Integer
-        Public Property MdeBelID As Object
+        Public Property MdeBelID As Long
         Public Property Belegjahr As Short
         Public Property LadungstraegerContainer As Object
         Public Property InBearbeitung As String
@@ -78,22 +78,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
                 UserProperties(name).Value = value
             End Set
         End Property
-        Public Function Initialize(man As Sagede.OfficeLine.Engine.Mandant, belegjahr As Short, mdeBelegKennzeichen As String) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function Save(lSaveMode As MdeEnum.MDE_SAVE_MODE, useOwnTrans As Boolean) As Boolean
-            Throw New NotImplementedException()
-        End Function
         Public Function SaveFehler(unterobjekte As Boolean, overwrite As Boolean) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function LockSemaphore(errors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function Load(machId As String, sessionID As Integer, belId As Object, lSaveMode As MdeEnum.MDE_SAVE_MODE, aenderungsNummer As Integer) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function Delete(useOwnTrans As Boolean) As Boolean
             Throw New NotImplementedException()
         End Function
         Public Sub Clear()

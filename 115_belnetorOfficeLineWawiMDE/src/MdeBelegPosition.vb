@@ -5,7 +5,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
 
         Public Property MachineID As String
         Public Property SessionId As Integer
-        Public Property MdeBelID As Object
+        Public Property MdeBelID As Long
         Public Property MdeBelPosId As Integer
         Public Property Artikelnummer As String
         Public Property Parent As MdeBeleg

@@ -21,22 +21,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Property ZielPaletten As Object
         Public Property PrintPaletten As Object
         Public Property ReferenzBelId As Integer
-        Public Function Initialize(man As Sagede.OfficeLine.Engine.Mandant, nBelegjahr As Short, mdeBeleg As MdeBeleg, Errors As Sagede.OfficeLine.Shared.ApplicationStateInfo, bAutoVerarbeiten As Boolean) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function AddPosition(mdePos As MdeBelegPosition, arg1 As Object, arg2 As Object, zusammenfassen As Boolean) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function SaveBeleg(silentValidation As Boolean, useOwnTransaction As Boolean) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Sub UpdateBelegStatus(istVerarbeitet As Boolean)
-            Throw New NotImplementedException()
-        End Sub
-        Public Function InitBeleg(addIn As Object) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Property MdeBelegVorbereiten As Boolean
         Public Sub SaveErrors()
             Throw New NotImplementedException()
         End Sub
