@@ -24,7 +24,7 @@ Public Class ProduktionFixture
             End Using
         End Using
         Dim ordner = Path.Combine(Path.GetDirectoryName(GetType(ProduktionFixture).Assembly.Location), "Sql")
-        Dim eigene = {"abaPpsGesamtFm.sql", "abaLagerbestaendeHistorie.sql", "abaLagerbestaendeHistorieBuchungen.sql", "Seriennummern.sql", "Paletten.sql"}
+        Dim eigene = {"Grobplan.sql", "abaPpsGesamtFm.sql", "abaLagerbestaendeHistorie.sql", "abaLagerbestaendeHistorieBuchungen.sql", "Seriennummern.sql", "Paletten.sql"}
         For Each script In Directory.GetFiles(Path.Combine(ordner, "Tables"), "*.sql").Concat(eigene.Select(Function(n) Path.Combine(ordner, n)))
             Ausfuehren(File.ReadAllText(script))
         Next

@@ -5,5 +5,8 @@ CREATE TABLE KHKPpsArbeitsplaetze (
     USER_PalettenScannen int NOT NULL DEFAULT 0,
     Kostensatz decimal(21,6) NOT NULL DEFAULT 0,
     Lohnkostensatz decimal(21,6) NOT NULL DEFAULT 0,
+    Bezeichnung varchar(50) NULL,
+    KapazitaetTag decimal(21,6) NOT NULL DEFAULT 0,
+    Verpackungslinie varchar(20) NULL,
     PRIMARY KEY (Mandant, Arbeitsplatznummer)
 )

@@ -8,6 +8,12 @@ CREATE TABLE KHKPpsFertigungsauftraege (
     Istmenge decimal(21,6) NOT NULL DEFAULT 0,
     Status smallint NOT NULL DEFAULT 0,
     Lagerkennung varchar(20) NOT NULL DEFAULT '',
+    Arbeitsplatz varchar(20) NULL,
+    Sollstarttermin datetime NULL,
+    Reihenfolge int NOT NULL DEFAULT 0,
+    Eingelastet smallint NOT NULL DEFAULT 0,
+    VaterFaBelID int NOT NULL DEFAULT 0,
+    StuecklistenMenge decimal(21,6) NOT NULL DEFAULT 0,
     Beendetdatum datetime NULL,
     PRIMARY KEY (Mandant, FaBelID)
 )

@@ -40,7 +40,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.PPS.Grobplan.Interop
             Return Me.GetEnumerator1
         End Function
 
-        Public Function GetEnumerator() As System.Collections.IEnumerator
+        Public Function GetEnumerator() As System.Collections.IEnumerator Implements selveZo._GrobplApArtikelIvFaCol.GetEnumerator
             Return Me.GetEnumerator1
         End Function
 
