@@ -6,5 +6,6 @@ CREATE TABLE KHKKontokorrent (
     Besteuerung smallint NULL,
     EULand varchar(3) NULL,
     Formularvariante varchar(50) NULL,
+    KtoArt varchar(1) NULL,
     PRIMARY KEY (Mandant, Kto)
 )

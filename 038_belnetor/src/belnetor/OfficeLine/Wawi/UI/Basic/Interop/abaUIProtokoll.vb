@@ -119,10 +119,8 @@ Namespace belnetor.OfficeLine.Wawi.UI.Basic.Interop
         ''' <summary>
         ''' Liefert den Protokolltyp
         ''' </summary>
-        Public ReadOnly Property ProtokollTyp() As drareLia.UIProtokollTypen
+        Public ReadOnly Property ProtokollTyp() As drareLia.UIProtokollTypen Implements drareLia.abaUIProtokoll.ProtokollTyp
             Get
-                ' Has no Implements clause, so with ClassInterfaceType.None it is not reachable
-                ' through the COM default interface.
                 Return _realObject.ProtokollTyp
             End Get
         End Property
@@ -189,10 +187,9 @@ Namespace belnetor.OfficeLine.Wawi.UI.Basic.Interop
         End Function
 
         ''' <summary>
-        ''' Public but not part of the interface, so COM clients using the default interface cannot
-        ''' call it. oErrors must be the interop ErrorCollection class.
+        ''' Takes the host's errors into the log. oErrors must be the interop ErrorCollection class.
         ''' </summary>
-        Public Sub AppendErrors(ByVal oErrors As OLSysIInterop90.ErrorCollection)
+        Public Sub AppendErrors(ByVal oErrors As OLSysIInterop90.ErrorCollection) Implements drareLia.abaUIProtokoll.AppendErrors
             _realObject.AppendErrors(CType(oErrors, ErrorCollection).GetRealObject)
         End Sub
 
