@@ -129,12 +129,15 @@ Public Class ArtikelRueckmeldung
                   "WHERE p.Mandant = @Mandant AND p.Artikelnummer = @Art AND p.AuspraegungID = @Ausp AND f.Status = 0 AND p.Menge > p.Istmenge"
         If Not allLager Then sql &= " AND p.PlatzID = @Platz"
         sql &= " GROUP BY p.FaBelID ORDER BY p.FaBelID"
+        Dim offen As New Dictionary(Of Integer, Decimal)
         Using r = SqlPps.Command(_mandant, sql, "Art", Artikelnummer, "Ausp", AuspraegungID, "Platz", PlatzID).ExecuteReader()
             While r.Read()
-                Dim fa As New ArtikelRueckmeldungFa(Me, r.GetInt32("FaBelID")) With {.MengeRmMaterialGesamt = r.GetDecimal("Offen")}
-                Fertigungsauftraege.Add(fa)
+                offen.Add(r.GetInt32("FaBelID"), r.GetDecimal("Offen"))
             End While
         End Using
+        For Each kv In offen
+            Fertigungsauftraege.Add(New ArtikelRueckmeldungFa(Me, kv.Key) With {.MengeRmMaterialGesamt = kv.Value})
+        Next
         Dim gesamtOffen = Fertigungsauftraege.Sum(Function(f) f.MengeRmMaterialGesamt)
         Dim rest = MengeRM
         For Each fa In Fertigungsauftraege

@@ -95,4 +95,31 @@ Public Class PpsTests
         Assert.Equal(0, CInt(f.Wert("SELECT Status FROM KHKPpsFertigungsauftraege WHERE FaBelID = 302")))
     End Sub
 
+    <Fact>
+    Public Sub StockCountProposesConsumptionOntoOrdersAndBooksIt()
+        f.Fertigungsauftrag(701, "SAFT", 100, "ZUCKER", 30)
+        f.Fertigungsauftrag(702, "SAFT", 100, "ZUCKER", 10)
+        f.Ausfuehren("INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit) VALUES (1, 'ZUCKER', 'Zucker', 'kg')")
+        f.Ausfuehren("INSERT INTO KHKLagerplatzbestaende (Mandant, Artikelnummer, PlatzID, Bestand) VALUES (1, 'ZUCKER', 7, 100)")
+        Dim basic = f.Erzeugen(Of brileVo.BasicFunctions)("brileVo.BasicFunctions")
+        basic.SaveLagerbestaendeHistorisch(f.Man)
+        Dim historie = CInt(f.Wert("SELECT HistorieID FROM abaLagerbestaendeHistorie WHERE Artikelnummer = 'ZUCKER'"))
+
+        Dim art = f.Erzeugen(Of brileVo.ArtikelRueckmeldung)("brileVo.ArtikelRueckmeldung")
+        art.Initialize(f.Man, "ZUCKER", 0, historie)
+        art.BestandNeu = 80
+        art.ProposeFertigungsauftraege(Date.Today.AddDays(-7), Date.Today, False, True)
+        Assert.Equal({15D, 5D}, Enumerable.Range(0, 2).Select(Function(i) art.Fertigungsauftraege(i).MengeRM).ToArray())
+
+        Dim liste = f.Erzeugen(Of brileVo.ArtikelRueckmeldungCol)("brileVo.ArtikelRueckmeldungCol")
+        liste.Add(art)
+        Dim lager = f.Erzeugen(Of brileVo.LagerAktualisierenManager)("brileVo.LagerAktualisierenManager")
+        lager.Initialize(f.Man, "", Date.Now)
+        lager.Execute(liste)
+
+        Assert.Equal(15D, CDec(f.Wert("SELECT SUM(Menge) FROM KHKPpsRueckmeldungen WHERE FaBelID = 701 AND RueckmeldungTyp = 2")))
+        Assert.Equal(5D, CDec(f.Wert("SELECT Istmenge FROM KHKPpsFaPositionen WHERE FaBelID = 702")))
+        Assert.Equal(80D, CDec(f.Wert("SELECT Bestand FROM abaLagerbestaendeHistorie WHERE Artikelnummer = 'ZUCKER' AND HistorieID <> " & historie)))
+    End Sub
+
 End Class

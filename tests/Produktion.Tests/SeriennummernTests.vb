@@ -94,4 +94,18 @@ Public Class SeriennummernTests
         Assert.Equal("ART|7|SN", basic.gsArtSeriennummerFillUpAuspraegungID("ART|SN", 7))
     End Sub
 
+    <Fact>
+    Public Sub SampleLabelsAreQueuedOnlyForKeptSerialNumbers()
+        Dim fn = f.Erzeugen(Of abaISerienNr90.SerienNrFunctions)("abaISerienNr90.SerienNrFunctions")
+        fn.gbInsertSeriennummer(f.Man, SnItem("FILTER", "F-1"), Nothing)
+        Dim druck = fn.gProbenEtikett(f.Man, "FILTER", 0, "F-1", "Etiketten", "Probe.rpt", 2, True, False, Nothing)
+        Dim fehler = New Sagede.OfficeLine.Interop90.ErrorCollection()
+
+        Assert.Equal(2S, druck.nAnzahl)
+        Assert.Contains(fn.gProbenEtiketten(f.Man, Nothing).Cast(Of abaISerienNr90.abaSerienNrDruck)(), Function(d) d.lDruckID = druck.lDruckID AndAlso d.sBericht = "Probe.rpt")
+        fn.gProbenEtikett(f.Man, "FILTER", 0, "F-9", "", "", 1, False, False, fehler)
+        Assert.Equal(1, fehler.GetRealObject().Count)
+        Assert.Equal(0, CInt(f.Wert("SELECT COUNT(*) FROM abaSerienNrDruck WHERE Seriennummer = 'F-9'")))
+    End Sub
+
 End Class
