@@ -12,12 +12,12 @@ Public Class MdeBelegResult
     Implements belteBex.MdeBelegResult
 
     ''' <summary>
-    ''' This stays Nothing when the parameterless constructor is used. Key and nType read it without
-    ''' a check, so only wrappers built around an engine result can answer them.
+    ''' The parameterless constructor makes an empty engine result.
     ''' </summary>
     Private _realObject As belnetor.OfficeLine.Wawi.MDE.MdeBelegResult
 
     Public Sub New()
+        _realObject = New belnetor.OfficeLine.Wawi.MDE.MdeBelegResult
     End Sub
 
     Public Sub New(realObject As belnetor.OfficeLine.Wawi.MDE.MdeBelegResult)

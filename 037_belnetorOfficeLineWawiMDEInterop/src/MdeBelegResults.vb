@@ -10,7 +10,7 @@ Imports Sagede.OfficeLine.Interop90
    System.Runtime.InteropServices.ComDefaultInterface(GetType(belteBex._MdeBelegResults)),
    System.Runtime.InteropServices.Guid("a0ba7b21-2dae-4675-931d-79e5c5730f57")>
 Public Class MdeBelegResults
-    Inherits VBCollectionBase(Of MdeBelegResults, belnetor.OfficeLine.Wawi.MDE.MdeBelegResults)
+    Inherits VBCollectionBase(Of MdeBelegResult, belnetor.OfficeLine.Wawi.MDE.MdeBelegResult)
     Implements belteBex.MdeBelegResults
 
     Private _realObject As belnetor.OfficeLine.Wawi.MDE.MdeBelegResults
@@ -65,7 +65,7 @@ Public Class MdeBelegResults
         End Get
     End Property
 
-    Protected Overrides ReadOnly Property GetRealItem(ByVal index As String) As belnetor.OfficeLine.Wawi.MDE.MdeBelegResults
+    Protected Overrides ReadOnly Property GetRealItem(ByVal index As String) As belnetor.OfficeLine.Wawi.MDE.MdeBelegResult
         Get
             Call Sagede.Core.Tools.COMInteropHelper.HandleString(index)
 
@@ -73,7 +73,7 @@ Public Class MdeBelegResults
         End Get
     End Property
 
-    Protected Overrides ReadOnly Property GetRealList() As System.Collections.Generic.IList(Of belnetor.OfficeLine.Wawi.MDE.MdeBelegResults)
+    Protected Overrides ReadOnly Property GetRealList() As System.Collections.Generic.IList(Of belnetor.OfficeLine.Wawi.MDE.MdeBelegResult)
         Get
             ' Creates an empty engine collection on demand, so the base class never receives
             ' Nothing, even for a wrapper built around Nothing.

@@ -251,7 +251,7 @@ Public Class MdeKommLagerFuellen
       Return New Sagede.OfficeLine.Interop90.ErrorCollection(_realObject.Errors)
     End Get
     Set(ByVal value As ErrorCollection)
-      _realObject.Errors = CType(value, Sagede.OfficeLine.Shared.ApplicationStateInfo)
+      _realObject.Errors = CType(value, Sagede.OfficeLine.Interop90.ErrorCollection).GetRealObject
     End Set
   End Property
 

@@ -1,8 +1,7 @@
 Imports Sagede.OfficeLine.Interop90
 
 ''' <summary>
-''' A parameterless instance has no underlying helper, so InitializeAbf must run before any
-''' other member or those members raise a NullReferenceException.
+''' A parameterless instance holds an empty helper; InitializeAbf replaces it with one for a receipt.
 ''' </summary>
 <System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 <System.Runtime.InteropServices.Guid("a49125cf-d61a-40a4-9c94-63dea62bcf1a")> _
@@ -15,6 +14,7 @@ Public Class MdeMdeFrachtzettelHelper
     Private _realObject As MdeFrachtzettelHelper
 
     Public Sub New()
+        _realObject = New MdeFrachtzettelHelper
     End Sub
     Public Sub New(ByVal realObject As MdeFrachtzettelHelper)
         _realObject = realObject

@@ -9,7 +9,7 @@ Imports System.Runtime.InteropServices
 <ComDefaultInterface(GetType(belteBex._MdePosRefSNummern))>
 <ClassInterface(ClassInterfaceType.None)>
 Public Class MdePosRefSNummern
-Inherits Sagede.OfficeLine.Interop90.VBCollectionBase(Of Interop.MdePosRefSNummern, belnetor.OfficeLine.Wawi.MDE.MdePositionRefSn)
+Inherits Sagede.OfficeLine.Interop90.VBCollectionBase(Of Interop.MdePositionRefSn, belnetor.OfficeLine.Wawi.MDE.MdePositionRefSn)
 Implements belteBex.MdePosRefSNummern
 
 

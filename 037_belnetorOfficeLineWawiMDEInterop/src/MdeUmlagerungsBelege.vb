@@ -264,7 +264,7 @@ Implements belteBex._MdeUmlagerungsBelege.sLagerbewegungsartBez
         Set(ByVal Value As OLSysIInterop90.ErrorCollection)
 
             Me._realObject.Errors = _
-                CType(CObj(Value), Sagede.OfficeLine.Shared.ApplicationStateInfo)
+                CType(Value, Sagede.OfficeLine.Interop90.ErrorCollection).GetRealObject
         End Set
     End Property
 

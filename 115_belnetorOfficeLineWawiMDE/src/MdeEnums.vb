@@ -1,4 +1,4 @@
-' Enums of the MDE engine; values stored in the MDE tables are chosen here once (the type library belteBex repeats them).
+' Enums of the MDE engine; values stored in the MDE tables are chosen here once (the type library belteBex takes its values from here).
 Namespace belnetor.OfficeLine.Wawi.MDE
 
     Partial Public Class MdeEnum

@@ -3,6 +3,9 @@ Namespace belnetor.OfficeLine.Wawi.MDE
 
     Partial Public Class MdeFrachtzettelHelper
 
+        Public Sub New()
+        End Sub
+
         Public Sub New(man As Sagede.OfficeLine.Engine.Mandant, belID As Integer)
             Me.Mandant = man
             Me.BelID = belID

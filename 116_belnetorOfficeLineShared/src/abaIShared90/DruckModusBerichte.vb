@@ -1,4 +1,4 @@
-' The own type library abaIShared90 (shared definitions): how labels are printed, as a plain .NET enum (029 holds the same COM type in its own assembly; 037 and its engine take this one).
+' The own type library abaIShared90 (shared definitions): how labels are printed, as a plain .NET enum (one copy: 029, 037 and the engine 115 take this one).
 Namespace Global.abaIShared90
 
     Public Enum DruckModusBerichte
