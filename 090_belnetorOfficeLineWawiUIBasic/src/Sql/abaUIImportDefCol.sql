@@ -4,6 +4,7 @@ CREATE TABLE abaUIImportDefCol (
     ProgrammID int NOT NULL,
     Definition nvarchar(50) NOT NULL,
     Feld nvarchar(128) NOT NULL,
+    Nr int NOT NULL DEFAULT 0,
     Spalte int NOT NULL DEFAULT 0,
     Titel nvarchar(255) NULL,
     Options nvarchar(max) NULL,
