@@ -25,6 +25,9 @@ namespace SqlServerStandIn
             "CREATE TEMP VIEW sys_views AS SELECT * FROM sys_objects WHERE type = 'V'",
             "CREATE TEMP VIEW sys_procedures AS SELECT * FROM sys_objects WHERE type = 'P'",
             "CREATE TEMP VIEW sys_schemas AS SELECT 1 AS schema_id, 'dbo' AS name",
+            // any login is let in: there are no logins or users but sa and dbo
+            "CREATE TEMP VIEW sys_server_principals AS SELECT 'sa' AS name, 1 AS principal_id, 'S' AS type",
+            "CREATE TEMP VIEW sys_database_principals AS SELECT 'dbo' AS name, 1 AS principal_id, 'S' AS type",
             "CREATE TEMP VIEW sys_columns AS SELECT tsql_objid(m.name) AS object_id, p.name AS name, p.cid + 1 AS column_id, tsql_typeid(p.type) AS system_type_id, tsql_typeid(p.type) AS user_type_id, " +
                 "tsql_typelen(p.type) AS max_length, tsql_typeprec(p.type, 0) AS precision, tsql_typeprec(p.type, 1) AS scale, " +
                 "1 - p.\"notnull\" AS is_nullable, CASE WHEN p.pk = 1 AND upper(p.type) = 'INTEGER' THEN 1 ELSE 0 END AS is_identity, p.type AS type_name " +
@@ -161,6 +164,22 @@ namespace SqlServerStandIn
 
     [SqliteFunction(Name = "getutcdate", Arguments = 0, FuncType = FunctionType.Scalar)]
     sealed class GetUtcDateFn : Fn { public override object Invoke(object[] a) => Date(DateTime.UtcNow); }
+
+    [SqliteFunction(Name = "serverproperty", Arguments = 1, FuncType = FunctionType.Scalar)]
+    sealed class ServerPropertyFn : Fn
+    {
+        public override object Invoke(object[] a)
+        {
+            switch (Convert.ToString(a[0], Inv).ToLowerInvariant())
+            {
+                case "machinename": return Environment.MachineName;
+                case "servername": return "127.0.0.1";
+                case "productversion": return "16.0.4000.0";
+                case "edition": return "Developer Edition (SQL Server stand-in)";
+                default: return null;
+            }
+        }
+    }
 
     [SqliteFunction(Name = "newid", Arguments = 0, FuncType = FunctionType.Scalar)]
     sealed class NewIdFn : Fn { public override object Invoke(object[] a) => Guid.NewGuid().ToString().ToUpperInvariant(); }

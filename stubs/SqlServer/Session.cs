@@ -193,7 +193,7 @@ namespace SqlServerStandIn
                 case "begin": Begin(); return;
                 case "commit": Commit(); return;
                 case "rollback": Rollback(); return;
-                case "grant": return;
+                case "grant": case "deny": case "revoke": return; // every login may do everything
                 case "truncate": NonQuery("DELETE FROM " + Translate(t.Skip(2).ToList())); return;
                 case "create": case "alter": case "drop": Ddl(t, w0, w1, o); return;
             }

@@ -268,6 +268,8 @@ namespace SqlServerStandIn
                     foreach (var a in args.Skip(2)) if (a.Output) a.Value = vars[a.Name];
                     return 0;
                 }
+                if (proc.Equals("sp_addrolemember", StringComparison.OrdinalIgnoreCase) || proc.Equals("sp_droprolemember", StringComparison.OrdinalIgnoreCase))
+                    return 0; // roles mean nothing here: every login may do everything
                 var def = Routine(proc);
                 if (def == null) throw new SqlError($"Could not find stored procedure '{name}'.", 2812);
                 vars = Bind(def.Value.parms, args, proc);

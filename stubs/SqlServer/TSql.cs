@@ -98,7 +98,7 @@ namespace SqlServerStandIn
         internal static readonly HashSet<string> Starters = new HashSet<string>(StringComparer.OrdinalIgnoreCase)
         {
             "select", "insert", "update", "delete", "begin", "end", "if", "else", "while", "set", "declare", "exec", "execute",
-            "return", "print", "create", "drop", "alter", "truncate", "use", "raiserror", "throw", "break", "continue", "commit", "rollback", "with", "merge", "grant"
+            "return", "print", "create", "drop", "alter", "truncate", "use", "raiserror", "throw", "break", "continue", "commit", "rollback", "with", "merge", "grant", "deny", "revoke"
         };
 
         readonly List<Tok> t; int i;
@@ -197,6 +197,7 @@ namespace SqlServerStandIn
                             w == "set" && kind == "update" && !sawSet ||
                             w == "with" && i + 1 < t.Count && t[i + 1].Is("(") ||
                             kind == "merge" && w != "end" ||
+                            (kind == "grant" || kind == "deny" || kind == "revoke") && w != "end" && w != "else" && w != "if" ||
                             (w == "delete" || w == "update") && prev.Is("on");
                         if (!cont) break;
                         if (w == "select") sawSelect = true;
