@@ -1,33 +1,30 @@
-' Engine of the MDE documents (belnetor.OfficeLine.Wawi.MDE): IMdeBuildEngine.
+' Engine of the MDE documents (belnetor.OfficeLine.Wawi.MDE): IMdeBuildEngine, one build engine for one
+' MDE document as MdeBuildEngineFactory.CreateBuildEngine hands it out (Prepare, then Execute).
 Namespace belnetor.OfficeLine.Wawi.MDE
 
-    Partial Public Class IMdeBuildEngine
+    Public Interface IMdeBuildEngine
 
-        Public Event MeterInit(sender As Object, e As Sagede.OfficeLine.Engine.TaskMeterInitEventArgs)
-        Public Event MeterRemove(sender As Object, e As System.EventArgs)
-        Public Event MeterUpdate(sender As Object, e As Sagede.OfficeLine.Engine.TaskMeterUpdateEventArgs)
-        Public Event StatusSet(sender As Object, e As Sagede.OfficeLine.Engine.TaskStatusSetEventArgs)
-        Public Event StatusReset(sender As Object, e As System.EventArgs)
-        Public Property Belegjahr As Short
-        Public Sub Execute()
-            Throw New NotImplementedException()
-        End Sub
-        Public Property AutoVerarbeiten As Boolean
-        Public Property TrotzWarnungSpeichern As Boolean
-        Public Property Errors As Sagede.OfficeLine.Shared.ApplicationStateInfo
-        Public Property MdeBeleg As MdeBeleg
-        Public Property MdeProtokoll As MdeProtokoll
-        Public Property QuellPaletten As Object
-        Public Property ZielPaletten As Object
-        Public Property PrintPaletten As Object
-        Public Property Message As Sagede.OfficeLine.Wawi.Basic.Message
-        Public Sub Prepare()
-            Throw New NotImplementedException()
-        End Sub
-        Public Property BelegResults As MdeBelegResults
-        Public Property DruckModusPaletten As Object
-        Public Property PalettenDruckJobId As Integer
+        Event MeterInit(sender As Object, e As Sagede.OfficeLine.Engine.TaskMeterInitEventArgs)
+        Event MeterRemove(sender As Object, e As System.EventArgs)
+        Event MeterUpdate(sender As Object, e As Sagede.OfficeLine.Engine.TaskMeterUpdateEventArgs)
+        Event StatusSet(sender As Object, e As Sagede.OfficeLine.Engine.TaskStatusSetEventArgs)
+        Event StatusReset(sender As Object, e As System.EventArgs)
+        Property Belegjahr As Short
+        Sub Execute()
+        Property AutoVerarbeiten As Boolean
+        Property TrotzWarnungSpeichern As Boolean
+        ReadOnly Property Errors As Sagede.OfficeLine.Shared.ApplicationStateInfo
+        ReadOnly Property MdeBeleg As MdeBeleg
+        ReadOnly Property MdeProtokoll As MdeProtokoll
+        ReadOnly Property QuellPaletten As Object
+        ReadOnly Property ZielPaletten As Object
+        ReadOnly Property PrintPaletten As Object
+        Property Message As Sagede.OfficeLine.Wawi.Basic.Message
+        Sub Prepare()
+        ReadOnly Property BelegResults As MdeBelegResults
+        ReadOnly Property DruckModusPaletten As Object
+        ReadOnly Property PalettenDruckJobId As Integer
 
-    End Class
+    End Interface
 
 End Namespace

@@ -22,15 +22,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
 
         ''' <summary>True when the MDE document has positions to build from and is not yet processed.</summary>
         Public Function MdeBelegVorbereiten() As Boolean
-            If MdeBeleg.IstVerarbeitet Then
-                Errors.AppendError(3, "MDE-Beleg " & MdeBeleg.MdeBelID & " ist bereits verarbeitet")
-                Return False
-            End If
-            If MdeBeleg.MdePositionen.Count = 0 Then
-                Errors.AppendError(4, "MDE-Beleg " & MdeBeleg.MdeBelID & " hat keine Positionen")
-                Return False
-            End If
-            Return True
+            Return MdeBuildBase.Vorbereiten(MdeBeleg, Errors)
         End Function
 
         ''' <summary>Purchase side when the MDE document type says so (abaMDEBelegarten.IstEKBeleg), else sales.</summary>

@@ -23,25 +23,77 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Property QuellPaletten As Object
         Public Property ZielPaletten As Object
         Public Property PrintPaletten As Object
+        Public Property Mandant As Sagede.OfficeLine.Engine.Mandant
+
         Public Function Initialize(man As Sagede.OfficeLine.Engine.Mandant, nBelegjahr As Short, mdeBeleg As MdeBeleg, Errors As Sagede.OfficeLine.Shared.ApplicationStateInfo, bAutoVerarbeiten As Boolean) As Boolean
-            Throw New NotImplementedException()
+            Mandant = man
+            Belegjahr = nBelegjahr
+            Me.MdeBeleg = mdeBeleg
+            Me.Errors = Errors
+            AutoVerarbeiten = bAutoVerarbeiten
+            MdeProtokoll = New MdeProtokoll()
+            Lagerbuchungen = New Sagede.OfficeLine.Wawi.LagerEngine.LagerplatzBuchungCollection()
+            LagerFunctions = New Sagede.OfficeLine.Wawi.LagerEngine.LagerFunctions(man)
+            Return LicenseProvider.ValidateLicense(man, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, bAutoVerarbeiten, Errors)
         End Function
+
+        Public Function MdeBelegVorbereiten() As Boolean
+            Return MdeBuildBase.Vorbereiten(MdeBeleg, Errors)
+        End Function
+
+        ''' <summary>The stock job that groups the bookings of this MDE document.</summary>
         Public Function InitBeleg(addIn As Object) As Boolean
-            Throw New NotImplementedException()
+            If LagerJob Is Nothing Then LagerJob = New Sagede.OfficeLine.Wawi.LagerEngine.LagerJob(Mandant) With {.JobId = Mandant.GetTan("KHKLagerJobs")}
+            Return True
         End Function
+
+        ''' <summary>A booking of the position under the ERP document kind of the MDE document, dated with the document.</summary>
         Public Function AddPosition(mdePos As MdeBelegPosition) As Boolean
-            Throw New NotImplementedException()
+            Dim referenz = If(String.IsNullOrEmpty(MdeBeleg.Referenznummer), "MDE " & MdeBeleg.MdeBelID, MdeBeleg.Referenznummer)
+            Return AddLagerbuchung(mdePos, MdeBeleg.Belegkennzeichen, If(MdeBeleg.Belegdatum = Date.MinValue, Date.Today, MdeBeleg.Belegdatum), referenz) IsNot Nothing
         End Function
+
+        ''' <summary>
+        ''' Source bin (HerkunftsLPKennung) loses, target bin (ZielLPKennung) gains the base quantity; a
+        ''' position with neither is booked on its bin (LagerplatzID) with the quantity as recorded.
+        ''' </summary>
         Public Function AddLagerbuchung(mdePos As MdeBelegPosition, lagerbewegungsart As String, bewegungsdatum As Date, referenz As String) As Sagede.OfficeLine.Wawi.LagerEngine.LagerplatzBuchung
-            Throw New NotImplementedException()
+            Dim herkunft = MdeBuildBase.PositionsWert(Mandant, mdePos, "HerkunftsLPKennung")
+            Dim ziel = MdeBuildBase.PositionsWert(Mandant, mdePos, "ZielLPKennung")
+            Dim buchung As New Sagede.OfficeLine.Wawi.LagerEngine.LagerplatzBuchung(Mandant) With {.Bewegungsart = lagerbewegungsart,
+                .Artikelnummer = mdePos.Artikelnummer, .AuspraegungId = mdePos.AuspraegungID, .Buchungsdatum = bewegungsdatum, .Referenz = referenz}
+            If herkunft = 0 AndAlso ziel = 0 Then
+                If mdePos.LagerplatzID = 0 Then
+                    Errors.AppendError(6, "MDE-Position " & mdePos.MdeBelPosId & " (" & mdePos.Artikelnummer & ") ohne Lagerplatz")
+                    Return Nothing
+                End If
+                buchung.LagerPositionen.Add(New Sagede.OfficeLine.Wawi.LagerEngine.LagerPosition With {.PlatzHandle = mdePos.LagerplatzID, .Menge = mdePos.Menge, .MengeBasis = mdePos.MengeBasis})
+            End If
+            If herkunft <> 0 Then buchung.LagerPositionen.Add(New Sagede.OfficeLine.Wawi.LagerEngine.LagerPosition With {.PlatzHandle = herkunft, .Menge = -mdePos.Menge, .MengeBasis = -mdePos.MengeBasis})
+            If ziel <> 0 Then buchung.LagerPositionen.Add(New Sagede.OfficeLine.Wawi.LagerEngine.LagerPosition With {.PlatzHandle = ziel, .Menge = mdePos.Menge, .MengeBasis = mdePos.MengeBasis})
+            Lagerbuchungen.Add(buchung)
+            Return buchung
         End Function
+
+        ''' <summary>Saves the bookings under the stock job, writes the protocol and marks the MDE document processed.</summary>
         Public Function SaveLagerbuchungen() As Boolean
-            Throw New NotImplementedException()
+            If Lagerbuchungen.Count = 0 Then
+                Errors.AppendError(5, "Keine Lagerbuchungen zu speichern")
+                Return False
+            End If
+            InitBeleg(Nothing)
+            For Each buchung In Lagerbuchungen
+                buchung.JobId = LagerJob.JobId
+                If Not buchung.Save() Then Return False
+            Next
+            MdeBeleg.LagerJobID = LagerJob.JobId
+            MdeBuildBase.Abschliessen(MdeBeleg, MdeProtokoll, LagerJob.JobId, CStr(LagerJob.JobId), Lagerbuchungen.Count)
+            Return True
         End Function
+
         Public Sub SaveErrors()
-            Throw New NotImplementedException()
+            MdeBeleg.SaveFehler(True, True)
         End Sub
-        Public Property MdeBelegVorbereiten As Boolean
         Public Property DruckmodusPaletten As abaIShared90.DruckModusBerichte
         Public Property PalettenDruckJobId As Integer
 

@@ -22,23 +22,72 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Property PrintPaletten As Object
         Public Property Rueckmeldungen As New List(Of PpsRueckmeldungEintrag)
         Public Property ReferenzBelId As Integer
+        Public Property Mandant As Sagede.OfficeLine.Engine.Mandant
+        ''' <summary>The production order the feedback is for.</summary>
+        Public Property Fertigungsauftrag As Sagede.OfficeLine.Pps.Fertigungsauftrag.Fertigungsauftrag
+
+        ' The host's kinds of feedback (values as in belnetor.Shared.FromSage.RueckmeldungType).
+        Private Const RueckmeldungFertigmeldung As Short = 1
+        Private Const RueckmeldungMaterialentnahme As Short = 2
+
         Public Function Initialize(man As Sagede.OfficeLine.Engine.Mandant, nBelegjahr As Short, mdeBeleg As MdeBeleg, Errors As Sagede.OfficeLine.Shared.ApplicationStateInfo, bAutoVerarbeiten As Boolean) As Boolean
-            Throw New NotImplementedException()
+            Mandant = man
+            Belegjahr = nBelegjahr
+            Me.MdeBeleg = mdeBeleg
+            Me.Errors = Errors
+            AutoVerarbeiten = bAutoVerarbeiten
+            MdeProtokoll = New MdeProtokoll()
+            Rueckmeldungen.Clear()
+            Return LicenseProvider.ValidateLicense(man, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, bAutoVerarbeiten, Errors)
         End Function
+
+        ''' <summary>The production order of the MDE document (its FaBelID, else its ReferenzBelID).</summary>
         Public Function InitBeleg(addIn As Object) As Boolean
-            Throw New NotImplementedException()
+            Dim faBelId = MdeBeleg.FaBelID
+            If faBelId = 0 Then faBelId = MdeBuildBase.KopfWert(Mandant, MdeBeleg, "FaBelID")
+            If faBelId = 0 Then faBelId = MdeBeleg.ReferenzBelId
+            Fertigungsauftrag = New Sagede.OfficeLine.Pps.Fertigungsauftrag.Fertigungsauftrag(Mandant)
+            If Not Fertigungsauftrag.Load(faBelId) Then
+                Errors.AppendError(8, "Fertigungsauftrag " & faBelId & " zu MDE-Beleg " & MdeBeleg.MdeBelID & " nicht gefunden")
+                Return False
+            End If
+            MdeBeleg.FaBelID = faBelId
+            Return True
         End Function
+
+        ''' <summary>
+        ''' One feedback per position: the order's own article is a finished quantity, any other article a
+        ''' material issue; the base quantity on the position's bin.
+        ''' </summary>
         Public Function AddPosition(mdePos As MdeBelegPosition) As Boolean
-            Throw New NotImplementedException()
+            Dim fertig = mdePos.Artikelnummer = Fertigungsauftrag.Artikelnummer AndAlso mdePos.AuspraegungID = Fertigungsauftrag.AuspraegungID
+            Dim r As New Sagede.OfficeLine.Pps.RueckmeldungEngine.Rueckmeldung(Mandant) With {.FaBelID = Fertigungsauftrag.BelegHandle,
+                .RueckmeldungTyp = If(fertig, RueckmeldungFertigmeldung, RueckmeldungMaterialentnahme),
+                .Artikelnummer = mdePos.Artikelnummer, .AuspraegungId = mdePos.AuspraegungID, .Menge = mdePos.MengeBasis}
+            If mdePos.LagerplatzID <> 0 Then r.LagerPositionen.Add(New Sagede.OfficeLine.Wawi.LagerEngine.LagerPosition With {.PlatzHandle = mdePos.LagerplatzID, .Menge = mdePos.MengeBasis, .MengeBasis = mdePos.MengeBasis})
+            Rueckmeldungen.Add(New PpsRueckmeldungEintrag With {.Item = r})
+            Return True
         End Function
+
         Public Sub SaveErrors()
-            Throw New NotImplementedException()
+            MdeBeleg.SaveFehler(True, True)
         End Sub
+
+        ''' <summary>Saves the feedbacks, writes the protocol and marks the MDE document processed.</summary>
         Public Function SaveBeleg(silentValidation As Boolean, useOwnTransaction As Boolean) As Boolean
-            Throw New NotImplementedException()
+            If Rueckmeldungen.Count = 0 Then
+                Errors.AppendError(5, "Keine Rückmeldungen zu speichern")
+                Return False
+            End If
+            For Each eintrag In Rueckmeldungen
+                If Not CType(eintrag.Item, Sagede.OfficeLine.Pps.RueckmeldungEngine.Rueckmeldung).Save() Then Return False
+            Next
+            MdeBuildBase.Abschliessen(MdeBeleg, MdeProtokoll, Fertigungsauftrag.BelegHandle, CStr(Fertigungsauftrag.BelegHandle), Rueckmeldungen.Count)
+            Return True
         End Function
+
         Public Function MdeBelegVorbereiten() As Boolean
-            Throw New NotImplementedException()
+            Return MdeBuildBase.Vorbereiten(MdeBeleg, Errors)
         End Function
         Public Property DruckmodusPaletten As abaIShared90.DruckModusBerichte
         Public Property PalettenDruckJobId As Integer

@@ -269,6 +269,37 @@ BEGIN
     )
 END
 GO
+IF NOT EXISTS (SELECT * FROM sys.tables WHERE name = 'abaMdeBelegePositionenReferenzPal')
+BEGIN
+    CREATE TABLE abaMdeBelegePositionenReferenzPal (
+        Mandant smallint NOT NULL,
+        MachineID nvarchar(50) NOT NULL,
+        SessionID int NOT NULL,
+        MdeBelID bigint NOT NULL,
+        MdeBelPosID int NOT NULL,
+        MdeBelPosPalID int NOT NULL,
+        ReferenzBelPosID int NOT NULL DEFAULT 0,
+        Versandeinheit bigint NOT NULL,
+        Belegjahr smallint NOT NULL,
+        StID int NOT NULL DEFAULT 0,
+        ReferenzStID int NOT NULL DEFAULT 0,
+        Menge decimal(18, 4) NOT NULL DEFAULT 0,
+        MengeBasis decimal(18, 4) NOT NULL DEFAULT 0,
+        GescanntMitVersandeinheit bigint NULL,
+        GescanntMitBelegjahr smallint NULL,
+        ReferenzBelPosStID int NULL,
+        Bruttogewicht decimal(18, 4) NULL,
+        Nettogewicht decimal(18, 4) NULL,
+        Taragewicht decimal(18, 4) NULL,
+        Laenge decimal(18, 4) NULL,
+        Breite decimal(18, 4) NULL,
+        Hoehe decimal(18, 4) NULL,
+        AnzahlLagen int NULL,
+        RowGuid uniqueidentifier NOT NULL DEFAULT (NEWID()),
+        CONSTRAINT PK_abaMdeBelegePositionenReferenzPal PRIMARY KEY (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, MdeBelPosPalID)
+    )
+END
+GO
 IF NOT EXISTS (SELECT * FROM sys.tables WHERE name = 'abaTmpMDEGescanntePositionen')
 BEGIN
     CREATE TABLE abaTmpMDEGescanntePositionen (
