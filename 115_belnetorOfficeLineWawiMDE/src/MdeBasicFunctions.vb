@@ -49,8 +49,11 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Function GetDatumAutomatischeVerarbeitung(man As Sagede.OfficeLine.Engine.Mandant, verursacher As String) As Date
             Throw New NotImplementedException()
         End Function
-        Public Shared Function MdeProtokollAddRecord(man As Sagede.OfficeLine.Engine.Mandant, jobID As Integer, lProtokollTyp As MdeEnum.MDE_PROTOKOLL_TYPEN, machineID As String, mdeSessionID As Integer, mdeBelegId_long As Object, mdeBelegKennzeichen As String, mdeBelegArt As String, zielBelegkennzeichen As String, zielBelegart As String, belegID As Integer, belegnummer As String, belegdatum As Date, belegjahr As Short, empfaenger As String, matchcode As String, anzahl1 As Integer, anzahl2 As Integer, betrag As Decimal, betrag2 As Decimal, wkz As String, fehlerText As String) As Boolean
-            Throw New NotImplementedException()
+        Public Shared Function MdeProtokollAddRecord(man As Sagede.OfficeLine.Engine.Mandant, ByRef jobID As Integer, lProtokollTyp As MdeEnum.MDE_PROTOKOLL_TYPEN, machineID As String, mdeSessionID As Integer, mdeBelegId_long As Object, mdeBelegKennzeichen As String, mdeBelegArt As String, zielBelegkennzeichen As String, zielBelegart As String, belegID As Integer, belegnummer As String, belegdatum As Date, belegjahr As Short, empfaenger As String, matchcode As String, anzahl1 As Integer, anzahl2 As Integer, betrag As Decimal, betrag2 As Decimal, wkz As String, fehlerText As String) As Boolean
+            If jobID = 0 Then jobID = MdeProtokoll.NeueJobID(man)
+            MdeProtokoll.Schreiben(man, jobID, lProtokollTyp, machineID, mdeSessionID, mdeBelegId_long, mdeBelegKennzeichen, mdeBelegArt, zielBelegkennzeichen, zielBelegart,
+                                   belegID, belegnummer, belegdatum, belegjahr, empfaenger, matchcode, anzahl1, anzahl2, betrag, betrag2, wkz, fehlerText)
+            Return True
         End Function
         Public Shared Function FaGetVerursacherID(man As Sagede.OfficeLine.Engine.Mandant, faBelID As Integer, verursacherTyp As String) As Integer
             Throw New NotImplementedException()
@@ -77,9 +80,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Throw New NotImplementedException()
         End Function
         Public Shared Function BelegartMitPalettenErfassung2(man As Sagede.OfficeLine.Engine.Mandant, belegkennzeichen As String) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Shared Function ReadMdeFileInTable(man As Sagede.OfficeLine.Engine.Mandant, sessionID As Integer, mdeBelegArt As String, filename As String, addIn As Object, errors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Boolean
             Throw New NotImplementedException()
         End Function
         Public Shared Function TransporteinheitExist(man As Sagede.OfficeLine.Engine.Mandant, nte As String) As Object

@@ -24,21 +24,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Property TimestampDir As String
         Public Property PrintAbfBelege As List(Of Sagede.OfficeLine.Wawi.BelegEngine.Beleg)
         Public Property PrintMdeBelege As MdeBelege
-        Public Function Initialize(man As Sagede.OfficeLine.Engine.Mandant, belegjahr As Short, mdeBelegart As String, lErfassungsart As Sagede.OfficeLine.Wawi.Tools.Erfassungsart, lModeAutoFreigabe As MdeEnum.MDE_BELEGFREIGABE_AUTO_IMPORT_MODES, suppressMessages As Boolean, oMsg As Sagede.OfficeLine.Wawi.Basic.Message, oErrors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Object
-            Throw New NotImplementedException()
-        End Function
-        Public Function SetMdeBelegart(mdeBelegart As String, arg1 As Object) As Object
-            Throw New NotImplementedException()
-        End Function
-        Public Function Dispose() As Object
-            Throw New NotImplementedException()
-        End Function
-        Public Function BelegFreigabeAbf(sBelIdList As String, lPosMode As MdeEnum.MDE_BELEGFREIGABE_POS_MODES, sPosIdList As String, bAllBelege As Boolean, sMachineID4Beleg As String) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function BelegFreigabeAbfDelete(referenzBelId As Integer) As Boolean
-            Throw New NotImplementedException()
-        End Function
 
     End Class
 

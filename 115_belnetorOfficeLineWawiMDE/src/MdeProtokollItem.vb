@@ -1,4 +1,4 @@
-' Engine of the MDE documents (belnetor.OfficeLine.Wawi.MDE): MdeProtokollItem.
+' Engine of the MDE documents (belnetor.OfficeLine.Wawi.MDE): MdeProtokollItem, one row of abaMdeProtokoll.
 Namespace belnetor.OfficeLine.Wawi.MDE
 
     Partial Public Class MdeProtokollItem
@@ -7,11 +7,17 @@ Namespace belnetor.OfficeLine.Wawi.MDE
 
         Public Property Parent As MdeProtokoll
         Public Property lProtokollTyp As MdeEnum.MDE_PROTOKOLL_TYPEN
+        Public Property Mandant As Sagede.OfficeLine.Engine.Mandant
         Public Function Initialize(man As Sagede.OfficeLine.Engine.Mandant) As Boolean
-            Throw New NotImplementedException()
+            Mandant = man
+            Return True
         End Function
         Public Function Save() As Boolean
-            Throw New NotImplementedException()
+            If JobID = 0 Then JobID = If(Parent Is Nothing OrElse Parent.JobID = 0, MdeProtokoll.NeueJobID(Mandant), Parent.JobID)
+            If Parent IsNot Nothing Then Parent.JobID = JobID
+            ID = MdeProtokoll.Schreiben(Mandant, JobID, lProtokollTyp, MdeMachineID, MdeSessionId, MdeBelegID, MdeBelegKennzeichen, MdeBelegArt,
+                Belegkennzeichen, Belegart, BelegID, Belegnummer, Belegdatum, Belegjahr, Empfaenger, Matchcode, Anzahl1, Anzahl2, Betrag1, Betrag2, Wkz, FehlerText)
+            Return True
         End Function
         Public Property Betrag1 As Decimal
         Public Property Betrag2 As Decimal

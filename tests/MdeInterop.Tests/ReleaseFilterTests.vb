@@ -1,0 +1,85 @@
+Imports belnetor.OfficeLine.Wawi.MDE.Interop
+
+''' <summary>
+''' Batch release (MdeBelegConverterAbf): which MDE documents a release picks and the sales document it builds
+''' from each; the converter starts behind the refused licence.
+''' </summary>
+Public Class ReleaseFilterTests
+    Inherits BuildTestBase
+
+    Private Sub Beleg(belId As Integer, machineId As String, kennzeichen As String, empfaenger As String, spalten As String, ParamArray positionen As String())
+        Ausfuehren("INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, BelegKennzeichen, Empfaenger, Belegdatum" & If(spalten = "", "", ", " & spalten.Split("="c)(0)) &
+                   ") VALUES (1, '" & machineId & "', 7, " & belId & ", '" & kennzeichen & "', 'VVL', '" & empfaenger & "', '2026-12-14'" & If(spalten = "", "", ", " & spalten.Split("="c)(1)) & ")")
+        For i = 0 To positionen.Length - 1
+            Ausfuehren("INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, PosIndex, Artikelnummer, Menge, MengeBasis, Mengeneinheit) VALUES (1, '" &
+                       machineId & "', 7, " & belId & ", " & (i + 1) & ", " & (i + 1) & ", '" & positionen(i) & "', 2, 2, 'Stk')")
+        Next
+    End Sub
+
+    Private Function Converter() As MdeBelegConverterAbf
+        Ausfuehren("INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, IstVKBeleg) VALUES ('VL', 'Lieferschein', -1)")
+        Ausfuehren("INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, IstEKBeleg) VALUES ('WE', 'Wareneingang', -1)")
+        Dim conv As New MdeBelegConverterAbf()
+        Assert.False(conv.bInitialize(Man, 2026S, "VL", OLAbfITool90.AbfErfassungsart.olVerkauf, belteBex.MDE_BELEGFREIGABE_AUTO_IMPORT_MODES.MDE_BELEGFREIGABE_AUTO_IMPORT_AUTO, True,
+                                      New Sagede.OfficeLine.Wawi.Basic.Interop90.AbfMessage(New Sagede.OfficeLine.Wawi.Basic.Message()), New Sagede.OfficeLine.Interop90.ErrorCollection()))
+        Return conv
+    End Function
+
+    Private Function Verarbeitet(belId As Integer) As Boolean
+        Return CInt(Wert("SELECT IstVerarbeitet FROM abaMdeBelege WHERE MdeBelID = " & belId)) <> 0
+    End Function
+
+    <Fact>
+    Public Sub ReleasePicksOpenDocumentsOfTheTypeAndDeviceAndBuildsOneDocumentEach()
+        Dim conv = Converter()
+        Beleg(1001, "MDE01", "VL", "D10000", "", "A100", "B200")
+        Beleg(1002, "MDE02", "VL", "D10000", "", "A100")
+        Beleg(1003, "MDE01", "VL", "D10000", "IstVerarbeitet=-1", "A100")
+        Beleg(1004, "MDE01", "VL", "D10000", "IstSollBeleg=-1", "A100")
+        Beleg(1005, "MDE01", "WE", "D10000", "", "A100")
+        Beleg(1006, "MDE01", "VL", "D20000", "", "C300")
+        conv.oFilter.Add("Empfaenger", "D10000")
+
+        Assert.True(conv.bBelegFreigabeAbf("", belteBex.MDE_BELEGFREIGABE_POS_MODES.MDE_BELEGFREIGABE_POS_ALLE, "", True, "MDE01"))
+
+        Assert.Equal(1, CInt(Wert("SELECT COUNT(*) FROM KHKVKBelege")))
+        Assert.Equal(2, CInt(Wert("SELECT COUNT(*) FROM KHKVKBelegePositionen")))
+        Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM KHKEKBelege")))
+        Assert.True(Verarbeitet(1001))
+        Assert.False(Verarbeitet(1002))
+        Assert.False(Verarbeitet(1006))
+        Assert.Equal(1, conv.oPrintMdeBelege.Count)
+        Assert.Equal(1001L, CLng(Wert("SELECT MdeBelID FROM abaMdeProtokoll WHERE ProtokollTyp = 1")))
+    End Sub
+
+    <Fact>
+    Public Sub IdListPicksOnlyListedOpenDocumentsAndPositionChoiceKeepsListedLines()
+        Dim conv = Converter()
+        Beleg(1001, "MDE01", "VL", "D10000", "", "A100")
+        Beleg(1002, "MDE02", "VL", "D10000", "", "A100", "B200", "C300")
+        Beleg(1003, "MDE01", "VL", "D10000", "IstVerarbeitet=-1", "A100")
+
+        Assert.True(conv.bBelegFreigabeAbf("1002;1003", belteBex.MDE_BELEGFREIGABE_POS_MODES.MDE_BELEGFREIGABE_POS_AUSWAHL, "1,3", False, ""))
+
+        Assert.False(Verarbeitet(1001))
+        Assert.True(Verarbeitet(1002))
+        Assert.Equal(1, CInt(Wert("SELECT COUNT(*) FROM KHKVKBelege")))
+        Assert.Equal(2, CInt(Wert("SELECT COUNT(*) FROM KHKVKBelegePositionen")))
+        Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM KHKVKBelegePositionen WHERE Artikelnummer = 'B200'")))
+    End Sub
+
+    <Fact>
+    Public Sub DocumentHeldByAnotherUserStaysOpenAndIsLoggedAsError()
+        Dim conv = Converter()
+        Beleg(1001, "MDE01", "VL", "D10000", "InBearbeitung='Kollege'", "A100")
+        Beleg(1002, "MDE01", "VL", "D10000", "", "A100")
+
+        Assert.False(conv.bBelegFreigabeAbf("", belteBex.MDE_BELEGFREIGABE_POS_MODES.MDE_BELEGFREIGABE_POS_ALLE, "", True, ""))
+
+        Assert.False(Verarbeitet(1001))
+        Assert.True(Verarbeitet(1002))
+        Assert.Equal(1001L, CLng(Wert("SELECT MdeBelID FROM abaMdeProtokoll WHERE ProtokollTyp = 3")))
+        Assert.Equal(1, CInt(Wert("SELECT COUNT(DISTINCT JobID) FROM abaMdeProtokoll")))
+    End Sub
+
+End Class
