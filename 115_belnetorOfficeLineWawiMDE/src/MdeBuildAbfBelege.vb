@@ -22,7 +22,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Property PrintPaletten As Object
         Public Property ReferenzBelId As Integer
         Public Sub SaveErrors()
-            Throw New NotImplementedException()
+            MdeBuildBase.FehlerProtokollieren(MdeBeleg, Errors, MdeProtokoll)
         End Sub
         Public Property DruckmodusPaletten As abaIShared90.DruckModusBerichte
         Public Property PalettenDruckJobId As Integer

@@ -67,6 +67,14 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             mdeBeleg.Save(MdeEnum.MDE_SAVE_MODE.MDE_SAVE_MODE_AENDERN, False)
         End Sub
 
+        ''' <summary>The errors of a build as an error entry of the protocol for the MDE document.</summary>
+        Public Shared Sub FehlerProtokollieren(mdeBeleg As MdeBeleg, errors As ApplicationStateInfo, protokoll As MdeProtokoll)
+            If errors Is Nothing OrElse errors.Count = 0 Then Return
+            protokoll.Add(New MdeProtokollItem With {.Key = "F" & mdeBeleg.MdeBelID, .Parent = protokoll, .lProtokollTyp = MdeEnum.MDE_PROTOKOLL_TYPEN.MDE_PROTOKOLL_TYP_FEHLER,
+                .FehlerText = errors.GetDescriptionSummary(), .Belegjahr = mdeBeleg.Belegjahr, .Belegdatum = mdeBeleg.Belegdatum, .Belegkennzeichen = mdeBeleg.Belegkennzeichen,
+                .MdeBelegID = mdeBeleg.MdeBelID, .MdeSessionId = mdeBeleg.SessionId, .MdeMachineID = mdeBeleg.MachineID, .MdeBelegKennzeichen = mdeBeleg.MdeBelegKennzeichen})
+        End Sub
+
     End Class
 
 End Namespace

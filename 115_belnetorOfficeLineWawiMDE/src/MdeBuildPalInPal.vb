@@ -85,7 +85,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         End Function
 
         Public Sub SaveErrors()
-            MdeBeleg.SaveFehler(True, True)
+            MdeBuildBase.FehlerProtokollieren(MdeBeleg, Errors, MdeProtokoll)
         End Sub
         Public Property DruckmodusPaletten As abaIShared90.DruckModusBerichte
         Public Property PalettenDruckJobId As Integer

@@ -70,7 +70,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         End Function
 
         Public Sub SaveErrors()
-            MdeBeleg.SaveFehler(True, True)
+            MdeBuildBase.FehlerProtokollieren(MdeBeleg, Errors, MdeProtokoll)
         End Sub
 
         ''' <summary>Saves the feedbacks, writes the protocol and marks the MDE document processed.</summary>

@@ -37,6 +37,8 @@ Public Class BuildLagerTests
         Assert.False(build.bSaveLagerbuchungen(True, True))
         Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM KHKLagerplatzbuchungen")))
         Assert.False(Verarbeitet())
+        build.SaveErrors()
+        Assert.Equal(1, build.oMdeProtokoll.Count)
     End Sub
 
 End Class
