@@ -143,6 +143,11 @@ Public Class ImportTests
         Assert.Equal("Y", _db.Scalar("SELECT Ort FROM abaUIImportAdressen WHERE Mandant = 1 AND Zeile = 3"))
         Assert.Equal("3", _db.Scalar("SELECT PLZ FROM abaUIImportAdressen WHERE Mandant = 1 AND Zeile = 4"))
         Assert.IsType(Of DBNull)(_db.Scalar("SELECT PLZ FROM abaUIImportAdressen WHERE Mandant = 1 AND Zeile = 3"))
+        ' The host table's user-defined fields become columns of the staging table.
+        _db.Execute("Import", "ALTER TABLE KHKAdressen ADD USER_Branche nvarchar(50) NULL")
+        Assert.True(def.bPrepareUserDefinedFields("abaUIImportAdressen", "KHKAdressen"))
+        Assert.Equal(1, CInt(_db.Scalar("SELECT COUNT(*) FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = 'abaUIImportAdressen' AND COLUMN_NAME = 'USER_Branche'")))
+        Assert.True(def.bPrepareUserDefinedFields("abaUIImportAdressen", "KHKAdressen"))
         ' A second import replaces the company's staged records.
         importer.sFile = _db.Datei("staging2.csv", "Name1;Ort;PLZ" & vbCrLf & "D;W;9" & vbCrLf)
         importer.Import()
