@@ -104,31 +104,20 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             If ok AndAlso lPosMode = MdeEnum.MDE_BELEGFREIGABE_POS_MODES.MDE_BELEGFREIGABE_POS_AUSWAHL Then
                 beleg.MdePositionen.RemoveAll(Function(p) Not posIds.Contains(p.MdeBelPosId))
             End If
-            Dim build As New MdeBuildAbfBelege()
             If ok Then
-                ' The host's licence answer of this run is the one Initialize gave.
-                build.Initialize(Mandant, Belegjahr, beleg, New ApplicationStateInfo(), ModeAutoFreigabe = MdeEnum.MDE_BELEGFREIGABE_AUTO_IMPORT_MODES.MDE_BELEGFREIGABE_AUTO_IMPORT_AUTO)
-                build.Errors = fehler
-                ok = build.MdeBelegVorbereiten() AndAlso build.InitBeleg(Nothing)
-            End If
-            If ok Then
-                For Each pos In beleg.MdePositionen
-                    build.AddPosition(pos, Nothing, Nothing, False)
-                Next
-                ok = build.SaveBeleg(SuppressMessages, True)
-            End If
-            If ok Then
-                build.UpdateBelegStatus(True)
-                PrintAbfBelege.Add(build.Beleg)
-                PrintMdeBelege.Add(beleg)
-                For Each item In build.MdeProtokoll
-                    item.Parent = MdeProtokoll
-                    item.Mandant = Mandant
-                    item.MdeMachineID = beleg.MachineID
-                    item.MdeBelegKennzeichen = beleg.MdeBelegKennzeichen
-                    MdeProtokoll.Add(item)
-                Next
-                Return True
+                Dim engine = Bauen(Mandant, Belegjahr, beleg, fehler, ModeAutoFreigabe = MdeEnum.MDE_BELEGFREIGABE_AUTO_IMPORT_MODES.MDE_BELEGFREIGABE_AUTO_IMPORT_AUTO, SuppressMessages)
+                If engine IsNot Nothing Then
+                    If TypeOf engine.Engine Is MdeBuildAbfBelege Then PrintAbfBelege.Add(CType(engine.Engine, MdeBuildAbfBelege).Beleg)
+                    PrintMdeBelege.Add(beleg)
+                    For Each eintrag In engine.MdeProtokoll
+                        eintrag.Parent = MdeProtokoll
+                        eintrag.Mandant = Mandant
+                        eintrag.MdeMachineID = beleg.MachineID
+                        eintrag.MdeBelegKennzeichen = beleg.MdeBelegKennzeichen
+                        MdeProtokoll.Add(eintrag)
+                    Next
+                    Return True
+                End If
             End If
             Dim text = fehler.GetDescriptionSummary() & beleg.Errors.GetDescriptionSummary()
             Errors.AppendError(11, "MDE-Beleg " & key.Item3 & ": " & text)
@@ -136,6 +125,34 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             MdeProtokoll.AddItem(key.Item1, key.Item2, key.Item3, beleg.MdeBelegArt, MdeBelegart.Kennzeichen, "", 0, 0, 0, 0, beleg.Empfaenger, beleg.Matchcode,
                                  Belegjahr, beleg.Belegdatum, 0, "", beleg.Belegkennzeichen, beleg.Belegart, text)
             Return False
+        End Function
+
+        ''' <summary>
+        ''' Builds the target of one MDE document by the build engine the factory picks for its type; Nothing when
+        ''' nothing was built. A sales/purchase document is built here step by step: the host's licence answer of
+        ''' this run is the one the converter's Initialize gave. The other engines run by Prepare/Execute.
+        ''' </summary>
+        Friend Shared Function Bauen(man As Mandant, belegjahr As Short, beleg As MdeBeleg, fehler As ApplicationStateInfo, auto As Boolean, silent As Boolean) As MdeBuildEngine
+            Dim engineFehler As New ApplicationStateInfo()
+            Dim engine = CType(MdeBuildEngineFactory.CreateBuildEngine(man, belegjahr, beleg, engineFehler, auto), MdeBuildEngine)
+            Dim build = TryCast(engine.Engine, MdeBuildAbfBelege)
+            If build Is Nothing Then
+                engine.Prepare()
+                engine.Execute()
+                For Each eintrag In engineFehler
+                    fehler.AppendError(eintrag.Number, eintrag.Description)
+                Next
+                Return If(engine.BelegResults.Count > 0, engine, Nothing)
+            End If
+            build.Errors = fehler
+            If Not build.MdeBelegVorbereiten() OrElse Not build.InitBeleg(Nothing) Then Return Nothing
+            For Each pos In beleg.MdePositionen
+                build.AddPosition(pos, Nothing, Nothing, False)
+            Next
+            If Not build.SaveBeleg(silent, True) Then Return Nothing
+            build.UpdateBelegStatus(True)
+            engine.BelegResults.Add(New MdeBelegResult With {.Key = CStr(build.Beleg.Handle), .Type = MdeEnum.MdeResultTyp.Beleg})
+            Return engine
         End Function
 
         ''' <summary>Deletes the MDE documents of this type that refer to the given document (ReferenzBelID).</summary>

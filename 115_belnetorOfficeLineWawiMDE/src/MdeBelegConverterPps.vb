@@ -23,18 +23,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE.BusinessLogic
         Public Property TimestampFilename As String
         Public Property TimestampDir As String
         Public Property PrintMdeBelege As MdeBelege
-        Public Function Initialize(man As Sagede.OfficeLine.Engine.Mandant, belegjahr As Short, mdeBelegart As String, lErfassungsart As Sagede.OfficeLine.Wawi.Tools.Erfassungsart, lModeAutoFreigabe As MdeEnum.MDE_BELEGFREIGABE_AUTO_IMPORT_MODES, suppressMessages As Boolean, oMsg As Sagede.OfficeLine.Wawi.Basic.Message, oErrors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function SetMdeBelegart(mdeBelegart As String) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Sub Dispose()
-            Throw New NotImplementedException()
-        End Sub
-        Public Function BelegFreigabePps2(sBelIdList As String, nFreigabeModusPPS As MdeEnum.MDE_BELEGFREIGABE_PPS_MODES, lPosMode As MdeEnum.MDE_BELEGFREIGABE_POS_MODES, sPosIdList As String, bAllBelege As Boolean, sMachineID4Beleg As String) As Boolean
-            Throw New NotImplementedException()
-        End Function
 
     End Class
 

@@ -16,11 +16,12 @@ Public Class ReleaseFilterTests
         Next
     End Sub
 
-    Private Function Converter() As MdeBelegConverterAbf
+    Private Function Converter(Optional kennzeichen As String = "VL") As MdeBelegConverterAbf
         Ausfuehren("INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, IstVKBeleg) VALUES ('VL', 'Lieferschein', -1)")
         Ausfuehren("INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, IstEKBeleg) VALUES ('WE', 'Wareneingang', -1)")
+        Ausfuehren("INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, IstLagerbewegung) VALUES ('LB', 'Umbuchung', -1)")
         Dim conv As New MdeBelegConverterAbf()
-        Assert.False(conv.bInitialize(Man, 2026S, "VL", OLAbfITool90.AbfErfassungsart.olVerkauf, belteBex.MDE_BELEGFREIGABE_AUTO_IMPORT_MODES.MDE_BELEGFREIGABE_AUTO_IMPORT_AUTO, True,
+        Assert.False(conv.bInitialize(Man, 2026S, kennzeichen, OLAbfITool90.AbfErfassungsart.olVerkauf, belteBex.MDE_BELEGFREIGABE_AUTO_IMPORT_MODES.MDE_BELEGFREIGABE_AUTO_IMPORT_AUTO, True,
                                       New Sagede.OfficeLine.Wawi.Basic.Interop90.AbfMessage(New Sagede.OfficeLine.Wawi.Basic.Message()), New Sagede.OfficeLine.Interop90.ErrorCollection()))
         Return conv
     End Function
@@ -80,6 +81,18 @@ Public Class ReleaseFilterTests
         Assert.True(Verarbeitet(1002))
         Assert.Equal(1001L, CLng(Wert("SELECT MdeBelID FROM abaMdeProtokoll WHERE ProtokollTyp = 3")))
         Assert.Equal(1, CInt(Wert("SELECT COUNT(DISTINCT JobID) FROM abaMdeProtokoll")))
+    End Sub
+
+    <Fact>
+    Public Sub StockTypeRunsThroughItsBuildEngineWhichTheRefusedLicenceStops()
+        Dim conv = Converter("LB")
+        Beleg(1001, "MDE01", "LB", "", "", "A100")
+
+        Assert.False(conv.bBelegFreigabeAbf("", belteBex.MDE_BELEGFREIGABE_POS_MODES.MDE_BELEGFREIGABE_POS_ALLE, "", True, ""))
+
+        Assert.False(Verarbeitet(1001))
+        Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM KHKLagerplatzbuchungen")))
+        Assert.Contains("not licensed", CStr(Wert("SELECT FehlerText FROM abaMdeProtokoll WHERE ProtokollTyp = 3")))
     End Sub
 
 End Class
