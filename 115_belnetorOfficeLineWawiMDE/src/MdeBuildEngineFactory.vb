@@ -144,12 +144,15 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             _bereit = False
             RaiseEvent StatusSet(Me, New TaskStatusSetEventArgs("MDE-Beleg " & MdeBeleg.MdeBelID))
             RaiseEvent MeterInit(Me, New TaskMeterInitEventArgs("MDE-Beleg " & MdeBeleg.MdeBelID, MdeBeleg.MdePositionen.Count))
+            Message?.DoMeterInit("MDE-Beleg " & MdeBeleg.MdeBelID, MdeBeleg.MdePositionen.Count)
             Dim ok = True
             For Each pos In MdeBeleg.MdePositionen
                 ok = _hinzufuegen(pos) AndAlso ok
                 RaiseEvent MeterUpdate(Me, New TaskMeterUpdateEventArgs(1))
+                Message?.DoMeterUpdate()
             Next
             RaiseEvent MeterRemove(Me, EventArgs.Empty)
+            Message?.DoMeterRemove()
             If (ok OrElse TrotzWarnungSpeichern) AndAlso _speichern(AutoVerarbeiten) Then BelegResults.AddRange(_ergebnisse())
             RaiseEvent StatusReset(Me, EventArgs.Empty)
         End Sub
