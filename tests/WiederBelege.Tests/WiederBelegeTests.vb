@@ -40,6 +40,21 @@ Public Class WiederBelegeTests
         Assert.Equal(0, errors.Count)
     End Sub
 
+    ' Weekday numbers count from the culture's first day of the week: Monday = 1 in de-DE.
+    <Theory>
+    <InlineData(abaEnum.INTERVALL_INDEX.INT_IND_TAG_JEDE_WOCHE, "2027-01-06", 0, 5, 0, "2027-01-08")>
+    <InlineData(abaEnum.INTERVALL_INDEX.INT_IND_TAG_JEDE_WOCHE, "2027-01-08", 0, 5, 0, "2027-01-15")>
+    <InlineData(abaEnum.INTERVALL_INDEX.INT_IND_TAG_IN_WOCHE_IM_MONAT, "2027-01-06", 0, 3, 1, "2027-02-03")>
+    Public Sub NextIssueDateOnAWeekday(intervall As abaEnum.INTERVALL_INDEX, last As String, d1 As Integer, d2 As Integer, d3 As Integer, expected As String)
+        Dim culture = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
+        Try
+            NextIssueDateFollowsTheInterval(intervall, last, d1, d2, d3, expected)
+        Finally
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
     <Fact>
     Public Sub EndDateCapsTheNextIssueDate()
         ' A next date past the end gives the last date back; one on the end date is kept.
