@@ -17,13 +17,12 @@ Public Class ChargenkostenTests
     End Sub
 
     Private Sub Auftrag(faBelId As Integer, artikel As String, Optional status As Integer = 1)
-        _db.Execute("INSERT INTO KHKPpsFertigungsauftraege (Mandant, FaBelID, Artikelnummer, AuspraegungID, Menge, Status) VALUES (1, " & faBelId & ", '" & artikel & "', 0, 1, " & status & ")")
+        _db.Execute("INSERT INTO KHKPpsFertigungsauftraege (Mandant, FaBelID, Artikelnummer, AuspraegungID, Menge, Status) VALUES (1, @p0, @p1, 0, 1, @p2)", faBelId, artikel, status)
     End Sub
 
     Private Sub Rueckmeldung(id As Integer, typ As Integer, faBelId As Integer, artikel As String, menge As Decimal, charge As String, Optional arbeitsplatz As String = Nothing, Optional stunden As Decimal = 0D)
-        _db.Execute(String.Format(Globalization.CultureInfo.InvariantCulture,
-            "INSERT INTO KHKPpsRueckmeldungen (Mandant, RueckmeldungID, RueckmeldungTyp, FaBelID, Artikelnummer, Menge, Charge, Arbeitsplatz, Stunden) VALUES (1, {0}, {1}, {2}, '{3}', {4}, '{5}', {6}, {7})",
-            id, typ, faBelId, artikel, menge, charge, If(arbeitsplatz Is Nothing, "NULL", "'" & arbeitsplatz & "'"), stunden))
+        _db.Execute("INSERT INTO KHKPpsRueckmeldungen (Mandant, RueckmeldungID, RueckmeldungTyp, FaBelID, Artikelnummer, Menge, Charge, Arbeitsplatz, Stunden) VALUES (1, @p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7)",
+            id, typ, faBelId, artikel, menge, charge, arbeitsplatz, stunden)
     End Sub
 
     Private Function Kalkulation(faBelId As Integer) As abaIChargenKostenA90.IRMKosten
@@ -127,7 +126,11 @@ Public Class ChargenkostenTests
         Assert.Equal(2, mgr.RecalcKostenPps(_man, opts))
         Assert.Equal(7D, mgr.GetKosten("R1", 0, "R-1").Preis)
         Assert.Equal(7.5D, mgr.GetKosten("M5", 0, "M5-A").KostenGesamt)
-        Dim gespeichert = Function(charge As String) CInt(_db.Mandant.MainDevice.GenericConnection.ExecuteScalar("SELECT COUNT(*) FROM abaChargenKosten WHERE Charge = '" & charge & "'"))
+        Dim gespeichert = Function(charge As String)
+                              Dim cmd = _db.Mandant.MainDevice.GenericConnection.CreateSqlStringCommand("SELECT COUNT(*) FROM abaChargenKosten WHERE Charge = @Charge")
+                              cmd.AppendInParameter("Charge", GetType(String), charge)
+                              Return CInt(cmd.ExecuteScalar())
+                          End Function
         Assert.Equal(0, gespeichert("R-2"))
         Assert.Equal(0, gespeichert("R-9"))
         Assert.Equal(0, gespeichert("M5-B"))

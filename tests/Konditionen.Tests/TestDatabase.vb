@@ -32,14 +32,15 @@ Public Class TestDatabase
         End Get
     End Property
 
-    Public Sub Execute(sql As String)
-        Execute("Konditionen", sql)
+    Public Sub Execute(sql As String, ParamArray werte() As Object)
+        Execute("Konditionen", sql, werte)
     End Sub
 
-    Private Sub Execute(database As String, sql As String)
+    Private Sub Execute(database As String, sql As String, Optional werte() As Object = Nothing)
         Using c As New SqlConnection(_server.ConnectionString(database))
             c.Open()
             Using cmd As New SqlCommand(sql, c)
+                If werte IsNot Nothing Then cmd.Parameters.AddRange(werte.Select(Function(w, i) New SqlParameter("@p" & i, If(w, DBNull.Value))).ToArray())
                 cmd.ExecuteNonQuery()
             End Using
         End Using
