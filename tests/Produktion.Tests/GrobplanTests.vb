@@ -18,10 +18,8 @@ Public Class GrobplanTests
         f.Ausfuehren("INSERT INTO KHKArtikelMengeneinheiten (Mandant, Artikelnummer, Mengeneinheit, Umrechnungsfaktor) VALUES (1, 'NEKTAR', 'Kiste', 6)")
         f.Ausfuehren("INSERT INTO KHKArtikelMengeneinheiten (Mandant, Artikelnummer, Mengeneinheit, Umrechnungsfaktor) VALUES (1, 'NEKTAR', 'Pack', 3)")
         f.Ausfuehren("INSERT INTO abaGrobplanArtikel (Mandant, Artikelnummer, Arbeitsplatz, Stueckzeit, MengeProPalette) VALUES (1, 'NEKTAR', 'ABF1', 1, 100)")
-        For Each fa In {"601, 300, '2027-01-11'", "602, 200, '2027-01-13'", "603, 100, '2027-01-19'"}
-            Dim teile = fa.Split(","c)
-            f.Ausfuehren("INSERT INTO KHKPpsFertigungsauftraege (Mandant, FaBelID, Artikelnummer, Menge, Arbeitsplatz, Sollstarttermin) VALUES (1, " & teile(0) & ", 'NEKTAR', " & teile(1) & ", 'ABF1', " & teile(2) & ")")
-        Next
+        f.Ausfuehren("INSERT INTO KHKPpsFertigungsauftraege (Mandant, FaBelID, Artikelnummer, Menge, Arbeitsplatz, Sollstarttermin) VALUES " &
+                     "(1, 601, 'NEKTAR', 300, 'ABF1', '2027-01-11'), (1, 602, 'NEKTAR', 200, 'ABF1', '2027-01-13'), (1, 603, 'NEKTAR', 100, 'ABF1', '2027-01-19')")
     End Sub
 
     Private Function Plan() As selveZo.GrobplManager

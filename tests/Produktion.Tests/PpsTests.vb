@@ -23,7 +23,7 @@ Public Class PpsTests
         Assert.Equal({34D, 33D, 33D}, Enumerable.Range(0, 3).Select(Function(i) belege(i).Menge).ToArray())
         Dim neu = belege(1).FaBelID
         Assert.Equal(34D, CDec(f.Wert("SELECT Menge FROM KHKPpsFertigungsauftraege WHERE FaBelID = 101")))
-        Assert.Equal(16.5D, CDec(f.Wert("SELECT Menge FROM KHKPpsFaPositionen WHERE FaBelID = " & neu)))
+        Assert.Equal(16.5D, CDec(f.Wert("SELECT Menge FROM KHKPpsFaPositionen WHERE FaBelID = @p0", neu)))
         Assert.Equal(17D, CDec(f.Wert("SELECT Menge FROM KHKPpsFaPositionen WHERE FaBelID = 101")))
     End Sub
 
@@ -119,7 +119,7 @@ Public Class PpsTests
 
         Assert.Equal(15D, CDec(f.Wert("SELECT SUM(Menge) FROM KHKPpsRueckmeldungen WHERE FaBelID = 701 AND RueckmeldungTyp = 2")))
         Assert.Equal(5D, CDec(f.Wert("SELECT Istmenge FROM KHKPpsFaPositionen WHERE FaBelID = 702")))
-        Assert.Equal(80D, CDec(f.Wert("SELECT Bestand FROM abaLagerbestaendeHistorie WHERE Artikelnummer = 'ZUCKER' AND HistorieID <> " & historie)))
+        Assert.Equal(80D, CDec(f.Wert("SELECT Bestand FROM abaLagerbestaendeHistorie WHERE Artikelnummer = 'ZUCKER' AND HistorieID <> @p0", historie)))
     End Sub
 
 End Class

@@ -33,15 +33,17 @@ Public Class ProduktionFixture
         Man = New Sagede.OfficeLine.Interop90.Mandant(Mandant)
     End Sub
 
-    Public Sub Ausfuehren(sql As String)
+    Public Sub Ausfuehren(sql As String, ParamArray werte() As Object)
         Using c As New SqlConnection(Server.ConnectionString("Produktion")), cmd As New SqlCommand(sql, c)
+            cmd.Parameters.AddRange(werte.Select(Function(w, i) New SqlParameter("@p" & i, w)).ToArray())
             c.Open()
             cmd.ExecuteNonQuery()
         End Using
     End Sub
 
-    Public Function Wert(sql As String) As Object
+    Public Function Wert(sql As String, ParamArray werte() As Object) As Object
         Using c As New SqlConnection(Server.ConnectionString("Produktion")), cmd As New SqlCommand(sql, c)
+            cmd.Parameters.AddRange(werte.Select(Function(w, i) New SqlParameter("@p" & i, w)).ToArray())
             c.Open()
             Return cmd.ExecuteScalar()
         End Using
@@ -54,8 +56,8 @@ Public Class ProduktionFixture
 
     ''' <summary>A production order of the article with one material line (material per order quantity as given).</summary>
     Public Sub Fertigungsauftrag(faBelId As Integer, artikel As String, menge As Decimal, material As String, materialMenge As Decimal)
-        Ausfuehren("INSERT INTO KHKPpsFertigungsauftraege (Mandant, FaBelID, Artikelnummer, Menge) VALUES (1, " & faBelId & ", '" & artikel & "', " & Str(menge) & ")")
-        Ausfuehren("INSERT INTO KHKPpsFaPositionen (Mandant, FaBelID, Position, Artikelnummer, Menge, PlatzID) VALUES (1, " & faBelId & ", 1, '" & material & "', " & Str(materialMenge) & ", 7)")
+        Ausfuehren("INSERT INTO KHKPpsFertigungsauftraege (Mandant, FaBelID, Artikelnummer, Menge) VALUES (1, @p0, @p1, @p2)", faBelId, artikel, menge)
+        Ausfuehren("INSERT INTO KHKPpsFaPositionen (Mandant, FaBelID, Position, Artikelnummer, Menge, PlatzID) VALUES (1, @p0, 1, @p1, @p2, 7)", faBelId, material, materialMenge)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
