@@ -32,8 +32,8 @@ Public Class EtikettenTests
         Assert.True(job.CreatePalette(False, False, nve2, jahr))
         Assert.Equal({nve1, nve2}, erzeugt.ToArray())
         Assert.NotEqual(nve1, nve2)
-        Assert.Equal(2, ConversionHelper.ToInt32(_f.Wert("SELECT COUNT(*) FROM abaPaletten WHERE Mandant = 1 AND PalettenEtikettenJob = " & job.lJobID & " AND Ladungstraeger = 'EUR'")))
-        Assert.Equal(2, ConversionHelper.ToInt32(_f.Wert("SELECT COUNT(*) FROM abaPalettenDruck WHERE Mandant = 1 AND Bericht = 'Palette.rpt' AND Versandeinheit IN ('" & nve1 & "', '" & nve2 & "')")))
+        Assert.Equal(2, ConversionHelper.ToInt32(_f.Wert("SELECT COUNT(*) FROM abaPaletten WHERE Mandant = 1 AND PalettenEtikettenJob = @p0 AND Ladungstraeger = 'EUR'", job.lJobID)))
+        Assert.Equal(2, ConversionHelper.ToInt32(_f.Wert("SELECT COUNT(*) FROM abaPalettenDruck WHERE Mandant = 1 AND Bericht = 'Palette.rpt' AND Versandeinheit IN (@p0, @p1)", nve1, nve2)))
         job.Beenden()
         Assert.False(job.CreatePalette(False, False))
     End Sub

@@ -28,7 +28,7 @@ Public Class PalettenFixture
         For Each script In Directory.GetFiles(Path.Combine(ordner, "Tables"), "*.sql").Concat(Directory.GetFiles(ordner, "*.sql"))
             Ausfuehren(File.ReadAllText(script))
         Next
-        Ausfuehren("INSERT INTO abaPalettenEinstellungen (Mandant, Betriebsnummer, Reserveziffer, ExportVerzeichnis) VALUES (1, 4012345, 3, '" & Path.Combine(Path.GetTempPath(), "paletten-tests-export") & "')")
+        Ausfuehren("INSERT INTO abaPalettenEinstellungen (Mandant, Betriebsnummer, Reserveziffer, ExportVerzeichnis) VALUES (1, 4012345, 3, @p0)", Path.Combine(Path.GetTempPath(), "paletten-tests-export"))
         Ausfuehren("INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit) VALUES (1, 'A-100', 'Apfelsaft 1 l', 'Fl')")
         Ausfuehren("INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit) VALUES (1, 'B-200', 'Birnensaft 1 l', 'Fl')")
         Ausfuehren("INSERT INTO KHKKontokorrent (Mandant, Kto, Adresse) VALUES (1, 'D10000', 4711)")
@@ -36,22 +36,24 @@ Public Class PalettenFixture
         Ausfuehren("INSERT INTO abaPalettenVerhalten (Mandant, EventType, Kennzeichen, LagerWirkung) VALUES (1, 5, '', 1)")
         For Each eintrag In {"PalettenetikettName|Palette.rpt", "PalettenetikettDrucker|Etikettendrucker", "PalettenetikettAnzahl|2", "Lagen|4", "StckLage|10", "UmrechnungHandelseinheit|12", "Ladungstraeger|EUR"}
             Dim teile = eintrag.Split("|"c)
-            Ausfuehren("INSERT INTO abaEtikettenConfig (Mandant, Artikelnummer, AuspraegungID, Kto, Name, Wert) VALUES (1, 'A-100', 0, '', '" & teile(0) & "', '" & teile(1) & "')")
+            Ausfuehren("INSERT INTO abaEtikettenConfig (Mandant, Artikelnummer, AuspraegungID, Kto, Name, Wert) VALUES (1, 'A-100', 0, '', @p0, @p1)", teile(0), teile(1))
         Next
         Session = ApplicationEngine.CreateSession("Paletten", ApplicationToken.Abf, Nothing, New Sagede.Shared.Tools.NamePasswordCredential("sa", ""), SessionBehavior.None)
         Mandant = Session.CreateMandant(1)
         Man = New Sagede.OfficeLine.Interop90.Mandant(Mandant)
     End Sub
 
-    Public Sub Ausfuehren(sql As String)
+    Public Sub Ausfuehren(sql As String, ParamArray werte() As Object)
         Using c As New SqlConnection(Server.ConnectionString("Paletten")), cmd As New SqlCommand(sql, c)
+            cmd.Parameters.AddRange(werte.Select(Function(w, i) New SqlParameter("@p" & i, w)).ToArray())
             c.Open()
             cmd.ExecuteNonQuery()
         End Using
     End Sub
 
-    Public Function Wert(sql As String) As Object
+    Public Function Wert(sql As String, ParamArray werte() As Object) As Object
         Using c As New SqlConnection(Server.ConnectionString("Paletten")), cmd As New SqlCommand(sql, c)
+            cmd.Parameters.AddRange(werte.Select(Function(w, i) New SqlParameter("@p" & i, w)).ToArray())
             c.Open()
             Return cmd.ExecuteScalar()
         End Using
