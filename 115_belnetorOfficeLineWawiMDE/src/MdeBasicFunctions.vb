@@ -112,8 +112,13 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Shared Function TryCommitTrans(man As Sagede.OfficeLine.Engine.Mandant, errors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Boolean
             Throw New NotImplementedException()
         End Function
+        ''' <summary>The article's picking bin (user field USER_PickplatzID of KHKArtikel, as the handhelds read it); 0 when none.</summary>
         Public Shared Function GetArtikelPickPlatzID(oMan As Sagede.OfficeLine.Engine.Mandant, sArtikel As String) As Integer
-            Throw New NotImplementedException()
+            Dim cmd = oMan.MainDevice.GenericConnection.CreateSqlStringCommand("SELECT USER_PickplatzID FROM KHKArtikel WHERE Mandant = @Mandant AND Artikelnummer = @Artikel")
+            cmd.AppendInParameter("Mandant", GetType(Short), oMan.Id)
+            cmd.AppendInParameter("Artikel", GetType(String), sArtikel)
+            Dim id = cmd.ExecuteScalar()
+            Return If(id Is Nothing OrElse IsDBNull(id), 0, CInt(id))
         End Function
         Public Shared Function CheckDruckprozess(oMan As Sagede.OfficeLine.Engine.Mandant, lDruckprozess As Integer, nDrucktyp As Short, bAutoverarbeiten As Boolean) As Boolean
             Throw New NotImplementedException()

@@ -8,24 +8,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Event MeterUpdate(sender As Object, e As Sagede.OfficeLine.Engine.TaskMeterUpdateEventArgs)
         Public Event StatusSet(sender As Object, e As Sagede.OfficeLine.Engine.TaskStatusSetEventArgs)
         Public Event StatusReset(sender As Object, e As System.EventArgs)
-        Public Function Initialize(oMan As Sagede.OfficeLine.Engine.Mandant, connectionId As Integer, oMsg As Sagede.OfficeLine.Wawi.Basic.Message, errors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function Validate() As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Sub Prepare()
-            Throw New NotImplementedException()
-        End Sub
-        Public Function GetStatusText() As String
-            Throw New NotImplementedException()
-        End Function
-        Public Sub Execute()
-            Throw New NotImplementedException()
-        End Sub
-        Public Sub Dispose()
-            Throw New NotImplementedException()
-        End Sub
         Public Property Quellbereich As String
         Public Property Zielbereich As String
         Public Property MdeBelegart As String
