@@ -46,7 +46,7 @@ namespace MdeSync.Tests
             Execute("MDEMuster", "CREATE TABLE Buchung (ID int NOT NULL, Text nvarchar(50) NULL)");
             // More rows than one batch of the SQLite copy (6 rows per INSERT, 10 INSERTs per round).
             Execute("MDEMuster", "CREATE TABLE Lager (Nr int NOT NULL, Name nvarchar(20) NULL)");
-            Execute("MDEMuster", "INSERT INTO Lager (Nr, Name) VALUES " + string.Join(", ", Enumerable.Range(1, 65).Select(i => "(" + i + ", 'L" + i + "')")));
+            foreach (int i in Enumerable.Range(1, 65)) Execute("MDEMuster", "INSERT INTO Lager (Nr, Name) VALUES (@p0, @p1)", i, "L" + i);
             Execute("MDEMuster", @"INSERT INTO abaSysSyncTables (app, article, join_filterclause, filterclause, filterclauseOffline, is_optional_article) VALUES
                 ('mde', 'Artikel', NULL, 'WHERE Artikel.Mandant = 1', 'WHERE Artikel.Mandant = 2', 0),
                 ('mde', 'abaMdeBrowserFields', NULL, NULL, NULL, 0), ('mde', 'Lager', NULL, NULL, NULL, 0), ('mde', 'Fehlt', NULL, NULL, NULL, 1), ('pc', 'Buchung', NULL, NULL, NULL, 0)");
@@ -90,21 +90,23 @@ namespace MdeSync.Tests
 
         public string ConnectionString(string database) => _server.ConnectionString(database);
 
-        public int Execute(string database, string sql)
+        public int Execute(string database, string sql, params object[] values)
         {
             using (var con = new SqlConnection(_server.ConnectionString(database)))
             using (var cmd = new SqlCommand(sql, con))
             {
+                cmd.Parameters.AddRange(values.Select((v, i) => new SqlParameter("@p" + i, v)).ToArray());
                 con.Open();
                 return cmd.ExecuteNonQuery();
             }
         }
 
-        public object Scalar(string database, string sql)
+        public object Scalar(string database, string sql, params object[] values)
         {
             using (var con = new SqlConnection(_server.ConnectionString(database)))
             using (var cmd = new SqlCommand(sql, con))
             {
+                cmd.Parameters.AddRange(values.Select((v, i) => new SqlParameter("@p" + i, v)).ToArray());
                 con.Open();
                 return cmd.ExecuteScalar();
             }

@@ -77,7 +77,7 @@ namespace MdeSync.Tests
             Assert.Equal(2, zentrale.UploadSql("MDEMuster", "M1.sql", good.Length, Compressor.Compress(good)));
             Assert.Equal(-1, zentrale.UploadSql("MDEMuster", "M1.sql", bad.Length, Compressor.Compress(bad)));
 
-            Assert.Equal("x,y", string.Join(",", Enumerable.Range(20, 12).Select(id => _host.Scalar("MDEMuster", "SELECT Text FROM Buchung WHERE ID = " + id)).OfType<string>()));
+            Assert.Equal("x,y", string.Join(",", Enumerable.Range(20, 12).Select(id => _host.Scalar("MDEMuster", "SELECT Text FROM Buchung WHERE ID = @p0", id)).OfType<string>()));
             Assert.False(File.Exists(Path.Combine(_host.Folder, "IN", "MDEMuster", "M1.sql")));
         }
     }

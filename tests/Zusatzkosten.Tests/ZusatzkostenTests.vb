@@ -193,7 +193,9 @@ Public Class ZusatzkostenTests
         Dim kopie = listen.LoadItem(_man, kopieId)
         Assert.Equal("2028", kopie.sBezeichnung)
         Assert.Equal(100, kopie.lPreisquotient)
-        Dim posKopie = _db.Mandant.MainDevice.GenericConnection.ExecuteScalar("SELECT Id FROM abaZkKredZonenPreislistenPos WHERE PreislistenId = " & kopieId)
+        Dim cmd = _db.Mandant.MainDevice.GenericConnection.CreateSqlStringCommand("SELECT Id FROM abaZkKredZonenPreislistenPos WHERE PreislistenId = @Id")
+        cmd.AppendInParameter("Id", GetType(Integer), kopieId)
+        Dim posKopie = cmd.ExecuteScalar()
         Assert.Equal(12.5D, posDp.LoadItem(_man, CInt(posKopie)).cEinzelpreis)
 
         Dim bereiche As New Facade.ZusatzkostenBereichItemDataprovider()
