@@ -30,7 +30,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
                 While r.Read()
                     Dim charge = r.GetString("Charge")
                     If chargen IsNot Nothing AndAlso chargen.Count > 0 AndAlso Not chargen.Any(Function(c) c.Charge = charge) Then Continue While
-                    Dim ref As New PalettePosReference(r.GetString("Versandeinheit"), r.GetInt16("Belegjahr"), r.GetInt32("StID"), r.GetString("Artikelnummer"), r.GetInt32("AuspraegungID"), charge)
+                    Dim ref As New PalettePosReference(Nve(r("Versandeinheit")), r.GetInt16("Belegjahr"), r.GetInt32("StID"), r.GetString("Artikelnummer"), r.GetInt32("AuspraegungID"), charge)
                     ref.PlatzId = r.GetInt32("LagerplatzID")
                     ref.HerstellungsDatum = r.GetDateTime("Herstellungsdatum")
                     ref.MengeBasisBestand = If(charge = "", r.GetDecimal("MengeBasis"), r.GetDecimal("ChargenMenge"))

@@ -25,6 +25,12 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
             Return If(TypeOf v Is DBNull, Nothing, v)
         End Function
 
+        ''' <summary>An NVE read from a number column: an 18-digit NVE gets back its leading zero; "" for none.</summary>
+        Public Function Nve(wert As Object) As String
+            Dim s = Sagede.Core.Tools.ConversionHelper.ToString(wert)
+            Return If(s = "0", "", If(s.Length = BasicFunctions.NveLaenge - 1, "0" & s, s))
+        End Function
+
         Public Function Flag(b As Boolean) As Short
             Return If(b, -1S, 0S)
         End Function

@@ -85,7 +85,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
             Dim keys As New List(Of Tuple(Of String, Short))
             Using r = Cmd(mandant, "SELECT Versandeinheit, Belegjahr FROM abaPaletten WHERE Mandant = @Mandant AND Transporteinheit = @p0 AND Aktiv <> 0" & If(platzId <> 0, " AND LagerplatzID = @p1", "") & " ORDER BY Versandeinheit", transporteinheit, platzId).ExecuteReader()
                 While r.Read()
-                    keys.Add(Tuple.Create(r.GetString("Versandeinheit"), r.GetInt16("Belegjahr")))
+                    keys.Add(Tuple.Create(Nve(r("Versandeinheit")), r.GetInt16("Belegjahr")))
                 End While
             End Using
             If keys.Count = 0 Then

@@ -22,17 +22,17 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
             Ausfuehren(man, "DELETE FROM abaPaletten WHERE Mandant = @Mandant AND Versandeinheit = @p0 AND Belegjahr = @p1; DELETE FROM abaPalettenPositionen WHERE Mandant = @Mandant AND Versandeinheit = @p0 AND Belegjahr = @p1; DELETE FROM abaPalettenChargen WHERE Mandant = @Mandant AND Versandeinheit = @p0 AND Belegjahr = @p1", palette.Versandeinheit, palette.Belegjahr)
             palette.RecalcGewichte()
             Dim vater = palette.VaterPalette
-            Ausfuehren(man, "INSERT INTO abaPaletten (Mandant, Versandeinheit, Belegjahr, PalID, GUID, Aktiv, IstGeloescht, VaterVersandeinheit, VaterBelegjahr, LagerplatzID, IstInBestand, FreigabeStatus, Herstellungsdatum, Kunde, KundeName1, Lieferant, LieferantName1, Bestellnummer, Transporteinheit, Ladungstraeger, LadungstraegerAnzahl, Nettogewicht, Bruttogewicht, Taragewicht, PalettenEtikettenJob, ProdAuftragNummer, RFID) " &
+            Ausfuehren(man, "INSERT INTO abaPaletten (Mandant, Versandeinheit, Belegjahr, PalID, GUID, Aktiv, IstGeloescht, VaterVersandeinheit, VaterBelegjahr, LagerplatzID, IstInBestand, FreigabeStatus, Herstellungsdatum, Kunde, KundeName1, Lieferant, LieferantName1, Bestellnummer, Transporteinheit, Ladungstraeger, LadungstraegerAnzahl, Nettogewicht, Bruttogewicht, Taragewicht, PalettenEtikettenJob, ProdAuftragNr, RFID) " &
                        "VALUES (@Mandant, @p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11, @p12, @p13, @p14, @p15, @p16, @p17, @p18, @p19, @p20, @p21, @p22, @p23, @p24, @p25)",
                        palette.Versandeinheit, palette.Belegjahr, palette.PalId, palette.GUID, Flag(palette.Aktiv), Flag(palette.IstGeloescht),
-                       If(vater Is Nothing, palette.VaterVersandeinheit, vater.Versandeinheit), If(vater Is Nothing, palette.VaterBelegJahr, vater.Belegjahr),
+                       If(vater IsNot Nothing, vater.Versandeinheit, If(palette.VaterVersandeinheit = "", Nothing, palette.VaterVersandeinheit)), If(vater Is Nothing, palette.VaterBelegJahr, vater.Belegjahr),
                        palette.LagerplatzID, Flag(palette.IstInBestand), palette.FreigabeStatus, palette.Herstellungsdatum, palette.Kunde, palette.KundeName1,
                        palette.Lieferant, palette.LieferantName1, palette.Bestellnummer, palette.Transporteinheit,
                        If(palette.Ladungstraeger Is Nothing, "", palette.Ladungstraeger.Kennzeichen), If(palette.Ladungstraeger Is Nothing, 0, palette.Ladungstraeger.Anzahl),
                        palette.Nettogewicht, palette.Bruttogewicht, palette.Taragewicht, palette.PalettenEtikettenJob, palette.ProdAuftragNummer, palette.RFID)
             For Each pos As PalettePosition In palette.Positionen
-                Ausfuehren(man, "INSERT INTO abaPalettenPositionen (Mandant, Versandeinheit, Belegjahr, StID, Artikelnummer, AuspraegungID, Bezeichnung1, Menge, Mengeart, Mengeneinheit, MengeBasis, MengeBasisEinheit) VALUES (@Mandant, @p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10)",
-                           palette.Versandeinheit, palette.Belegjahr, pos.StID, pos.Artikelnummer, pos.AuspraegungID, pos.Bezeichnung1, pos.Menge, pos.Mengeart, pos.Mengeneinheit, pos.MengeBasis, pos.MengeBasisEinheit)
+                Ausfuehren(man, "INSERT INTO abaPalettenPositionen (Mandant, Versandeinheit, Belegjahr, StID, Artikelnummer, AuspraegungID, Bezeichnung1, Menge, Mengeart, Mengeneinheit, MengeBasis, MengeBasisEinheit, PalID) VALUES (@Mandant, @p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11)",
+                           palette.Versandeinheit, palette.Belegjahr, pos.StID, pos.Artikelnummer, pos.AuspraegungID, pos.Bezeichnung1, pos.Menge, pos.Mengeart, pos.Mengeneinheit, pos.MengeBasis, pos.MengeBasisEinheit, palette.PalId)
                 For Each c In pos.Chargen
                     Ausfuehren(man, "INSERT INTO abaPalettenChargen (Mandant, Versandeinheit, Belegjahr, StID, Charge, Menge) VALUES (@Mandant, @p0, @p1, @p2, @p3, @p4)",
                                palette.Versandeinheit, palette.Belegjahr, pos.StID, c.Charge, c.Menge)
@@ -47,12 +47,12 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
             Dim kz As String, anzahl As Integer
             Using r = Cmd(mandant, "SELECT * FROM abaPaletten WHERE Mandant = @Mandant AND Versandeinheit = @p0 AND Belegjahr = @p1", versandeinheit, belegjahr).ExecuteReader()
                 If Not r.Read() Then Return Nothing
-                pal = New Palette(mandant, r.GetString("Versandeinheit"), r.GetInt16("Belegjahr"))
+                pal = New Palette(mandant, Nve(r("Versandeinheit")), r.GetInt16("Belegjahr"))
                 pal.PalId = r.GetInt32("PalID")
                 pal.GUID = r.GetString("GUID")
                 pal.Aktiv = r.GetInt16("Aktiv") <> 0
                 pal.IstGeloescht = r.GetInt16("IstGeloescht") <> 0
-                pal.VaterVersandeinheit = r.GetString("VaterVersandeinheit")
+                pal.VaterVersandeinheit = Nve(r("VaterVersandeinheit"))
                 pal.VaterBelegJahr = r.GetInt16("VaterBelegjahr")
                 pal.LagerplatzID = r.GetInt32("LagerplatzID")
                 pal.IstInBestand = r.GetInt16("IstInBestand") <> 0
@@ -68,7 +68,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
                 pal.Bruttogewicht = r.GetDecimal("Bruttogewicht")
                 pal.Taragewicht = r.GetDecimal("Taragewicht")
                 pal.PalettenEtikettenJob = r.GetInt32("PalettenEtikettenJob")
-                pal.ProdAuftragNummer = r.GetInt32("ProdAuftragNummer")
+                pal.ProdAuftragNummer = r.GetInt32("ProdAuftragNr")
                 pal.RFID = r.GetString("RFID")
                 kz = r.GetString("Ladungstraeger")
                 anzahl = r.GetInt32("LadungstraegerAnzahl")

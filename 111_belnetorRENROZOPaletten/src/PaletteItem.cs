@@ -20,7 +20,7 @@ namespace belnetor.RENROZO.Paletten
         public bool IstAnbruchPalette { get; set; }
         public bool IstInBestand { get; set; }
         public int? LadungstraegerID { get; set; }
-        public decimal Tara { get; set; }
+        public decimal Taragewicht { get; set; }
         public decimal Bruttogewicht { get; set; }
         public short FreigabeStatus { get; set; }
         public string Mitarbeiternummer { get; set; }
@@ -57,7 +57,7 @@ namespace belnetor.RENROZO.Paletten
         public void SetLadungstraeger(LadungstraegerItem lad)
         {
             LadungstraegerID = lad?.LadungstraegerID;
-            Tara = lad?.Tara ?? 0;
+            Taragewicht = lad?.Tara ?? 0;
         }
 
         /// <summary>
@@ -67,7 +67,7 @@ namespace belnetor.RENROZO.Paletten
         {
             if (positionen)
                 for (int i = 0; i < Positionen.Count; i++) Positionen[i].Position = i + 1;
-            Bruttogewicht = Tara + Positionen.Sum(p => p.Gewicht);
+            Bruttogewicht = Taragewicht + Positionen.Sum(p => p.Gewicht);
         }
     }
 }

@@ -119,7 +119,7 @@ namespace belnetor.RENROZO.Paletten
                 {
                     Mandant = Mandant.Id, pal.PalID, pal.Versandeinheit, BelegJahr = pal.Belegjahr, pal.MaschinenNr, pal.SchichtID, pal.RFID, pal.LagerplatzID,
                     pal.Herstellungsdatum, pal.ProdAuftragNr, IstAnbruchPalette = Flag(pal.IstAnbruchPalette), IstInBestand = Flag(pal.IstInBestand), pal.LadungstraegerID,
-                    pal.Tara, pal.Bruttogewicht, pal.FreigabeStatus, pal.Mitarbeiternummer, pal.Langtext, pal.GedrucktDatum, pal.GescanntDatum,
+                    pal.Taragewicht, pal.Bruttogewicht, pal.FreigabeStatus, pal.Mitarbeiternummer, pal.Langtext, pal.GedrucktDatum, pal.GescanntDatum,
                     IstScanVerarbeitet = Flag(pal.IstScanVerarbeitet), IstScanVerarbeitetFehler = Flag(pal.IstScanVerarbeitetFehler), pal.ScanVerarbeitetMeldung,
                     IstVerarbeitet2Fertigmeldung = Flag(pal.IstVerarbeitet2Fertigmeldung), IstGeloescht = Flag(pal.IstGeloescht)
                 });
@@ -131,7 +131,7 @@ namespace belnetor.RENROZO.Paletten
                     if (!posExists) pos.PalPosID = Mandant.GetTan("abaPalettenPositionen");
                     var pp = Parameters(new
                     {
-                        Mandant = Mandant.Id, pos.PalPosID, pos.PalID, pos.Position, pos.Artikelnummer, pos.AuspraegungID, Menge = pos.Menge ?? 0,
+                        Mandant = Mandant.Id, pal.Versandeinheit, pal.Belegjahr, StID = pos.Position, pos.PalPosID, pos.PalID, pos.Position, pos.Artikelnummer, pos.AuspraegungID, Menge = pos.Menge ?? 0,
                         MengeBasis = pos.MengeBasis ?? 0, pos.Mengeneinheit, pos.Charge, pos.Gewicht
                     });
                     Save("abaPalettenPositionen", "PalPosID", posExists, pp, pos.UserDefinedFields);

@@ -91,7 +91,8 @@ Public Class PalettenTests
     <Fact>
     Public Sub Bestand_je_Lagerplatz()
         Dim manager = NeuerManager()
-        Dim pal = manager.GetNewPalette("", 0)
+        ' an NVE with extension digit 0 comes back with its 18 digits
+        Dim pal = manager.GetNewPalette("040123450000000993", 0)
         pal.oAddPosition("B-200", 0).SetMenge(36D, 0)
         pal.lLagerPlatzID = 31
         manager.ExecuteAfterOL()

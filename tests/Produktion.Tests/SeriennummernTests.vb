@@ -55,7 +55,7 @@ Public Class SeriennummernTests
     Public Sub LockWithPalletsCountsAndPalletCountIsReturned()
         Dim fn = f.Erzeugen(Of abaISerienNr90.SerienNrFunctions)("abaISerienNr90.SerienNrFunctions")
         fn.gbInsertSeriennummer(f.Man, SnItem("MOTOR", "M-7"), Nothing)
-        For Each ve In {"NVE1", "NVE2"}
+        For Each ve In {"340123450000000017", "340123450000000024"}
             f.Ausfuehren("INSERT INTO abaPaletten (Mandant, Versandeinheit, Belegjahr, PalID, FreigabeStatus) VALUES (1, '" & ve & "', 2026, 1, 1)")
             f.Ausfuehren("INSERT INTO abaPalettenSeriennummern (Mandant, Versandeinheit, Belegjahr, Artikelnummer, Seriennummer) VALUES (1, '" & ve & "', 2026, 'MOTOR', 'M-7')")
         Next

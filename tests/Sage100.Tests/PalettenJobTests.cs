@@ -26,7 +26,7 @@ namespace Sage100.Tests
 INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNummer) VALUES (1, 'A100', 0, '4001234567890');
 INSERT INTO KHKPpsFertigungsauftraege (Mandant, FaBelID, Artikelnummer, AuspraegungID, Menge) VALUES (1, 55, 'A100', 0, 100);
 INSERT INTO abaProduktionKonfiguration (Mandant, VarianteProduktion, GS1Basisnummer) VALUES (1, '', '4012345');
-INSERT INTO abaLadungstraeger (Mandant, Kennung, Bezeichnung, Tara) VALUES (1, 'EUR', 'Europalette', 25);
+INSERT INTO abaLadungstraeger (Mandant, Kennzeichen, Typ, Bezeichnung, Gewicht) VALUES (1, 'EUR', 0, 'Europalette', 25);
 INSERT INTO HostProperties (Mandant, PropertyId, Wert) VALUES (1, 250203929, '1');");
             return db;
         }
@@ -54,7 +54,7 @@ INSERT INTO abaPalEtiApplikatorPaletten (Mandant, Versandeinheit, MaschinenNr, A
                 using (var c = Open(db))
                 {
                     Assert.Equal(0, c.ExecuteScalar<int>("select count(*) from abaPalEtiApplikatorPaletten where IstImportiert = 0 or IstFehler <> 0"));
-                    var pal = c.QueryFirst("select * from abaPaletten where Tara = 25");
+                    var pal = c.QueryFirst("select * from abaPaletten where Taragewicht = 25");
                     Assert.Equal(25m + 0m, (decimal)pal.Bruttogewicht);
                     Assert.StartsWith("31", (string)pal.RFID);
                     Assert.NotNull(pal.GedrucktDatum);
@@ -98,7 +98,7 @@ INSERT INTO abaPalEtiApplikatorPaletten (Mandant, Versandeinheit, MaschinenNr, A
         {
             var db = CreatePalettenDatabase();
             fx.Run(db, @"INSERT INTO abaPaletten (Mandant, PalID, Versandeinheit, BelegJahr, LagerplatzID, ProdAuftragNr, GedrucktDatum, GescanntDatum) VALUES (1, 1, 100, 2026, 7, 999, '2026-12-14', '2026-12-14');
-INSERT INTO abaPalettenPositionen (Mandant, PalPosID, PalID, Position, Artikelnummer, Menge, MengeBasis) VALUES (1, 1, 1, 1, 'A100', 5, 5);");
+INSERT INTO abaPalettenPositionen (Mandant, Versandeinheit, Belegjahr, StID, PalPosID, PalID, Position, Artikelnummer, Menge, MengeBasis) VALUES (1, 100, 2026, 1, 1, 1, 1, 'A100', 5, 5);");
             using (var man = fx.OpenMandant(db))
             {
                 new VerarbeitenJobPpsGesFm(man).Execute();

@@ -1,4 +1,6 @@
--- Pallet tables of belnetor.OfficeLine.Wawi.RENROZO.Paletten (plainest working form).
+-- Pallet tables of belnetor.OfficeLine.Wawi.RENROZO.Paletten (plainest working form); abaPaletten,
+-- abaPalettenPositionen, abaLadungstraeger and abaPalettenDruck are also those of belnetor.RENROZO.Paletten (111).
+-- Versandeinheit (NVE) is a number, as the handheld app and the C# module read it.
 -- Flags are smallint 0/-1; TrackingEventType (belnetor.OfficeLine.Integration) numbers ReferenzTyp/EventType.
 
 -- Company settings: GS1 company prefix (Betriebsnummer), NVE extension digit, export folder.
@@ -11,17 +13,17 @@ CREATE TABLE abaPalettenEinstellungen (
 GO
 CREATE TABLE abaPaletten (
     Mandant smallint NOT NULL,
-    Versandeinheit varchar(20) NOT NULL,
+    Versandeinheit bigint NOT NULL,
     Belegjahr smallint NOT NULL,
     PalID int NOT NULL,
     GUID varchar(40) NULL,
     Aktiv smallint NOT NULL DEFAULT -1,
     IstGeloescht smallint NOT NULL DEFAULT 0,
-    VaterVersandeinheit varchar(20) NULL,
+    VaterVersandeinheit bigint NULL,
     VaterBelegjahr smallint NULL,
-    LagerplatzID int NULL,
-    IstInBestand smallint NULL,
-    FreigabeStatus smallint NULL,
+    LagerplatzID int NOT NULL DEFAULT 0,
+    IstInBestand smallint NOT NULL DEFAULT 0,
+    FreigabeStatus smallint NOT NULL DEFAULT 0,
     Herstellungsdatum datetime NULL,
     Kunde varchar(20) NULL,
     KundeName1 varchar(50) NULL,
@@ -31,41 +33,59 @@ CREATE TABLE abaPaletten (
     Transporteinheit varchar(50) NULL,
     Ladungstraeger varchar(20) NULL,
     LadungstraegerAnzahl int NULL,
+    LadungstraegerID int NULL,
     Nettogewicht decimal(21,6) NULL,
-    Bruttogewicht decimal(21,6) NULL,
-    Taragewicht decimal(21,6) NULL,
+    Bruttogewicht decimal(21,6) NOT NULL DEFAULT 0,
+    Taragewicht decimal(21,6) NOT NULL DEFAULT 0,
     PalettenEtikettenJob int NULL,
-    ProdAuftragNummer int NULL,
-    RFID varchar(30) NULL,
+    ProdAuftragNr int NULL,
+    RFID varchar(40) NULL,
     -- also written by the handheld app (051)
     IstFreigegeben smallint NULL,
     Freigabedatum datetime NULL,
     FreigegebenVon varchar(50) NULL,
     Sperrgrund smallint NULL,
     ZielLagerPlatzID int NULL,
-    IstAnbruchPalette smallint NULL,
-    IstScanVerarbeitet smallint NULL,
+    IstAnbruchPalette smallint NOT NULL DEFAULT 0,
     StatusBearbeiter varchar(50) NULL,
     StatusDatum datetime NULL,
     IstMdeRequest smallint NULL,
     AktuelleInventurBelegID int NULL,
     PpsVkVerursacherBelPosID int NULL,
+    PpsVkVerursacherVorID int NULL,
+    -- label applicator and scan processing (belnetor.RENROZO.Paletten, 018's jobs)
+    MaschinenNr varchar(20) NULL,
+    SchichtID int NULL,
+    Mitarbeiternummer varchar(20) NULL,
+    Langtext nvarchar(max) NULL,
+    GedrucktDatum datetime NULL,
+    GescanntDatum datetime NULL,
+    IstScanVerarbeitet smallint NOT NULL DEFAULT 0,
+    IstScanVerarbeitetFehler smallint NOT NULL DEFAULT 0,
+    ScanVerarbeitetMeldung nvarchar(max) NULL,
+    IstVerarbeitet2Fertigmeldung smallint NOT NULL DEFAULT 0,
     PRIMARY KEY (Mandant, Versandeinheit, Belegjahr)
 )
 GO
+-- StID numbers the lines of a pallet; PalID/PalPosID/Position are the C# module's names for them.
 CREATE TABLE abaPalettenPositionen (
     Mandant smallint NOT NULL,
-    Versandeinheit varchar(20) NOT NULL,
+    Versandeinheit bigint NOT NULL,
     Belegjahr smallint NOT NULL,
     StID int NOT NULL,
+    PalID int NULL,
+    PalPosID int NULL,
+    Position int NULL,
     Artikelnummer varchar(50) NOT NULL,
-    AuspraegungID int NOT NULL,
+    AuspraegungID int NOT NULL DEFAULT 0,
     Bezeichnung1 varchar(80) NULL,
-    Menge decimal(21,6) NOT NULL,
-    Mengeart smallint NOT NULL,
+    Menge decimal(21,6) NOT NULL DEFAULT 0,
+    Mengeart smallint NOT NULL DEFAULT 0,
     Mengeneinheit varchar(20) NULL,
-    MengeBasis decimal(21,6) NOT NULL,
+    MengeBasis decimal(21,6) NOT NULL DEFAULT 0,
     MengeBasisEinheit varchar(20) NULL,
+    Charge varchar(50) NULL,
+    Gewicht decimal(21,6) NOT NULL DEFAULT 0,
     PRIMARY KEY (Mandant, Versandeinheit, Belegjahr, StID)
 )
 GO
@@ -113,17 +133,18 @@ CREATE TABLE abaPalettenVerhalten (
     PRIMARY KEY (Mandant, EventType, Kennzeichen)
 )
 GO
--- Load carriers and layer separators (Typ 0/1).
+-- Load carriers and layer separators (Typ 0/1); the C# module finds them by LadungstraegerID too.
 CREATE TABLE abaLadungstraeger (
     Mandant smallint NOT NULL,
+    LadungstraegerID int IDENTITY(1,1) NOT NULL,
     Kennzeichen varchar(20) NOT NULL,
-    Typ smallint NOT NULL,
+    Typ smallint NOT NULL DEFAULT 0,
     Bezeichnung varchar(80) NULL,
     Matchcode varchar(50) NULL,
     Laenge decimal(21,6) NULL,
     Breite decimal(21,6) NULL,
     Hoehe decimal(21,6) NULL,
-    Gewicht decimal(21,6) NULL,
+    Gewicht decimal(21,6) NOT NULL DEFAULT 0,
     Artikelnummer varchar(50) NULL,
     PRIMARY KEY (Mandant, Kennzeichen, Typ)
 )
@@ -138,21 +159,26 @@ CREATE TABLE abaBelegLadungstraeger (
     Anzahl int NOT NULL
 )
 GO
--- Label print requests.
+-- Label print requests: per print job (DruckJobID/SubID) of the pallet engine, or per pallet (PalID)
+-- of the C# module, which marks them printed.
 CREATE TABLE abaPalettenDruck (
     Mandant smallint NOT NULL,
-    DruckJobID int NOT NULL,
-    SubID int NOT NULL,
-    Versandeinheit varchar(20) NOT NULL,
-    Belegjahr smallint NOT NULL,
-    BelID int NOT NULL,
-    Erfassungsart smallint NOT NULL,
+    DruckID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    DruckJobID int NOT NULL DEFAULT 0,
+    SubID int NOT NULL DEFAULT 0,
+    Versandeinheit bigint NULL,
+    Belegjahr smallint NULL,
+    PalID int NULL,
+    BelID int NOT NULL DEFAULT 0,
+    Erfassungsart smallint NOT NULL DEFAULT 0,
     Bericht varchar(255) NULL,
     Drucker varchar(255) NULL,
-    Anzahl smallint NOT NULL,
-    Vorschau smallint NOT NULL,
+    Anzahl smallint NOT NULL DEFAULT 1,
+    Vorschau smallint NOT NULL DEFAULT 0,
     IstGedruckt smallint NOT NULL DEFAULT 0,
-    PRIMARY KEY (Mandant, DruckJobID, SubID)
+    Mitarbeiternummer varchar(20) NULL,
+    Erstellt datetime NULL,
+    Gedruckt datetime NULL
 )
 GO
 -- Transport units (truck, container) that pallets leave with, and their export.
