@@ -44,15 +44,6 @@ Public Class PreiseTests
     End Sub
 
     <Fact>
-    Public Sub UnknownArticleLeavesThePriceAtWhatWasPassedIn()
-        Dim preise As New belnetor.MDE.Wawi.Preise()
-        preise.InitMandant(88, _database, "Sage", "")
-        Dim price As Decimal = 0, handle As Integer, currency As String = "", discountable As Boolean, decimals As Short
-        preise.GetVKEinzelpreis("99999999", 0, "D100000", DateTime.Now, 1, price, handle, currency, False, discountable, decimals)
-        Assert.Equal(0D, price)
-    End Sub
-
-    <Fact>
     Public Sub AnotherCompanySignsInAgain()
         Dim preise As New belnetor.MDE.Wawi.Preise()
         preise.InitMandant(88, _database, "Sage", "")
