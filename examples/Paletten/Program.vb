@@ -13,8 +13,9 @@ Module Program
 
     Const Datenbank As String = "OLPalettenBeispiel"
 
-    Sub Ausfuehren(database As String, sql As String)
+    Sub Ausfuehren(database As String, sql As String, ParamArray werte() As Object)
         Using c As New SqlConnection(HostDatabase.ConnectionString(database, "sa", "")), cmd As New SqlCommand(sql, c)
+            cmd.Parameters.AddRange(werte.Select(Function(w, i) New SqlParameter("@p" & i, w)).ToArray())
             c.Open()
             cmd.ExecuteNonQuery()
         End Using
@@ -35,7 +36,7 @@ Module Program
             For Each script In Directory.GetFiles(Path.Combine(ordner, "Tables"), "*.sql").Concat(Directory.GetFiles(ordner, "*.sql"))
                 Ausfuehren(Datenbank, File.ReadAllText(script))
             Next
-            Ausfuehren(Datenbank, "INSERT INTO abaPalettenEinstellungen (Mandant, Betriebsnummer, Reserveziffer, ExportVerzeichnis) VALUES (1, 4012345, 3, '" & exportOrdner & "')")
+            Ausfuehren(Datenbank, "INSERT INTO abaPalettenEinstellungen (Mandant, Betriebsnummer, Reserveziffer, ExportVerzeichnis) VALUES (1, 4012345, 3, @p0)", exportOrdner)
             Ausfuehren(Datenbank, "INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit) VALUES (1, 'A-100', 'Apfelsaft 1 l', 'Fl')")
             Ausfuehren(Datenbank, "INSERT INTO KHKKontokorrent (Mandant, Kto, Adresse) VALUES (1, 'D10000', 4711)")
             Ausfuehren(Datenbank, "INSERT INTO abaLadungstraeger (Mandant, Kennzeichen, Typ, Bezeichnung, Laenge, Breite, Hoehe, Gewicht) VALUES (1, 'EUR', 0, 'Europalette', 1200, 800, 144, 25)")
