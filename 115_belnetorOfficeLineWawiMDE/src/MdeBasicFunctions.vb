@@ -9,9 +9,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Shared Function HatRENROZO() As Boolean
             Throw New NotImplementedException()
         End Function
-        Public Shared Function HatPalettenLizenz(man As Sagede.OfficeLine.Engine.Mandant, silentValidation As Boolean) As Boolean
-            Throw New NotImplementedException()
-        End Function
         Public Shared Function PosGetPaletten(man As Sagede.OfficeLine.Engine.Mandant, pos As Sagede.OfficeLine.Wawi.BelegEngine.BelegPosition) As Object
             Throw New NotImplementedException()
         End Function
@@ -25,25 +22,10 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Throw New NotImplementedException()
         End Function
         Public Property MDE_FUELLZEICHEN_MATCHCODE As String
-        Public Function AbfBelegartEK(man As Sagede.OfficeLine.Engine.Mandant, belegkennzeichen As String) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function AbfBelegartVK(man As Sagede.OfficeLine.Engine.Mandant, belegkennzeichen As String) As Boolean
-            Throw New NotImplementedException()
-        End Function
         Public Function OLLagerbewegungsart(man As Sagede.OfficeLine.Engine.Mandant, kennzeichen As String) As Boolean
             Throw New NotImplementedException()
         End Function
-        Public Function AbfBelegartBezeichnung(man As Sagede.OfficeLine.Engine.Mandant, belegkennzeichen As String) As String
-            Throw New NotImplementedException()
-        End Function
-        Public Shared Function PPSRueckmeldungstypKennzeichen(lTyp As MdeEnum.PPS_RUECK_TYPEN) As String
-            Throw New NotImplementedException()
-        End Function
         Public Shared Function PPSRueckmeldungstypBezeichnung(lTyp As MdeEnum.PPS_RUECK_TYPEN) As String
-            Throw New NotImplementedException()
-        End Function
-        Public Shared Function glPPSRueckmeldungsTyp(kennzeichen As String) As MdeEnum.PPS_RUECK_TYPEN
             Throw New NotImplementedException()
         End Function
         Public Function GetDatumAutomatischeVerarbeitung(man As Sagede.OfficeLine.Engine.Mandant, verursacher As String) As Date
@@ -70,12 +52,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Shared Function VorgangVkGetEmpfaenger(man As Sagede.OfficeLine.Engine.Mandant, vorID As Integer) As String
             Throw New NotImplementedException()
         End Function
-        Public Shared Function FileCopy(man As Sagede.OfficeLine.Engine.Mandant, filename As String, destination As String) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Sub FileDelete(man As Sagede.OfficeLine.Engine.Mandant, filename As String)
-            Throw New NotImplementedException()
-        End Sub
         Public Shared Function BelegartMitPalettenErfassung(man As Sagede.OfficeLine.Engine.Mandant, beleg As Sagede.OfficeLine.Wawi.BelegEngine.Beleg) As Boolean
             Throw New NotImplementedException()
         End Function
@@ -91,15 +67,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Shared Function TransporteinheitErstellen(man As Sagede.OfficeLine.Engine.Mandant, nte As String, ziellagerplatzID As Integer, kennzeichen As String, fahrer As String, errors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Boolean
             Throw New NotImplementedException()
         End Function
-        Public Shared Function OverFieldSize(man As Sagede.OfficeLine.Engine.Mandant, table As String, field As String, value As String, fehlerString As String, raiseErr As Boolean) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Shared Function MdeSollbelegExist(oMan As Sagede.OfficeLine.Engine.Mandant, lReferenzBelId As Integer, sReferenzTyp As String, bSammelbeleg As Boolean, bStatusAll As Boolean, sMdeBelegArt As String, sFilterClause As String) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Shared Function MdeSollbelegPosExist(oMan As Sagede.OfficeLine.Engine.Mandant, lReferenzBelPosId As Integer, lReferenzBelPosStId As Integer, sReferenzTyp As String, bStatusAll As Boolean, sMdeBelegArt As String, sFilterClause As String) As Boolean
-            Throw New NotImplementedException()
-        End Function
         Public Shared Function glGetOLZielbelegID(man As Sagede.OfficeLine.Engine.Mandant, mdeBelegArt As String, referenzBelId As Integer, arg3 As Object) As Object
             Throw New NotImplementedException()
         End Function
@@ -107,9 +74,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Throw New NotImplementedException()
         End Sub
         Public Shared Function MdeReplaceBezVersandeinheit(man As Sagede.OfficeLine.Engine.Mandant, expression As String) As String
-            Throw New NotImplementedException()
-        End Function
-        Public Shared Function TryCommitTrans(man As Sagede.OfficeLine.Engine.Mandant, errors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Boolean
             Throw New NotImplementedException()
         End Function
         ''' <summary>The article's picking bin (user field USER_PickplatzID of KHKArtikel, as the handhelds read it); 0 when none.</summary>

@@ -1,0 +1,47 @@
+Imports belnetor.OfficeLine.Wawi.MDE.Interop
+
+''' <summary>Helpers the build engines and the host rest on: MDE target documents found by reference, the prepared MDE document, column sizes.</summary>
+Public Class HelperTests
+    Inherits BuildTestBase
+
+    <Fact>
+    Public Sub TargetDocumentIsFoundOpenOnlyUnlessAllStatesAndByType()
+        Ausfuehren("INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, IstSollBeleg, IstVerarbeitet, ReferenzBelID, ReferenzTyp) VALUES (1, 'OL', 1, 1, 'KO', -1, -1, 500, 'VK')")
+        Dim f As New MdeBasicFunctions()
+
+        Assert.False(f.gbMdeSollbelegExist(Man, 500, "VK", False, False))
+        Assert.True(f.gbMdeSollbelegExist(Man, 500, "VK", False, True))
+        Assert.True(f.gbMdeSollbelegExist(Man, 500, "VK", False, True, "KO"))
+        Assert.False(f.gbMdeSollbelegExist(Man, 500, "VK", False, True, "NF"))
+        Assert.False(f.gbMdeSollbelegExist(Man, 500, "EK", False, True))
+    End Sub
+
+    <Fact>
+    Public Sub PreparedDocumentMergesEqualLinesAndReferencesPickLines()
+        Seed("VL", "IstVKBeleg", "VVL", "", "A100 2", "A100 3", "B200 0", "C300 1")
+        Ausfuehren("INSERT INTO abaMdeBelegePositionenReferenz (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, ReferenzBelPosID, ReferenzBelID, ReferenzTyp) VALUES (1, 'MDE01', 7, 1001, 4, 9, 500, 'VK')")
+        Dim beleg = Laden()
+        Dim helper As New MdeBelegHelper()
+        helper.Initialize(Man, beleg, True)
+
+        helper.gPrepareMdeBeleg()
+
+        Dim zeilen = helper.oVorbereiteterMdeBeleg.oMdePositionen
+        Assert.Equal(2, zeilen.Count)
+        Assert.Equal(5D, CType(helper.GetRealObject().VorbereiteterMdeBeleg.MdePositionen(0), belnetor.OfficeLine.Wawi.MDE.MdeBelegPosition).MengeBasis)
+        Assert.Equal(4, helper.GetRealObject().GetMdePositionenByReferenz(beleg.GetRealObject(), "VK", 500).Single().MdeBelPosId)
+        Assert.Equal(4, beleg.oMdePositionen.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ValueLongerThanTheColumnIsReportedOrThrown()
+        Dim f As New MdeBasicFunctions()
+        Dim fehler = ""
+
+        Assert.False(f.gbOverFieldSize(Man, "abaMdeBelege", "Empfaenger", New String("x"c, 50), fehler, False))
+        Assert.True(f.gbOverFieldSize(Man, "abaMdeBelege", "Empfaenger", New String("x"c, 51), fehler, False))
+        Assert.Contains("50", fehler)
+        Assert.Throws(Of Sagede.OfficeLine.Shared.OfficeLineException)(Function() f.gbOverFieldSize(Man, "abaMdeBelege", "Empfaenger", New String("x"c, 51), fehler, True))
+    End Sub
+
+End Class
