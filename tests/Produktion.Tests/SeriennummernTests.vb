@@ -25,8 +25,8 @@ Public Class SeriennummernTests
         Assert.NotNull(neu)
         Assert.Equal(beispiel, DirectCast(neu, ErwItem).sSeriennummer)
         Assert.StartsWith("P000", beispiel)
-        Assert.Equal(1, CInt(f.Wert("SELECT COUNT(*) FROM abaSeriennummern WHERE Artikelnummer = 'PUMPE' AND Seriennummer = '" & beispiel & "'")))
-        Assert.Equal(1, CInt(f.Wert("SELECT COUNT(*) FROM abaSerienNrDruck WHERE Seriennummer = '" & beispiel & "' AND IstProbe = 0")))
+        Assert.Equal(1, CInt(f.Wert("SELECT COUNT(*) FROM abaSeriennummern WHERE Artikelnummer = 'PUMPE' AND Seriennummer = @p0", beispiel)))
+        Assert.Equal(1, CInt(f.Wert("SELECT COUNT(*) FROM abaSerienNrDruck WHERE Seriennummer = @p0 AND IstProbe = 0", beispiel)))
         Assert.NotEqual(beispiel, fn.gsCreateSeriennummerExample(f.Man, item, Nothing))
     End Sub
 
@@ -56,8 +56,8 @@ Public Class SeriennummernTests
         Dim fn = f.Erzeugen(Of abaISerienNr90.SerienNrFunctions)("abaISerienNr90.SerienNrFunctions")
         fn.gbInsertSeriennummer(f.Man, SnItem("MOTOR", "M-7"), Nothing)
         For Each ve In {"340123450000000017", "340123450000000024"}
-            f.Ausfuehren("INSERT INTO abaPaletten (Mandant, Versandeinheit, Belegjahr, PalID, FreigabeStatus) VALUES (1, '" & ve & "', 2026, 1, 1)")
-            f.Ausfuehren("INSERT INTO abaPalettenSeriennummern (Mandant, Versandeinheit, Belegjahr, Artikelnummer, Seriennummer) VALUES (1, '" & ve & "', 2026, 'MOTOR', 'M-7')")
+            f.Ausfuehren("INSERT INTO abaPaletten (Mandant, Versandeinheit, Belegjahr, PalID, FreigabeStatus) VALUES (1, @p0, 2026, 1, 1)", ve)
+            f.Ausfuehren("INSERT INTO abaPalettenSeriennummern (Mandant, Versandeinheit, Belegjahr, Artikelnummer, Seriennummer) VALUES (1, @p0, 2026, 'MOTOR', 'M-7')", ve)
         Next
         Dim anzahl As Integer
         Dim fehler As OLSysIInterop90.ErrorCollection = Nothing
