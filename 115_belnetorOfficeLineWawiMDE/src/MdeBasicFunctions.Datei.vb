@@ -7,8 +7,14 @@ Namespace belnetor.OfficeLine.Wawi.MDE
 
     Partial Public Class MdeBasicFunctions
 
-        ''' <summary>False (and nothing written) when the file is missing or a statement fails.</summary>
+        ''' <summary>Asks the host's licence first (the stand-in refuses), then reads the file.</summary>
         Public Shared Function ReadMdeFileInTable(man As Sagede.OfficeLine.Engine.Mandant, sessionID As Integer, mdeBelegArt As String, filename As String, addIn As Object, errors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Boolean
+            If Not LicenseProvider.ValidateLicense(man, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, addIn, True, errors) Then Return False
+            Return DateiEinlesen(man, filename, errors)
+        End Function
+
+        ''' <summary>False (and nothing written) when the file is missing or a statement fails.</summary>
+        Public Shared Function DateiEinlesen(man As Sagede.OfficeLine.Engine.Mandant, filename As String, errors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Boolean
             If Not File.Exists(filename) Then
                 errors.AppendError(20, "MDE-Datei " & filename & " nicht gefunden")
                 Return False

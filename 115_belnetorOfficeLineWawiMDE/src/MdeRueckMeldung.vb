@@ -1,11 +1,9 @@
-' Engine of the MDE documents (belnetor.OfficeLine.Wawi.MDE): MdeRueckMeldung.
+' Engine of the MDE documents (belnetor.OfficeLine.Wawi.MDE): MdeRueckMeldung, one production feedback of the
+' handhelds (abaMdeRueckMeldungen).
 Namespace belnetor.OfficeLine.Wawi.MDE
 
     Partial Public Class MdeRueckMeldung
 
-        Public Function Initialize(man As Sagede.OfficeLine.Engine.Mandant) As Boolean
-            Throw New NotImplementedException()
-        End Function
         Public Property MachineID As String
         Public Property ReferenzBelPosId As Integer
         Public Property ReferenzBelId As Integer
@@ -36,41 +34,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Property MengeGut As Decimal
         Public Property IstEnde As Boolean
         Public Property Stillstandnummer As String
-        Public Property istFehler As Boolean
-        Public Property istWarnung As Boolean
-        Public Function Warnungen(del As String) As String
-            Throw New NotImplementedException()
-        End Function
-        Public Function Fehler(del As String) As String
-            Throw New NotImplementedException()
-        End Function
-        Public Function Save(lSaveMode As MdeEnum.MDE_SAVE_MODE) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function Load(machineID As String, mdeRueckMeldungID As Integer, referenzBelId As Integer, referenzBelPosId As Integer, lMode As MdeEnum.MDE_SAVE_MODE, aenderungsNummer As Integer) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Sub Clear()
-            Throw New NotImplementedException()
-        End Sub
-        Public Sub ClearFehler()
-            Throw New NotImplementedException()
-        End Sub
-        Public Function Delete() As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Sub CopyValues(source As MdeRueckMeldung, onlyInfos As Boolean)
-            Throw New NotImplementedException()
-        End Sub
-        Public Function Equal(posRM As MdeRueckMeldung) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function Save2PPSRueckmeldung(addIn As Object, silentValidation As Boolean, errorsReal As Object) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Sub ProtokollAddRecord(protokollJobId As Integer)
-            Throw New NotImplementedException()
-        End Sub
 
     End Class
 

@@ -4,7 +4,7 @@ Imports belnetor.OfficeLine.Wawi.MDE.Interop
 
 ''' <summary>
 ''' A device file as the handheld app queues it offline (one SQL statement per line, Base64 of its UTF-8 text
-''' with a trailing blank) read into the MDE tables by gbReadMdeFileInTable.
+''' with a trailing blank) read into the MDE tables by gbReadMdeFileInTable, behind the refused licence.
 ''' </summary>
 Public Class DeviceFileTests
     Inherits BuildTestBase
@@ -22,9 +22,13 @@ Public Class DeviceFileTests
     End Function
 
     <Fact>
-    Public Sub DeviceFileIsReadIntoTheMdeTablesAndTheDocumentLoads()
+    Public Sub DeviceFileIsReadIntoTheMdeTablesBehindTheRefusedLicenceAndTheDocumentLoads()
+        Dim pfad = Datei(Kopf, Position(1, "A100", 2), Position(2, "B200", 5))
         Dim errors As New Sagede.OfficeLine.Interop90.ErrorCollection()
-        Assert.True(New MdeBasicFunctions().gbReadMdeFileInTable(Man, 7, "VL", Datei(Kopf, Position(1, "A100", 2), Position(2, "B200", 5)), Nothing, errors))
+        Assert.False(New MdeBasicFunctions().gbReadMdeFileInTable(Man, 7, "VL", pfad, Nothing, errors))
+        Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM abaMdeBelege")))
+
+        Assert.True(belnetor.OfficeLine.Wawi.MDE.MdeBasicFunctions.DateiEinlesen(Mandant, pfad, New Sagede.OfficeLine.Shared.ApplicationStateInfo()))
 
         Dim beleg As New MdeBeleg()
         beleg.bInitialize(Man, 2026S, "VL")
@@ -35,12 +39,12 @@ Public Class DeviceFileTests
 
     <Fact>
     Public Sub FailingStatementLeavesNothingWrittenAndReportsTheError()
-        Dim errors As New Sagede.OfficeLine.Interop90.ErrorCollection()
-        Assert.False(New MdeBasicFunctions().gbReadMdeFileInTable(Man, 7, "VL", Datei(Kopf, Position(1, "A100", 2), Position(1, "A100", 2)), Nothing, errors))
+        Dim errors As New Sagede.OfficeLine.Shared.ApplicationStateInfo()
+        Assert.False(belnetor.OfficeLine.Wawi.MDE.MdeBasicFunctions.DateiEinlesen(Mandant, Datei(Kopf, Position(1, "A100", 2), Position(1, "A100", 2)), errors))
 
         Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM abaMdeBelege")))
         Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM abaMdeBelegePositionen")))
-        Assert.Equal(1, errors.GetRealObject().Count)
+        Assert.Equal(1, errors.Count)
     End Sub
 
 End Class
