@@ -22,8 +22,8 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
         Public Shared Function GetBestand(mandant As Mandant, artikelnummer As String, auspraegungId As Integer, platzId As Integer, mengeBasis As Decimal, chargen As ChargenEintragCollection, serienNrn As SeriennummernEintragCollection, sortOrder As Integer, freigabeStatus As Integer, vorhalt As Integer) As PalettePosReferenceCollection
             Dim col As New PalettePosReferenceCollection()
             Dim sql = "SELECT p.Versandeinheit, p.Belegjahr, p.LagerplatzID, p.Herstellungsdatum, s.StID, s.Artikelnummer, s.AuspraegungID, s.MengeBasis, c.Charge, c.Menge AS ChargenMenge " &
-                      "FROM abaPaletten p INNER JOIN abaPalettenPositionen s ON s.Mandant = p.Mandant AND s.Versandeinheit = p.Versandeinheit AND s.Belegjahr = p.Belegjahr " &
-                      "LEFT JOIN abaPalettenChargen c ON c.Mandant = s.Mandant AND c.Versandeinheit = s.Versandeinheit AND c.Belegjahr = s.Belegjahr AND c.StID = s.StID " &
+                      "FROM abaPaletten p INNER JOIN abaPalettenPos s ON s.Mandant = p.Mandant AND s.Versandeinheit = p.Versandeinheit AND s.Belegjahr = p.Belegjahr " &
+                      "LEFT JOIN abaPalettenPosChargen c ON c.Mandant = s.Mandant AND c.Versandeinheit = s.Versandeinheit AND c.Belegjahr = s.Belegjahr AND c.StID = s.StID " &
                       "WHERE p.Mandant = @Mandant AND p.Aktiv <> 0 AND p.IstGeloescht = 0 AND p.IstInBestand <> 0 AND s.Artikelnummer = @p0 AND s.AuspraegungID = @p1" &
                       If(platzId <> 0, " AND p.LagerplatzID = @p2", "") & If(freigabeStatus <> 0, " AND p.FreigabeStatus = @p3", "")
             Using r = Cmd(mandant, sql, artikelnummer, auspraegungId, platzId, CShort(freigabeStatus)).ExecuteReader()

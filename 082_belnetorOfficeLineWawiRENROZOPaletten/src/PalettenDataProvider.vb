@@ -1,5 +1,5 @@
 ' Own package belnetor.OfficeLine.Wawi.RENROZO.Paletten: reads and writes pallets (abaPaletten,
-' abaPalettenPositionen, abaPalettenChargen) and finds them by what moved them (abaPalettenReferenzen).
+' abaPalettenPos, abaPalettenPosChargen) and finds them by what moved them (abaPalettenReferenzen).
 Imports Sagede.OfficeLine.Engine
 Imports Sagede.OfficeLine.Shared
 Imports Sagede.OfficeLine.Data
@@ -19,7 +19,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
         ''' <summary>Writes the pallet with its lines and batches (replacing what was stored).</summary>
         Public Shared Sub Save(palette As Palette)
             Dim man = palette.Mandant
-            Ausfuehren(man, "DELETE FROM abaPaletten WHERE Mandant = @Mandant AND Versandeinheit = @p0 AND Belegjahr = @p1; DELETE FROM abaPalettenPositionen WHERE Mandant = @Mandant AND Versandeinheit = @p0 AND Belegjahr = @p1; DELETE FROM abaPalettenChargen WHERE Mandant = @Mandant AND Versandeinheit = @p0 AND Belegjahr = @p1", palette.Versandeinheit, palette.Belegjahr)
+            Ausfuehren(man, "DELETE FROM abaPaletten WHERE Mandant = @Mandant AND Versandeinheit = @p0 AND Belegjahr = @p1; DELETE FROM abaPalettenPos WHERE Mandant = @Mandant AND Versandeinheit = @p0 AND Belegjahr = @p1; DELETE FROM abaPalettenPosChargen WHERE Mandant = @Mandant AND Versandeinheit = @p0 AND Belegjahr = @p1", palette.Versandeinheit, palette.Belegjahr)
             palette.RecalcGewichte()
             Dim vater = palette.VaterPalette
             Ausfuehren(man, "INSERT INTO abaPaletten (Mandant, Versandeinheit, Belegjahr, PalID, GUID, Aktiv, IstGeloescht, VaterVersandeinheit, VaterBelegjahr, LagerplatzID, IstInBestand, FreigabeStatus, Herstellungsdatum, Kunde, KundeName1, Lieferant, LieferantName1, Bestellnummer, Transporteinheit, Ladungstraeger, LadungstraegerAnzahl, Nettogewicht, Bruttogewicht, Taragewicht, PalettenEtikettenJob, ProdAuftragNr, RFID) " &
@@ -31,10 +31,10 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
                        If(palette.Ladungstraeger Is Nothing, "", palette.Ladungstraeger.Kennzeichen), If(palette.Ladungstraeger Is Nothing, 0, palette.Ladungstraeger.Anzahl),
                        palette.Nettogewicht, palette.Bruttogewicht, palette.Taragewicht, palette.PalettenEtikettenJob, palette.ProdAuftragNummer, palette.RFID)
             For Each pos As PalettePosition In palette.Positionen
-                Ausfuehren(man, "INSERT INTO abaPalettenPositionen (Mandant, Versandeinheit, Belegjahr, StID, Artikelnummer, AuspraegungID, Bezeichnung1, Menge, Mengeart, Mengeneinheit, MengeBasis, MengeBasisEinheit, PalID) VALUES (@Mandant, @p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11)",
+                Ausfuehren(man, "INSERT INTO abaPalettenPos (Mandant, Versandeinheit, Belegjahr, StID, Artikelnummer, AuspraegungID, Bezeichnung1, Menge, Mengeart, Mengeneinheit, MengeBasis, MengeBasisEinheit, PalID) VALUES (@Mandant, @p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11)",
                            palette.Versandeinheit, palette.Belegjahr, pos.StID, pos.Artikelnummer, pos.AuspraegungID, pos.Bezeichnung1, pos.Menge, pos.Mengeart, pos.Mengeneinheit, pos.MengeBasis, pos.MengeBasisEinheit, palette.PalId)
                 For Each c In pos.Chargen
-                    Ausfuehren(man, "INSERT INTO abaPalettenChargen (Mandant, Versandeinheit, Belegjahr, StID, Charge, Menge) VALUES (@Mandant, @p0, @p1, @p2, @p3, @p4)",
+                    Ausfuehren(man, "INSERT INTO abaPalettenPosChargen (Mandant, Versandeinheit, Belegjahr, StID, Charge, Menge) VALUES (@Mandant, @p0, @p1, @p2, @p3, @p4)",
                                palette.Versandeinheit, palette.Belegjahr, pos.StID, c.Charge, c.Menge)
                 Next
             Next
@@ -77,7 +77,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
                 LadungstraegerDataProvider.LoadLadungstraeger(mandant, New Ladungstraeger(mandant, PalettenEnum.Ladungstraegertyp.Ladungstraeger, pal), kz)
                 pal.Ladungstraeger.Anzahl = anzahl
             End If
-            Using r = Cmd(mandant, "SELECT * FROM abaPalettenPositionen WHERE Mandant = @Mandant AND Versandeinheit = @p0 AND Belegjahr = @p1 ORDER BY StID", versandeinheit, belegjahr).ExecuteReader()
+            Using r = Cmd(mandant, "SELECT * FROM abaPalettenPos WHERE Mandant = @Mandant AND Versandeinheit = @p0 AND Belegjahr = @p1 ORDER BY StID", versandeinheit, belegjahr).ExecuteReader()
                 While r.Read()
                     Dim pos As New PalettePosition(mandant, pal.Errors)
                     pos.ParentPalette = pal
@@ -93,7 +93,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
                     pal.Positionen.Add(pos)
                 End While
             End Using
-            Using r = Cmd(mandant, "SELECT * FROM abaPalettenChargen WHERE Mandant = @Mandant AND Versandeinheit = @p0 AND Belegjahr = @p1", versandeinheit, belegjahr).ExecuteReader()
+            Using r = Cmd(mandant, "SELECT * FROM abaPalettenPosChargen WHERE Mandant = @Mandant AND Versandeinheit = @p0 AND Belegjahr = @p1", versandeinheit, belegjahr).ExecuteReader()
                 While r.Read()
                     Dim pos = TryCast(pal.Positionen(CStr(r.GetInt32("StID"))), PalettePosition)
                     If pos IsNot Nothing Then pos.Chargen.Add(New ChargenEintrag() With {.Charge = r.GetString("Charge"), .Menge = r.GetDecimal("Menge")})

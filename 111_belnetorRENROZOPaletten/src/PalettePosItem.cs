@@ -3,7 +3,7 @@ using belnetor.Shared.Data;
 namespace belnetor.RENROZO.Paletten
 {
     /// <summary>
-    /// A position of a pallet (abaPalettenPositionen).
+    /// A position of a pallet (abaPalettenPos).
     /// </summary>
     public class PalettePosItem : IUserDefinedFieldsItem
     {
@@ -20,7 +20,7 @@ namespace belnetor.RENROZO.Paletten
         public decimal Gewicht { get; set; }
         public int PlatzID { get; set; }
         public UserDefinedFields UserDefinedFields { get; set; } = new UserDefinedFields();
-        public string UserDefinedFieldsClassName => "abaPalettenPositionen";
+        public string UserDefinedFieldsClassName => "abaPalettenPos";
 
         public void SetMenge(MengePosition menge)
         {

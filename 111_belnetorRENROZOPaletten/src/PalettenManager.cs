@@ -53,7 +53,7 @@ namespace belnetor.RENROZO.Paletten
             var pal = DapperIntegration.QueryWithUserFields<PaletteItem>(Conn, "select * from abaPaletten where Mandant = @Mandant and Versandeinheit = @versandeinheit and BelegJahr = @belegjahr and IstGeloescht = 0",
                 new { Mandant = Mandant.Id, versandeinheit, belegjahr }, Trans, true).FirstOrDefault();
             if (pal == null) return null;
-            pal.Positionen.AddRange(DapperIntegration.QueryWithUserFields<PalettePosItem>(Conn, "select * from abaPalettenPositionen where Mandant = @Mandant and PalID = @PalID order by Position",
+            pal.Positionen.AddRange(DapperIntegration.QueryWithUserFields<PalettePosItem>(Conn, "select * from abaPalettenPos where Mandant = @Mandant and PalID = @PalID order by Position",
                 new { Mandant = Mandant.Id, pal.PalID }, Trans, true));
             _paletten.Add(pal);
             return pal;
@@ -128,13 +128,13 @@ namespace belnetor.RENROZO.Paletten
                 {
                     pos.PalID = pal.PalID;
                     var posExists = pos.PalPosID > 0;
-                    if (!posExists) pos.PalPosID = Mandant.GetTan("abaPalettenPositionen");
+                    if (!posExists) pos.PalPosID = Mandant.GetTan("abaPalettenPos");
                     var pp = Parameters(new
                     {
                         Mandant = Mandant.Id, pal.Versandeinheit, pal.Belegjahr, StID = pos.Position, pos.PalPosID, pos.PalID, pos.Position, pos.Artikelnummer, pos.AuspraegungID, Menge = pos.Menge ?? 0,
                         MengeBasis = pos.MengeBasis ?? 0, pos.Mengeneinheit, pos.Charge, pos.Gewicht
                     });
-                    Save("abaPalettenPositionen", "PalPosID", posExists, pp, pos.UserDefinedFields);
+                    Save("abaPalettenPos", "PalPosID", posExists, pp, pos.UserDefinedFields);
                 }
             }
         }

@@ -59,7 +59,7 @@ INSERT INTO abaPalEtiApplikatorPaletten (Mandant, Versandeinheit, MaschinenNr, A
                     Assert.StartsWith("31", (string)pal.RFID);
                     Assert.NotNull(pal.GedrucktDatum);
                     Assert.Equal(2, c.ExecuteScalar<int>("select count(*) from abaPaletten where GedrucktDatum is not null and GescanntDatum is not null and IstScanVerarbeitet = 0"));
-                    Assert.Equal(60m, c.ExecuteScalar<decimal>("select sum(MengeBasis) from abaPalettenPositionen where Artikelnummer = 'A100'"));
+                    Assert.Equal(60m, c.ExecuteScalar<decimal>("select sum(MengeBasis) from abaPalettenPos where Artikelnummer = 'A100'"));
                     Assert.Equal(1, c.ExecuteScalar<int>("select count(*) from KHKChargen where Artikel = 'A100' and Charge = 'CH1' and FaBelId = 55"));
                 }
 
@@ -98,7 +98,7 @@ INSERT INTO abaPalEtiApplikatorPaletten (Mandant, Versandeinheit, MaschinenNr, A
         {
             var db = CreatePalettenDatabase();
             fx.Run(db, @"INSERT INTO abaPaletten (Mandant, PalID, Versandeinheit, BelegJahr, LagerplatzID, ProdAuftragNr, GedrucktDatum, GescanntDatum) VALUES (1, 1, 100, 2026, 7, 999, '2026-12-14', '2026-12-14');
-INSERT INTO abaPalettenPositionen (Mandant, Versandeinheit, Belegjahr, StID, PalPosID, PalID, Position, Artikelnummer, Menge, MengeBasis) VALUES (1, 100, 2026, 1, 1, 1, 1, 'A100', 5, 5);");
+INSERT INTO abaPalettenPos (Mandant, Versandeinheit, Belegjahr, StID, PalPosID, PalID, Position, Artikelnummer, Menge, MengeBasis) VALUES (1, 100, 2026, 1, 1, 1, 1, 'A100', 5, 5);");
             using (var man = fx.OpenMandant(db))
             {
                 new VerarbeitenJobPpsGesFm(man).Execute();

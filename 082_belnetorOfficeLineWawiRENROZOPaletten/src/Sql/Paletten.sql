@@ -1,6 +1,7 @@
 -- Pallet tables of belnetor.OfficeLine.Wawi.RENROZO.Paletten (plainest working form); abaPaletten,
--- abaPalettenPositionen, abaLadungstraeger and abaPalettenDruck are also those of belnetor.RENROZO.Paletten (111).
--- Versandeinheit (NVE) is a number, as the handheld app and the C# module read it.
+-- abaPalettenPos, abaLadungstraeger and abaPalettenDruck are also those of belnetor.RENROZO.Paletten (111).
+-- Versandeinheit (NVE) is a number, as the handheld app (051) and the C# module read it; 051 uses the
+-- pallet tables under these names too.
 -- Flags are smallint 0/-1; TrackingEventType (belnetor.OfficeLine.Integration) numbers ReferenzTyp/EventType.
 
 -- Company settings: GS1 company prefix (Betriebsnummer), NVE extension digit, export folder.
@@ -67,31 +68,79 @@ CREATE TABLE abaPaletten (
     PRIMARY KEY (Mandant, Versandeinheit, Belegjahr)
 )
 GO
--- StID numbers the lines of a pallet; PalID/PalPosID/Position are the C# module's names for them.
-CREATE TABLE abaPalettenPositionen (
+-- Pallet lines (the handheld app's abaPalettenPos). StID numbers the lines of a pallet; PalID/PalPosID/Position
+-- are the C# module's names for them; the unit conversions, weights and origin come from the handheld app (051).
+CREATE TABLE abaPalettenPos (
     Mandant smallint NOT NULL,
     Versandeinheit bigint NOT NULL,
     Belegjahr smallint NOT NULL,
     StID int NOT NULL,
+    ReferenzStID int NULL,
+    ReferenzBelPosStID int NULL,
+    StuecklistenTyp smallint NULL,
+    StuecklistenAndruck smallint NULL,
     PalID int NULL,
     PalPosID int NULL,
     Position int NULL,
     Artikelnummer varchar(50) NOT NULL,
     AuspraegungID int NOT NULL DEFAULT 0,
     Bezeichnung1 varchar(80) NULL,
+    Bezeichnung2 varchar(80) NULL,
     Menge decimal(21,6) NOT NULL DEFAULT 0,
     Mengeart smallint NOT NULL DEFAULT 0,
     Mengeneinheit varchar(20) NULL,
     MengeBasis decimal(21,6) NOT NULL DEFAULT 0,
     MengeBasisEinheit varchar(20) NULL,
+    MengeBasisNKS smallint NULL,
+    MengeHandelseinheiten decimal(21,6) NULL,
+    MEHandelseinheit varchar(20) NULL,
+    MengeartHandelseinheit smallint NULL,
+    MengeHandelseinheitUmrechnung decimal(21,6) NULL,
+    MengeVerbrauchereinheiten decimal(21,6) NULL,
+    MEVerbrauchereinheit varchar(20) NULL,
+    MengeartVerbrauchereinheit smallint NULL,
+    MengeVerbrauchereinheitUmrechnung decimal(21,6) NULL,
+    MengeVerbrauchereinheitenJeHandelseinheit decimal(21,6) NULL,
+    MengeVKUmrechnung decimal(21,6) NULL,
+    MengeVKEinheit varchar(20) NULL,
+    MengeVKNKS smallint NULL,
+    MengeEKUmrechnung decimal(21,6) NULL,
+    MengeEKEinheit varchar(20) NULL,
+    MengeEKNKS smallint NULL,
+    MengeLagerUmrechnung decimal(21,6) NULL,
+    MengeLagerEinheit varchar(20) NULL,
+    MengeLagerNKS smallint NULL,
+    MengeVPUmrechnung decimal(21,6) NULL,
+    MengeVPEinheit varchar(20) NULL,
+    MengeVPNKS smallint NULL,
+    EANHandelseinheit varchar(20) NULL,
+    EANVerbrauchereinheit varchar(20) NULL,
+    AnzahlIEKartonProLage int NULL,
+    AnzahlLagen int NULL,
     Charge varchar(50) NULL,
     Gewicht decimal(21,6) NOT NULL DEFAULT 0,
+    Nettogewicht decimal(21,6) NULL,
+    Bruttogewicht decimal(21,6) NULL,
+    GewichtBasisNetto decimal(21,6) NULL,
+    GewichtBasisBrutto decimal(21,6) NULL,
+    GewichtLMENetto decimal(21,6) NULL,
+    GewichtLMEBrutto decimal(21,6) NULL,
+    GewichtVKNetto decimal(21,6) NULL,
+    GewichtVKBrutto decimal(21,6) NULL,
+    GewichtVPNetto decimal(21,6) NULL,
+    GewichtVPBrutto decimal(21,6) NULL,
+    UrsprungsMenge decimal(21,6) NULL,
+    UrsprungsME varchar(20) NULL,
+    UrsprungsVersandeinheit bigint NULL,
+    UrsprungsBelegJahr smallint NULL,
+    StatusBearbeiter varchar(50) NULL,
+    StatusDatum datetime NULL,
     PRIMARY KEY (Mandant, Versandeinheit, Belegjahr, StID)
 )
 GO
-CREATE TABLE abaPalettenChargen (
+CREATE TABLE abaPalettenPosChargen (
     Mandant smallint NOT NULL,
-    Versandeinheit varchar(20) NOT NULL,
+    Versandeinheit bigint NOT NULL,
     Belegjahr smallint NOT NULL,
     StID int NOT NULL,
     Charge varchar(50) NOT NULL,
