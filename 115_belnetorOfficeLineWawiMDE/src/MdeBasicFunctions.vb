@@ -58,15 +58,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Shared Function BelegartMitPalettenErfassung2(man As Sagede.OfficeLine.Engine.Mandant, belegkennzeichen As String) As Boolean
             Throw New NotImplementedException()
         End Function
-        Public Shared Function TransporteinheitExist(man As Sagede.OfficeLine.Engine.Mandant, nte As String) As Object
-            Throw New NotImplementedException()
-        End Function
-        Public Shared Function TransporteinheitSchliessen(man As Sagede.OfficeLine.Engine.Mandant, nte As String, errors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Shared Function TransporteinheitErstellen(man As Sagede.OfficeLine.Engine.Mandant, nte As String, ziellagerplatzID As Integer, kennzeichen As String, fahrer As String, errors As Sagede.OfficeLine.Shared.ApplicationStateInfo) As Boolean
-            Throw New NotImplementedException()
-        End Function
         Public Shared Function glGetOLZielbelegID(man As Sagede.OfficeLine.Engine.Mandant, mdeBelegArt As String, referenzBelId As Integer, arg3 As Object) As Object
             Throw New NotImplementedException()
         End Function

@@ -1,6 +1,6 @@
 Imports belnetor.OfficeLine.Wawi.MDE.Interop
 
-''' <summary>Helpers the build engines and the host rest on: MDE target documents found by reference, the prepared MDE document, column sizes.</summary>
+''' <summary>Helpers the build engines and the host rest on: MDE target documents found by reference, the prepared MDE document, column sizes, transport units.</summary>
 Public Class HelperTests
     Inherits BuildTestBase
 
@@ -42,6 +42,20 @@ Public Class HelperTests
         Assert.True(f.gbOverFieldSize(Man, "abaMdeBelege", "Empfaenger", New String("x"c, 51), fehler, False))
         Assert.Contains("50", fehler)
         Assert.Throws(Of Sagede.OfficeLine.Shared.OfficeLineException)(Function() f.gbOverFieldSize(Man, "abaMdeBelege", "Empfaenger", New String("x"c, 51), fehler, True))
+    End Sub
+
+    <Fact>
+    Public Sub TransportUnitIsCreatedOnceAndClosed()
+        Dim f As New MdeBasicFunctions()
+        Dim errors As New Sagede.OfficeLine.Interop90.ErrorCollection()
+
+        Assert.True(f.gbTransporteinheitErstellen(Man, "LKW-7", 0, "B-XY 1", "Meier", errors))
+        Assert.False(f.gbTransporteinheitErstellen(Man, "LKW-7", 0, "B-XY 1", "Meier", errors))
+        Assert.True(CBool(f.gbTransporteinheitExist(Man, "LKW-7")))
+        Assert.True(f.gbTransporteinheitSchliessen(Man, "LKW-7", errors))
+        Assert.False(f.gbTransporteinheitSchliessen(Man, "LKW-8", errors))
+
+        Assert.Equal(-1, CInt(Wert("SELECT IstGeschlossen FROM abaTransporteinheiten WHERE Transporteinheit = 'LKW-7' AND Fahrer = 'Meier'")))
     End Sub
 
 End Class
