@@ -35,13 +35,21 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Return MdeBelegartBez IsNot Nothing AndAlso Not String.IsNullOrEmpty(MdeQuellbelegarten) AndAlso (ZielLagerplatzId <> 0 OrElse ArtikelMitPickplatz)
         End Function
 
-        ''' <summary>Open demand per article: base quantities of the open target documents of the source types.</summary>
+        ''' <summary>
+        ''' Open demand per article: base quantities of the open target documents of the source types (with any of the
+        ''' picking/production/sales flags set, only of source types of a chosen kind).
+        ''' </summary>
         Private Function Bedarf() As List(Of SollPosition)
             Dim con = Mandant.MainDevice.GenericConnection
             Dim arten = MdeQuellbelegarten.Split(New Char() {","c, ";"c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(a) a.Trim()).ToList()
             Dim sql = "SELECT p.Artikelnummer, p.AuspraegungID, SUM(p.MengeBasis) AS Bedarf FROM abaMdeBelegePositionen p JOIN abaMdeBelege b ON b.Mandant = p.Mandant AND b.MachineID = p.MachineID AND b.SessionID = p.SessionID AND b.MdeBelID = p.MdeBelID" &
                 " WHERE b.Mandant = @Mandant AND b.IstSollBeleg <> 0 AND b.IstVerarbeitet = 0 AND b.MdeBelegKennzeichen IN (" & String.Join(", ", arten.Select(Function(a, i) "@Q" & i)) & ")"
             If MdeQuellbelegeFilternZiellager Then sql &= " AND p.LagerplatzID = @Ziel"
+            Dim art As New List(Of String)
+            If KomSollbelege Then art.Add("a.IstKommissionierung <> 0")
+            If PpsSollbelege Then art.Add("a.IstPPS <> 0")
+            If VerkaufSollbelege Then art.Add("a.IstVKBeleg <> 0")
+            If art.Count > 0 Then sql &= " AND EXISTS (SELECT * FROM abaMDEBelegarten a WHERE a.Kennzeichen = b.MdeBelegKennzeichen AND (" & String.Join(" OR ", art) & "))"
             Using cmd As New SqlCommand(sql & " GROUP BY p.Artikelnummer, p.AuspraegungID ORDER BY p.Artikelnummer", con.Connection, con.Transaction)
                 cmd.Parameters.AddWithValue("@Mandant", Mandant.Id)
                 cmd.Parameters.AddWithValue("@Ziel", ZielLagerplatzId)

@@ -64,9 +64,11 @@ Public Class KommLagerTests
     End Sub
 
     <Fact>
-    Public Sub PickBinPerArticleSourceStockLimitAndSplitOverDevicesReplacingOpenRefills()
+    Public Sub PickBinPerArticleSourceStockLimitPickingKindAndSplitOverDevicesReplacingOpenRefills()
         Dim job = Fuellen()
+        Ausfuehren("INSERT INTO abaMDEBelegarten (Kennzeichen, IstPPS) VALUES ('PP', -1)")
         Soll(1, "KO", 0, "A100 80", "B200 3")
+        Soll(2, "PP", 0, "B200 4")
         Soll(9, "NF", 0, "A100 1")
         Lager("11:K 12:K 20:R", "A100@20=50", "B200@20=9")
         Ausfuehren("INSERT INTO KHKArtikel (Mandant, Artikelnummer, USER_PickplatzID) VALUES (1, 'A100', 11)")
@@ -75,6 +77,8 @@ Public Class KommLagerTests
         job.bLagerbestandQuellagerPruefen = True
         job.bSollbelegeLoeschen = True
         job.nAnzahlGeraete = 2
+        job.sMdeQuellbelegarten = "KO;PP"
+        job.bKomSollbelege = True
 
         Assert.True(job.bValidate())
         job.Prepare()
