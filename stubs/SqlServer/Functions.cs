@@ -187,10 +187,17 @@ namespace SqlServerStandIn
     [SqliteFunction(Name = "tsql_convert", Arguments = -1, FuncType = FunctionType.Scalar)]
     sealed class ConvertFn : Fn { public override object Invoke(object[] a) => Convert_(a[0], (string)a[1], a.Length > 2 && !Null(a[2]) ? Convert.ToInt32(a[2]) : -1); }
 
-    [SqliteFunction(Name = "tsql_add", Arguments = 2, FuncType = FunctionType.Scalar)]
+    [SqliteFunction(Name = "tsql_add", Arguments = -1, FuncType = FunctionType.Scalar)]
     sealed class AddFn : Fn
     {
-        public override object Invoke(object[] a)
+        public override object Invoke(object[] args)
+        {
+            object r = args[0];
+            for (int k = 1; k < args.Length; k++) r = Add(new[] { r, args[k] });
+            return r;
+        }
+
+        static object Add(object[] a)
         {
             if (Null(a[0]) || Null(a[1])) return null;
             if (a[0] is string s0 && a[1] is string s1) return s0 + s1;

@@ -258,22 +258,30 @@ namespace SqlServerStandIn
         static bool Arith(Node n) => !n.Group && n.T.Kind == K.Op && (n.T.Text == "+" || n.T.Text == "-" || n.T.Text == "*" || n.T.Text == "/" || n.T.Text == "%" || n.T.Text == ".");
         static bool Operand(Node n) => n.Group ? true : n.T.Kind == K.Word ? !Keywords.Contains(n.T.Text) : n.T.Kind != K.Op;
 
+        // a + b + c - d + e -> tsql_add(tsql_add(a, b, c) - d, e): one call per run of +, at most 100 arguments
+        // (nesting a call per term would overflow SQLite's parser on long concatenations)
         static List<Node> Chain(List<Node> c)
         {
             if (!c.Any(x => x.Is("+"))) return c;
             List<Node> acc = null; string op = null;
+            List<List<Node>> sum = null; // the arguments of the open tsql_add
             var term = new List<Node>();
+            List<Node> Close() => sum == null ? acc : new List<Node> { Word("tsql_add"), ParenOf(Join(sum)) };
             for (int k = 0; k <= c.Count; k++)
             {
                 bool split = k == c.Count || ((c[k].Is("+") || c[k].Is("-")) && term.Count > 0 && !Arith(term[term.Count - 1]));
                 if (k < c.Count && !split) { term.Add(c[k]); continue; }
                 if (acc == null) acc = term;
-                else if (op == "+") acc = new List<Node> { Word("tsql_add"), ParenOf(Join(new[] { acc, term })) };
-                else { acc = new List<Node>(acc) { Op("-") }; acc.AddRange(term); }
+                else if (op == "+")
+                {
+                    if (sum == null || sum.Count >= 100) { acc = Close(); sum = new List<List<Node>> { acc }; }
+                    sum.Add(term);
+                }
+                else { acc = new List<Node>(Close()) { Op("-") }; acc.AddRange(term); sum = null; }
                 if (k < c.Count) op = c[k].T.Text;
                 term = new List<Node>();
             }
-            return acc;
+            return Close();
         }
     }
 }
