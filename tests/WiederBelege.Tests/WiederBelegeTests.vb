@@ -69,7 +69,7 @@ Public Class WiederBelegeTests
         Assert.Equal(#3/1/2027#, _wb.GetPrintDate(_db.Mandant, Erfassungsart.VerkaufAuftrag, False, Nothing, abaEnum.INTERVALL_INDEX.INT_IND_MONAT, 7, 1, 0, 0, #3/1/2027#, #12/31/2027#, #12/31/2027#, Nothing, Nothing))
     End Sub
 
-    <Fact(Skip:="The host stand-in's GenericConnection refuses a lookup while its reader is open (asked for in sagede-needs.md)")>
+    <Fact>
     Public Sub NextIssueDateOfATemplateRow()
         _db.Execute("WiederBelege", "INSERT INTO abaEkBelegeDatum (Mandant, BelegID, BelegArt, BelegDatum, IntervallIndex, Detail1, Vertragsbeginn, EndeDatum, naechstesBelegdatum) VALUES (1, 8, 'EBE', '2027-01-04', 1, 1, '2027-01-01', '2027-12-31', '2027-01-04')")
         Dim errors As New ApplicationStateInfo

@@ -78,8 +78,14 @@ Namespace Sagede.OfficeLine.Data
 
         Private ReadOnly _reader As IDataReader
 
+        ' The rows are read into memory at once, so the connection is free for lookups and commands
+        ' while the caller walks the reader (as on the host's own connection).
         Public Sub New(reader As IDataReader)
-            _reader = reader
+            Dim buffer As New DataSet With {.EnforceConstraints = False}
+            Using reader
+                buffer.Load(reader, LoadOption.OverwriteChanges, "rows")
+            End Using
+            _reader = buffer.Tables(0).CreateDataReader()
         End Sub
 
         Public Function Read() As Boolean Implements IGenericReader.Read
