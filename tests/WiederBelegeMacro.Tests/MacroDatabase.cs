@@ -29,30 +29,39 @@ namespace WiederBelegeMacro.Tests
             Mandant = _session.CreateMandant(1);
         }
 
-        public void Execute(string database, string sql)
+        /// <summary>Runs the SQL; values go as parameters @p0, @p1, ...</summary>
+        public void Execute(string database, string sql, params object[] values)
         {
             using (var c = new SqlConnection(_server.ConnectionString(database)))
             {
                 c.Open();
-                using (var cmd = new SqlCommand(sql, c))
+                using (var cmd = Command(sql, c, values))
                     cmd.ExecuteNonQuery();
             }
         }
 
-        public object[] Row(string sql)
+        public object[] Row(string sql, params object[] values)
         {
             using (var c = new SqlConnection(_server.ConnectionString("WiederBelege")))
             {
                 c.Open();
-                using (var cmd = new SqlCommand(sql, c))
+                using (var cmd = Command(sql, c, values))
                 using (var r = cmd.ExecuteReader())
                 {
                     r.Read();
-                    var values = new object[r.FieldCount];
-                    r.GetValues(values);
-                    return values;
+                    var row = new object[r.FieldCount];
+                    r.GetValues(row);
+                    return row;
                 }
             }
+        }
+
+        private static SqlCommand Command(string sql, SqlConnection c, object[] values)
+        {
+            var cmd = new SqlCommand(sql, c);
+            for (int i = 0; i < values.Length; i++)
+                cmd.Parameters.AddWithValue("@p" + i, values[i]);
+            return cmd;
         }
 
         public void Dispose()

@@ -28,7 +28,7 @@ namespace WiederBelegeMacro.Tests
         private void Template(int belId, int intervall, string next, string ende)
         {
             _db.Execute("WiederBelege", "INSERT INTO abaVkBelegeDatum (Mandant, BelegID, BelegArt, BelegDatum, IntervallIndex, Detail1, Periode, Vertragsbeginn, EndeDatum, naechstesBelegdatum, Ausgabetext) " +
-                $"VALUES (1, {belId}, 'VFR', '2027-01-01', {intervall}, 1, 1, '2027-01-01', '{ende}', '{next}', 'alt')");
+                "VALUES (1, @p0, 'VFR', '2027-01-01', @p1, 1, 1, '2027-01-01', @p2, @p3, 'alt')", belId, intervall, ende, next);
         }
 
         /// <summary>The template update that follows a created document (the licence check guards its caller).</summary>
@@ -46,7 +46,7 @@ namespace WiederBelegeMacro.Tests
             {
                 Thread.CurrentThread.CurrentCulture = culture;
             }
-            return _db.Row($"SELECT letztesBelegdatum, naechstesBelegdatum, Ausgabetext FROM abaVkBelegeDatum WHERE Mandant = 1 AND BelegID = {belId}");
+            return _db.Row("SELECT letztesBelegdatum, naechstesBelegdatum, Ausgabetext FROM abaVkBelegeDatum WHERE Mandant = 1 AND BelegID = @p0", belId);
         }
 
         [Fact]
