@@ -8,9 +8,8 @@ Namespace belnetor.OfficeLine.Wawi.MDE
 
     Public NotInheritable Class MdeBuildBase
 
-        Private Shared Function Wert(man As Mandant, sql As String, kennzeichen As String, Optional pos As MdeBelegPosition = Nothing, Optional beleg As MdeBeleg = Nothing) As Object
+        Private Shared Function Wert(man As Mandant, sql As String, Optional pos As MdeBelegPosition = Nothing, Optional beleg As MdeBeleg = Nothing) As Object
             Dim cmd = man.MainDevice.GenericConnection.CreateSqlStringCommand(sql)
-            If kennzeichen IsNot Nothing Then cmd.AppendInParameter("Kz", GetType(String), kennzeichen)
             If beleg Is Nothing AndAlso pos IsNot Nothing Then beleg = pos.Parent
             If beleg IsNot Nothing Then
                 cmd.AppendInParameter("Mandant", GetType(Short), man.Id)
@@ -23,23 +22,17 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Return If(v Is Nothing OrElse IsDBNull(v), Nothing, v)
         End Function
 
-        ''' <summary>A column of the MDE document type (abaMDEBelegarten), 0 when not set.</summary>
-        Public Shared Function BelegartWert(man As Mandant, kennzeichen As String, spalte As String) As Integer
-            Dim v = Wert(man, "SELECT " & spalte & " FROM abaMDEBelegarten WHERE Kennzeichen = @Kz", kennzeichen)
-            Return If(v Is Nothing, 0, CInt(v))
-        End Function
-
         Private Const Schluessel As String = " WHERE Mandant = @Mandant AND MachineID = @MachineID AND SessionID = @SessionID AND MdeBelID = @MdeBelID"
 
         ''' <summary>A column of the MDE document's head row (abaMdeBelege), 0 when not set.</summary>
         Public Shared Function KopfWert(man As Mandant, beleg As MdeBeleg, spalte As String) As Integer
-            Dim v = Wert(man, "SELECT " & spalte & " FROM abaMdeBelege" & Schluessel, Nothing, beleg:=beleg)
+            Dim v = Wert(man, "SELECT " & spalte & " FROM abaMdeBelege" & Schluessel, beleg:=beleg)
             Return If(v Is Nothing, 0, CInt(v))
         End Function
 
         ''' <summary>A column of the MDE position's row (abaMdeBelegePositionen), 0 when not set.</summary>
         Public Shared Function PositionsWert(man As Mandant, pos As MdeBelegPosition, spalte As String) As Integer
-            Dim v = Wert(man, "SELECT " & spalte & " FROM abaMdeBelegePositionen" & Schluessel & " AND MdeBelPosID = @MdeBelPosID", Nothing, pos)
+            Dim v = Wert(man, "SELECT " & spalte & " FROM abaMdeBelegePositionen" & Schluessel & " AND MdeBelPosID = @MdeBelPosID", pos)
             Return If(v Is Nothing, 0, CInt(v))
         End Function
 

@@ -13,29 +13,29 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         ''' </summary>
         Public Shared Function CreateBuildEngine(oMan As Sagede.OfficeLine.Engine.Mandant, nBelegjahr As Short, oMdeBeleg As MdeBeleg, errors As Object, bAutoVerarbeiten As Boolean) As Object
             Dim fehler = If(TryCast(errors, ApplicationStateInfo), New ApplicationStateInfo())
-            Dim art = Function(spalte As String) MdeBuildBase.BelegartWert(oMan, oMdeBeleg.MdeBelegKennzeichen, spalte) <> 0
+            Dim art = If(MdeBelegarten.Laden(oMan, oMdeBeleg.MdeBelegKennzeichen), New MdeBelegart())
             Dim e As New MdeBuildEngine With {.MdeBeleg = oMdeBeleg, .Errors = fehler, .Belegjahr = nBelegjahr, .AutoVerarbeiten = bAutoVerarbeiten}
-            If art("IstInventur") Then
+            If art.IstInventur Then
                 Dim b As New MdeBuildInventur()
                 e.Lizenz = b.Initialize(oMan, nBelegjahr, oMdeBeleg, fehler, bAutoVerarbeiten)
                 e.Setzen(b, b.MdeProtokoll, AddressOf b.MdeBelegVorbereiten, Function() True, AddressOf b.AddPosition, Function(s) b.SaveInventur(),
                          Function() b.Lagerbuchungen.Select(Function(x) Ergebnis(CStr(x.Handle), MdeEnum.MdeResultTyp.Lagerbuchung)))
-            ElseIf art("IstKommissionierung") Then
+            ElseIf art.IstKommissionierung Then
                 Dim b As New MdeBuildKomm()
                 e.Lizenz = b.Initialize(oMan, nBelegjahr, oMdeBeleg, fehler, bAutoVerarbeiten)
                 e.Setzen(b, b.MdeProtokoll, AddressOf b.MdeBelegVorbereiten, Function() b.InitBeleg(Nothing), AddressOf b.KomAddPosition, Function(s) b.KomSaveBeleg(s, True),
                          Function() {Ergebnis(CStr(b.Beleg.Handle), MdeEnum.MdeResultTyp.Beleg)})
-            ElseIf art("IstPpsRueckmeldung") OrElse art("IstPPS") Then
+            ElseIf art.IstPpsRueckmeldung OrElse art.IstPPS Then
                 Dim b As New MdeBuildPps()
                 e.Lizenz = b.Initialize(oMan, nBelegjahr, oMdeBeleg, fehler, bAutoVerarbeiten)
                 e.Setzen(b, b.MdeProtokoll, AddressOf b.MdeBelegVorbereiten, Function() b.InitBeleg(Nothing), AddressOf b.AddPosition, Function(s) b.SaveBeleg(s, True),
                          Function() b.Rueckmeldungen.Select(Function(x) Ergebnis(CStr(CType(x.Item, Sagede.OfficeLine.Pps.RueckmeldungEngine.Rueckmeldung).Handle), MdeEnum.MdeResultTyp.Rueckmeldung)))
-            ElseIf art("PalInPalWirkung") Then
+            ElseIf art.PalInPalWirkung <> 0 Then
                 Dim b As New MdeBuildPalInPal()
                 e.Lizenz = b.Initialize(oMan, nBelegjahr, oMdeBeleg, fehler, bAutoVerarbeiten)
                 e.Setzen(b, b.MdeProtokoll, Function() MdeBuildBase.Vorbereiten(oMdeBeleg, fehler), Function() b.bInitBeleg(Nothing), Function(p) True, Function(s) b.SavePaletten(True, s),
                          Function() b.Paletten.Select(Function(x) Ergebnis(x, MdeEnum.MdeResultTyp.Palette)))
-            ElseIf art("IstLagerbewegung") OrElse art("IstLagerUmbuchung") Then
+            ElseIf art.IstLagerbewegung OrElse art.IstLagerumbuchung Then
                 Dim b As New MdeBuildLager()
                 e.Lizenz = b.Initialize(oMan, nBelegjahr, oMdeBeleg, fehler, bAutoVerarbeiten)
                 e.Setzen(b, b.MdeProtokoll, AddressOf b.MdeBelegVorbereiten, Function() b.InitBeleg(Nothing), AddressOf b.AddPosition, Function(s) b.SaveLagerbuchungen(),

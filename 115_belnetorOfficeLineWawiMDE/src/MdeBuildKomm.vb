@@ -40,7 +40,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         ''' (ReferenzBelID, its recipient taken over) when there is one, else for the MDE document's recipient.
         ''' </summary>
         Public Function InitBeleg(addIn As Object) As Boolean
-            Dim art = If(MdeBuildBase.BelegartWert(Mandant, MdeBeleg.MdeBelegKennzeichen, "IstEKBeleg") <> 0, OLAbfITool90.AbfErfassungsart.olEinkauf, OLAbfITool90.AbfErfassungsart.olVerkauf)
+            Dim art = If(MdeBelegarten.MdeBelegartIstEK(Mandant, MdeBeleg.MdeBelegKennzeichen), OLAbfITool90.AbfErfassungsart.olEinkauf, OLAbfITool90.AbfErfassungsart.olVerkauf)
             Dim datum = If(MdeBeleg.Belegdatum = Date.MinValue, Date.Today, MdeBeleg.Belegdatum)
             Beleg = New Sagede.OfficeLine.Wawi.BelegEngine.Beleg(Mandant, art)
             If MdeBeleg.ReferenzBelId <> 0 Then

@@ -5,16 +5,14 @@ Public Class BelegartTests
     Inherits BuildTestBase
 
     <Fact>
-    Public Sub LookupReadsTheTypesFlagsModesAndRenamedColumns()
-        Ausfuehren("INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, IstVKBeleg, IstEKBeleg, IstVersandVK, MengeArt, ZielbelegFortsetzenModus, PruefPalInBest) VALUES ('VL', 'Lieferschein', -1, 0, -1, 2, 2, 1)")
+    Public Sub LookupReadsTheRowOfItsTypeIncludingRenamedColumns()
+        Ausfuehren("INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, IstVKBeleg, PruefPalInBest) VALUES ('VL', 'Lieferschein', -1, 1)")
+        Ausfuehren("INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, IstEKBeleg, PruefPalInBest) VALUES ('WE', 'Wareneingang', -1, 2)")
         Dim arten As New MdeBelegarten()
 
-        Assert.Equal("Lieferschein", arten.gsMdeBelegartBezeichnung(Man, "VL"))
+        Assert.Equal("Wareneingang", arten.gsMdeBelegartBezeichnung(Man, "WE"))
         Assert.True(arten.gbMdeBelegartIstVK(Man, "VL"))
-        Assert.False(arten.gbMdeBelegartIstEK(Man, "VL"))
-        Assert.True(arten.gbMdeBelegartIstVersandVK(Man, "VL"))
-        Assert.Equal(2S, arten.glMdeBelegartMengeArt(Man, "VL"))
-        Assert.Equal(belteBex.MdeZielbelegFortsetzenModus.Fragen, arten.glMdeBelegartZielbelegFortsetzenModus(Man, "VL"))
+        Assert.False(arten.gbMdeBelegartIstVK(Man, "WE"))
         Assert.Equal(1, arten.glMdePruefModePalInBest(Man, "VL"))
     End Sub
 

@@ -17,13 +17,12 @@ Public Class DeviceFileTests
 
     Private Const Kopf As String = "INSERT INTO abaMdeBelege(Mandant,SessionID,MdeBelID,MdeBelegKennzeichen,MdeBelegart,BelegKennzeichen,Empfaenger,Belegdatum,MdeErfasser,MachineID,IstVerarbeitet,Memo) VALUES (1,7,2001,'VL','Lieferschein','VVL','D10000',GETDATE(),'Müller','MDE01',0,'Rampe 3')"
 
-    Private Shared Function Position(posId As Integer, artikel As String, menge As Integer) As String
-        Return "INSERT INTO abaMdeBelegePositionen(Mandant,MachineID,SessionID,MdeBelID,MdeBelPosID,PosIndex,Artikelnummer,Menge,MengeBasis,Mengeneinheit) VALUES (1,'MDE01',7,2001," & posId & "," & posId & ",'" & artikel & "'," & menge & "," & menge & ",'Stk')"
-    End Function
+    Private Const Position1 As String = "INSERT INTO abaMdeBelegePositionen(Mandant,MachineID,SessionID,MdeBelID,MdeBelPosID,PosIndex,Artikelnummer,Menge,MengeBasis,Mengeneinheit) VALUES (1,'MDE01',7,2001,1,1,'A100',2,2,'Stk')"
+    Private Const Position2 As String = "INSERT INTO abaMdeBelegePositionen(Mandant,MachineID,SessionID,MdeBelID,MdeBelPosID,PosIndex,Artikelnummer,Menge,MengeBasis,Mengeneinheit) VALUES (1,'MDE01',7,2001,2,2,'B200',5,5,'Stk')"
 
     <Fact>
     Public Sub DeviceFileIsReadIntoTheMdeTablesBehindTheRefusedLicenceAndTheDocumentLoads()
-        Dim pfad = Datei(Kopf, Position(1, "A100", 2), Position(2, "B200", 5))
+        Dim pfad = Datei(Kopf, Position1, Position2)
         Dim errors As New Sagede.OfficeLine.Interop90.ErrorCollection()
         Assert.False(New MdeBasicFunctions().gbReadMdeFileInTable(Man, 7, "VL", pfad, Nothing, errors))
         Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM abaMdeBelege")))
@@ -40,7 +39,7 @@ Public Class DeviceFileTests
     <Fact>
     Public Sub FailingStatementLeavesNothingWrittenAndReportsTheError()
         Dim errors As New Sagede.OfficeLine.Shared.ApplicationStateInfo()
-        Assert.False(belnetor.OfficeLine.Wawi.MDE.MdeBasicFunctions.DateiEinlesen(Mandant, Datei(Kopf, Position(1, "A100", 2), Position(1, "A100", 2)), errors))
+        Assert.False(belnetor.OfficeLine.Wawi.MDE.MdeBasicFunctions.DateiEinlesen(Mandant, Datei(Kopf, Position1, Position1), errors))
 
         Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM abaMdeBelege")))
         Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM abaMdeBelegePositionen")))

@@ -8,29 +8,30 @@ Public Class KommLagerTests
     Inherits BuildTestBase
 
     Private Sub Soll(belId As Integer, kennzeichen As String, verarbeitet As Integer, ParamArray positionen As String())
-        Ausfuehren("INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, IstSollBeleg, IstVerarbeitet) VALUES (1, 'OL', 1, " & belId & ", '" & kennzeichen & "', -1, " & verarbeitet & ")")
+        Ausfuehren("INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, IstSollBeleg, IstVerarbeitet) VALUES (1, 'OL', 1, @p0, @p1, -1, @p2)", belId, kennzeichen, verarbeitet)
         For i = 0 To positionen.Length - 1
             Dim t = positionen(i).Split(" "c)
-            Ausfuehren("INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, Artikelnummer, Menge, MengeBasis) VALUES (1, 'OL', 1, " & belId & ", " & (i + 1) & ", '" & t(0) & "', " & t(1) & ", " & t(1) & ")")
+            Ausfuehren("INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, Artikelnummer, Menge, MengeBasis) VALUES (1, 'OL', 1, @p0, @p1, @p2, @p3, @p3)", belId, i + 1, t(0), CDec(t(1)))
         Next
     End Sub
 
     ''' <summary>Bins "PlatzID:Lagerkennung" and stock "Artikel@PlatzID=Bestand".</summary>
     Private Sub Lager(plaetze As String, ParamArray bestaende As String())
         For Each p In plaetze.Split(" "c)
-            Ausfuehren("INSERT INTO KHKLagerplaetze (Mandant, PlatzID, Lagerkennung) VALUES (1, " & p.Split(":"c)(0) & ", '" & p.Split(":"c)(1) & "')")
+            Ausfuehren("INSERT INTO KHKLagerplaetze (Mandant, PlatzID, Lagerkennung) VALUES (1, @p0, @p1)", CInt(p.Split(":"c)(0)), p.Split(":"c)(1))
         Next
         For Each b In bestaende
             Dim t = b.Split("@"c, "="c)
-            Ausfuehren("INSERT INTO KHKLagerplatzbestaende (Mandant, Artikelnummer, PlatzID, Bestand) VALUES (1, '" & t(0) & "', " & t(1) & ", " & t(2) & ")")
+            Ausfuehren("INSERT INTO KHKLagerplatzbestaende (Mandant, Artikelnummer, PlatzID, Bestand) VALUES (1, @p0, @p1, @p2)", t(0), CInt(t(1)), CDec(t(2)))
         Next
     End Sub
 
-    Private Function Zeilen(sql As String) As String
-        Return CStr(Wert("SELECT STRING_AGG(Zeile, ' ') WITHIN GROUP (ORDER BY Zeile) FROM (" & sql & ") x"))
+    ''' <summary>The target lines of the MDE document type, sorted, as "Artikel:Menge:Quellplatz>Zielplatz".</summary>
+    Private Function Zeilen(kennzeichen As String) As String
+        Return CStr(Wert("SELECT STRING_AGG(Zeile, ' ') WITHIN GROUP (ORDER BY Zeile) FROM (" & SollZeilen & ") x", kennzeichen))
     End Function
 
-    Private Const SollZeilen As String = "SELECT p.Artikelnummer + ':' + CONVERT(nvarchar(20), CONVERT(int, p.MengeBasis)) + ':' + CONVERT(nvarchar(20), ISNULL(p.LagerplatzID, 0)) + '>' + CONVERT(nvarchar(20), ISNULL(p.ZielLPKennung, 0)) AS Zeile FROM abaMdeBelegePositionen p JOIN abaMdeBelege b ON b.MachineID = p.MachineID AND b.SessionID = p.SessionID AND b.MdeBelID = p.MdeBelID WHERE b.MdeBelegKennzeichen = "
+    Private Const SollZeilen As String = "SELECT p.Artikelnummer + ':' + CONVERT(nvarchar(20), CONVERT(int, p.MengeBasis)) + ':' + CONVERT(nvarchar(20), ISNULL(p.LagerplatzID, 0)) + '>' + CONVERT(nvarchar(20), ISNULL(p.ZielLPKennung, 0)) AS Zeile FROM abaMdeBelegePositionen p JOIN abaMdeBelege b ON b.MachineID = p.MachineID AND b.SessionID = p.SessionID AND b.MdeBelID = p.MdeBelID WHERE b.MdeBelegKennzeichen = @p0"
 
     Private Function Fuellen() As MdeKommLagerFuellen
         Ausfuehren("INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, IstKommissionierung) VALUES ('KO', 'Kommissionierung', -1)")
@@ -57,7 +58,7 @@ Public Class KommLagerTests
         Assert.StartsWith("1 Artikel", job.sGetStatusText())
         job.Execute()
 
-        Assert.Equal("A100:7:20>10", Zeilen(SollZeilen & "'NF'"))
+        Assert.Equal("A100:7:20>10", Zeilen("NF"))
         Assert.Equal(1, job.oMdeSollBelege.Count)
         Assert.Equal("UML", CStr(Wert("SELECT BelegKennzeichen FROM abaMdeBelege WHERE MdeBelegKennzeichen = 'NF' AND IstSollBeleg <> 0")))
         Assert.Equal(1, CInt(Wert("SELECT COUNT(*) FROM abaMdeProtokoll WHERE ProtokollTyp = 1")))
@@ -84,7 +85,7 @@ Public Class KommLagerTests
         job.Prepare()
         job.Execute()
 
-        Assert.Equal("A100:50:20>11 B200:3:20>12", Zeilen(SollZeilen & "'NF'"))
+        Assert.Equal("A100:50:20>11 B200:3:20>12", Zeilen("NF"))
         Assert.Equal(2, CInt(Wert("SELECT COUNT(*) FROM abaMdeBelege WHERE MdeBelegKennzeichen = 'NF'")))
         Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM abaMdeBelege WHERE MdeBelID = 9")))
     End Sub
@@ -120,7 +121,7 @@ Public Class KommLagerTests
         job.Prepare()
         job.Execute()
 
-        Assert.Equal("A100:15:21>30 A100:40:20>30 B200:5:21>30", Zeilen(SollZeilen & "'UL'"))
+        Assert.Equal("A100:15:21>30 A100:40:20>30 B200:5:21>30", Zeilen("UL"))
         Assert.Equal("WE > HL", CStr(Wert("SELECT Matchcode FROM abaMdeBelege WHERE MdeBelegKennzeichen = 'UL'")))
     End Sub
 
@@ -135,7 +136,7 @@ Public Class KommLagerTests
         job.Prepare()
         job.Execute()
 
-        Assert.Equal("A100:35:20>30", Zeilen(SollZeilen & "'UL'"))
+        Assert.Equal("A100:35:20>30", Zeilen("UL"))
     End Sub
 
 End Class

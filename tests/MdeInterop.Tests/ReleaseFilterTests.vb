@@ -8,11 +8,12 @@ Public Class ReleaseFilterTests
     Inherits BuildTestBase
 
     Private Sub Beleg(belId As Integer, machineId As String, kennzeichen As String, empfaenger As String, spalten As String, ParamArray positionen As String())
-        Ausfuehren("INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, BelegKennzeichen, Empfaenger, Belegdatum" & If(spalten = "", "", ", " & spalten.Split("="c)(0)) &
-                   ") VALUES (1, '" & machineId & "', 7, " & belId & ", '" & kennzeichen & "', 'VVL', '" & empfaenger & "', '2026-12-14'" & If(spalten = "", "", ", " & spalten.Split("="c)(1)) & ")")
+        Dim k = BuildTestBase.Spalten(spalten, machineId, belId, kennzeichen, empfaenger)
+        Ausfuehren("INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, BelegKennzeichen, Empfaenger, Belegdatum" & k.Item1 &
+                   ") VALUES (1, @p0, 7, @p1, @p2, 'VVL', @p3, '2026-12-14'" & k.Item2 & ")", k.Item3)
         For i = 0 To positionen.Length - 1
-            Ausfuehren("INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, PosIndex, Artikelnummer, Menge, MengeBasis, Mengeneinheit) VALUES (1, '" &
-                       machineId & "', 7, " & belId & ", " & (i + 1) & ", " & (i + 1) & ", '" & positionen(i) & "', 2, 2, 'Stk')")
+            Ausfuehren("INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, PosIndex, Artikelnummer, Menge, MengeBasis, Mengeneinheit) VALUES (1, @p0, 7, @p1, @p2, @p2, @p3, 2, 2, 'Stk')",
+                       machineId, belId, i + 1, positionen(i))
         Next
     End Sub
 
@@ -27,7 +28,7 @@ Public Class ReleaseFilterTests
     End Function
 
     Private Function Verarbeitet(belId As Integer) As Boolean
-        Return CInt(Wert("SELECT IstVerarbeitet FROM abaMdeBelege WHERE MdeBelID = " & belId)) <> 0
+        Return CInt(Wert("SELECT IstVerarbeitet FROM abaMdeBelege WHERE MdeBelID = @p0", belId)) <> 0
     End Function
 
     <Fact>
@@ -72,7 +73,7 @@ Public Class ReleaseFilterTests
     <Fact>
     Public Sub DocumentHeldByAnotherUserStaysOpenAndIsLoggedAsError()
         Dim conv = Converter()
-        Beleg(1001, "MDE01", "VL", "D10000", "InBearbeitung='Kollege'", "A100")
+        Beleg(1001, "MDE01", "VL", "D10000", "InBearbeitung=Kollege", "A100")
         Beleg(1002, "MDE01", "VL", "D10000", "", "A100")
 
         Assert.False(conv.bBelegFreigabeAbf("", belteBex.MDE_BELEGFREIGABE_POS_MODES.MDE_BELEGFREIGABE_POS_ALLE, "", True, ""))
