@@ -12,6 +12,9 @@ namespace belnetor.MDE.Device.App
         [MTAThread]
         static void Main()
         {
+            // The system shows the default cursor again once the program waits for input; Mono keeps
+            // Cursor.Current as last set, so it is reset when the message loop goes idle.
+            Application.Idle += delegate { Cursor.Current = Cursors.Default; };
 
             Application.Run(new frmStart());
 

@@ -19,3 +19,16 @@ BEGIN
     SELECT CONVERT(smallint, YEAR(GETDATE())) AS Geschaeftsjahr
 END
 GO
+IF OBJECT_ID('abaMDEsp_entferneTmpGescanntePositionenZuNichtGeschpeicherteBelege') IS NOT NULL
+    DROP PROCEDURE abaMDEsp_entferneTmpGescanntePositionenZuNichtGeschpeicherteBelege
+GO
+-- Scanned quantities the device noted for documents it never saved are dropped.
+CREATE PROCEDURE abaMDEsp_entferneTmpGescanntePositionenZuNichtGeschpeicherteBelege @Mandant smallint, @MachineID nvarchar(50)
+AS
+BEGIN
+    DELETE FROM abaTmpMDEGescanntePositionen
+    WHERE Mandant = @Mandant AND MachineID = @MachineID
+      AND NOT EXISTS (SELECT * FROM abaMdeBelege b WHERE b.Mandant = abaTmpMDEGescanntePositionen.Mandant
+                      AND b.MachineID = abaTmpMDEGescanntePositionen.MachineID AND b.MdeBelID = abaTmpMDEGescanntePositionen.MdeBelID)
+END
+GO

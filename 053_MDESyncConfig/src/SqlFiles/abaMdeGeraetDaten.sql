@@ -161,6 +161,19 @@ BEGIN
     )
 END
 GO
+IF NOT EXISTS (SELECT * FROM sys.tables WHERE name = 'abaArtikelEAN')
+BEGIN
+    -- further EAN numbers of an article (variant), registered from the device
+    CREATE TABLE abaArtikelEAN (
+        Mandant smallint NOT NULL,
+        Artikel nvarchar(50) NOT NULL,
+        AuspraegungID int NOT NULL DEFAULT 0,
+        EANNummer nvarchar(50) NOT NULL,
+        RowGuid uniqueidentifier NOT NULL DEFAULT (NEWID()),
+        CONSTRAINT PK_abaArtikelEAN PRIMARY KEY (Mandant, Artikel, AuspraegungID, EANNummer)
+    )
+END
+GO
 IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'KHKMandanten')
     INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'KHKMandanten', 0)
 GO
@@ -211,4 +224,19 @@ IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'a
 GO
 IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'abaAiSchemaDetailsHerkunft')
     INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'abaAiSchemaDetailsHerkunft', 0)
+GO
+IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'USysClassFields')
+    INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'USysClassFields', 0)
+GO
+IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'abaArtikelEAN')
+    INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'abaArtikelEAN', 0)
+GO
+IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'KHKArtikelVarianten')
+    INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'KHKArtikelVarianten', 0)
+GO
+IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'KHKVarianten')
+    INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'KHKVarianten', 0)
+GO
+IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'KHKVariantenAuspraegungen')
+    INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'KHKVariantenAuspraegungen', 0)
 GO

@@ -13,6 +13,7 @@ INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit
     VALUES (1, 'A100', 'Schraube M8', 'Stk', 'Stk', 'Stk', 'Stk')
 INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit)
     VALUES (1, 'B200', 'Farbe weiss', 'Eimer', 'Eimer', 'Eimer', 'Eimer')
+UPDATE KHKArtikel SET Chargenpflicht = 1 WHERE Mandant = 1 AND Artikelnummer = 'B200'
 INSERT INTO KHKChargen (Mandant, Artikel, AuspraegungID, Charge, Verfallsdatum, FreigabeStatus, Bestand) VALUES (1, 'B200', 0, 'CH-01', '2027-06-30', 1, 10)
 INSERT INTO KHKLagerplaetze (Mandant, PlatzID, Lagerkennung, Kurzbezeichnung) VALUES (1, 1, 'L01', 'Regal 1')
 INSERT INTO KHKLagerplaetze (Mandant, PlatzID, Lagerkennung, Kurzbezeichnung) VALUES (1, 2, 'L02', 'Regal 2')

@@ -13,5 +13,18 @@ CREATE TABLE KHKArtikel (
     IstFertigungsartikel smallint NOT NULL DEFAULT 0,
     Aktiv smallint NOT NULL DEFAULT -1,
     IstFavorit smallint NOT NULL DEFAULT 0,
+    Bezeichnung2 varchar(50) NULL,
+    Matchcode varchar(50) NULL,
+    Variante varchar(20) NULL,
+    Chargenpflicht smallint NOT NULL DEFAULT 0,
+    Nachweispflicht smallint NOT NULL DEFAULT 0,
+    Lagerfuehrung smallint NOT NULL DEFAULT -1,
+    DezimalstellenBasis smallint NOT NULL DEFAULT 0,
+    DezimalstellenLager smallint NOT NULL DEFAULT 0,
+    DezimalstellenVK smallint NOT NULL DEFAULT 0,
+    PlatzID int NOT NULL DEFAULT 0,
+    UmrechnungsFaktorLME decimal(21,6) NOT NULL DEFAULT 1,
+    UmrechnungsfaktorVK decimal(21,6) NOT NULL DEFAULT 1,
+    VerpackungseinheitVK varchar(10) NULL,
     PRIMARY KEY (Mandant, Artikelnummer)
 )
