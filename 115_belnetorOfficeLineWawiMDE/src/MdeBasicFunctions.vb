@@ -3,18 +3,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
 
     Partial Public Class MdeBasicFunctions
 
-        Public Function AddInExist(oMan As Sagede.OfficeLine.Engine.Mandant, sLibrary As String) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Shared Function HatRENROZO() As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Shared Function PosGetPaletten(man As Sagede.OfficeLine.Engine.Mandant, pos As Sagede.OfficeLine.Wawi.BelegEngine.BelegPosition) As Object
-            Throw New NotImplementedException()
-        End Function
-        Public Shared Function LagerPlatzBuchungGetPaletten(man As Sagede.OfficeLine.Engine.Mandant, buchung As belnetor.OfficeLine.Integration.belnetorLagerplatzBuchung) As Object
-            Throw New NotImplementedException()
-        End Function
         Public Shared Function MDEPfad(man As Sagede.OfficeLine.Engine.Mandant) As String
             Throw New NotImplementedException()
         End Function
@@ -26,9 +14,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Throw New NotImplementedException()
         End Function
         Public Shared Function PPSRueckmeldungstypBezeichnung(lTyp As MdeEnum.PPS_RUECK_TYPEN) As String
-            Throw New NotImplementedException()
-        End Function
-        Public Function GetDatumAutomatischeVerarbeitung(man As Sagede.OfficeLine.Engine.Mandant, verursacher As String) As Date
             Throw New NotImplementedException()
         End Function
         Public Shared Function MdeProtokollAddRecord(man As Sagede.OfficeLine.Engine.Mandant, ByRef jobID As Integer, lProtokollTyp As MdeEnum.MDE_PROTOKOLL_TYPEN, machineID As String, mdeSessionID As Integer, mdeBelegId_long As Object, mdeBelegKennzeichen As String, mdeBelegArt As String, zielBelegkennzeichen As String, zielBelegart As String, belegID As Integer, belegnummer As String, belegdatum As Date, belegjahr As Short, empfaenger As String, matchcode As String, anzahl1 As Integer, anzahl2 As Integer, betrag As Decimal, betrag2 As Decimal, wkz As String, fehlerText As String) As Boolean
@@ -52,18 +37,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Shared Function VorgangVkGetEmpfaenger(man As Sagede.OfficeLine.Engine.Mandant, vorID As Integer) As String
             Throw New NotImplementedException()
         End Function
-        Public Shared Function BelegartMitPalettenErfassung(man As Sagede.OfficeLine.Engine.Mandant, beleg As Sagede.OfficeLine.Wawi.BelegEngine.Beleg) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Shared Function BelegartMitPalettenErfassung2(man As Sagede.OfficeLine.Engine.Mandant, belegkennzeichen As String) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Shared Function glGetOLZielbelegID(man As Sagede.OfficeLine.Engine.Mandant, mdeBelegArt As String, referenzBelId As Integer, arg3 As Object) As Object
-            Throw New NotImplementedException()
-        End Function
-        Public Sub SetDatumAutomatischeVerarbeitung(man As Sagede.OfficeLine.Engine.Mandant, verursacher As String, datum As Date)
-            Throw New NotImplementedException()
-        End Sub
         Public Shared Function MdeReplaceBezVersandeinheit(man As Sagede.OfficeLine.Engine.Mandant, expression As String) As String
             Throw New NotImplementedException()
         End Function

@@ -70,7 +70,8 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             MdeProtokoll.Add(New MdeProtokollItem With {.Key = CStr(Beleg.Handle), .Parent = MdeProtokoll,
                 .lProtokollTyp = MdeEnum.MDE_PROTOKOLL_TYPEN.MDE_PROTOKOLL_TYP_BELEG, .BelegID = Beleg.Handle, .Belegjahr = Beleg.Belegjahr,
                 .Belegdatum = Beleg.Belegdatum, .Belegkennzeichen = Beleg.Kennzeichen, .Anzahl1 = Beleg.Positionen.Count,
-                .MdeBelegID = MdeBeleg.MdeBelID, .MdeSessionId = MdeBeleg.SessionId})
+                .MdeBelegID = MdeBeleg.MdeBelID, .MdeSessionId = MdeBeleg.SessionId,
+                .MdeMachineID = MdeBeleg.MachineID, .MdeBelegKennzeichen = MdeBeleg.MdeBelegKennzeichen})
             Return True
         End Function
 

@@ -58,4 +58,25 @@ Public Class HelperTests
         Assert.Equal(-1, CInt(Wert("SELECT IstGeschlossen FROM abaTransporteinheiten WHERE Transporteinheit = 'LKW-7' AND Fahrer = 'Meier'")))
     End Sub
 
+    <Fact>
+    Public Sub PalletEntryFollowsThePalletEngineBehaviourOfTheDocumentKind()
+        Ausfuehren("INSERT INTO abaPalettenVerhalten (Mandant, EventType, Kennzeichen) VALUES (1, 1, 'VVL')")
+        Dim f As New MdeBasicFunctions()
+
+        Assert.True(f.gbHatPalettenverwaltung())
+        Assert.True(f.gbBelegartMitPalettenErfassung2(Man, "VVL"))
+        Assert.False(f.gbBelegartMitPalettenErfassung2(Man, "VRE"))
+    End Sub
+
+    <Fact>
+    Public Sub AutomaticProcessingDateIsKeptPerOriginatorAndReplaced()
+        Dim f As New MdeBasicFunctions()
+        f.gSetDatumAutomatischeVerarbeitung(Man, "Nachfuellen", #12/1/2026#)
+        f.gSetDatumAutomatischeVerarbeitung(Man, "Nachfuellen", #12/14/2026#)
+        f.gSetDatumAutomatischeVerarbeitung(Man, "Umlagern", #12/10/2026#)
+
+        Assert.Equal(#12/14/2026#, f.gdtGetDatumAutomatischeVerarbeitung(Man, "Nachfuellen"))
+        Assert.Equal(Date.MinValue, f.gdtGetDatumAutomatischeVerarbeitung(Man, "Inventur"))
+    End Sub
+
 End Class

@@ -53,4 +53,17 @@ Public Class MdeInteropTests
         Assert.False(build.bMdeBelegVorbereiten())
     End Sub
 
+    <Fact>
+    Public Sub ErpDocumentBuiltForTheReferencedDocumentIsFoundByTypeAndReference()
+        Seed("VL", "IstVKBeleg", "VVL", "ReferenzBelID=500", "A100 2")
+        Dim protokoll = Bauen(True).oMdeProtokoll
+        protokoll.bInitialize(Man)
+        Assert.True(protokoll.bSave())
+        Dim f As New belnetor.OfficeLine.Wawi.MDE.Interop.MdeBasicFunctions()
+
+        Assert.Equal(CInt(Wert("SELECT BelID FROM KHKVKBelege")), CInt(f.glGetOLZielbelegID(Man, "VL", 500)))
+        Assert.Equal(0, CInt(f.glGetOLZielbelegID(Man, "VL", 501)))
+        Assert.Equal(0, CInt(f.glGetOLZielbelegID(Man, "WE", 500)))
+    End Sub
+
 End Class
