@@ -60,14 +60,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Property Matchcode As String
         Public Property ZielbelegDrucken As Short
         Public Property Semaphore As Object
-        Public Property istFehler As Boolean
-        Public Property istWarnung As Boolean
-        Public Function Warnungen(del As String) As String
-            Throw New NotImplementedException()
-        End Function
-        Public Function Fehler(del As String) As String
-            Throw New NotImplementedException()
-        End Function
         Public Property UserProperties As New Sagede.OfficeLine.Engine.UserDefinedFieldCollection
         Public Property MdePositionenAll As New List(Of MdeBelegPosition)
         Public Property UserDefinedProperty(name As String) As Object
@@ -78,9 +70,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
                 UserProperties(name).Value = value
             End Set
         End Property
-        Public Function SaveFehler(unterobjekte As Boolean, overwrite As Boolean) As Boolean
-            Throw New NotImplementedException()
-        End Function
         Public Sub Clear()
             Throw New NotImplementedException()
         End Sub
@@ -96,9 +85,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Function addPosition() As Object
             Throw New NotImplementedException()
         End Function
-        Public Sub ClearFehler(unterobjekte As Boolean)
-            Throw New NotImplementedException()
-        End Sub
         Public Function SetEmpfaenger(empfaenger As String) As Boolean
             Throw New NotImplementedException()
         End Function

@@ -50,17 +50,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
                 UserProperties(name).Value = value
             End Set
         End Property
-        Public Property istFehler As Boolean
-        Public Property istWarnung As Boolean
-        Public Function Warnungen(del As String) As String
-            Throw New NotImplementedException()
-        End Function
-        Public Function Fehler(del As String) As String
-            Throw New NotImplementedException()
-        End Function
-        Public Sub ClearFehler(unterobjekte As Boolean)
-            Throw New NotImplementedException()
-        End Sub
         Public Property addMdePositionReferenz As Object
         Public Function addMdePositionStuecklistenItem(oMdePosSt As MdeBelegPosition) As Boolean
             Throw New NotImplementedException()

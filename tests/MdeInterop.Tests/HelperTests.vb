@@ -79,4 +79,19 @@ Public Class HelperTests
         Assert.Equal(Date.MinValue, f.gdtGetDatumAutomatischeVerarbeitung(Man, "Inventur"))
     End Sub
 
+    <Fact>
+    Public Sub ErrorsOfDocumentAndPositionsAreSavedAsOneProtocolEntryReplacedOnOverwrite()
+        Seed("VL", "IstVKBeleg", "VVL", "", "A100 2")
+        Dim beleg = Laden()
+        beleg.GetRealObject().Errors.AppendError(1, "Empfänger fehlt")
+        beleg.GetRealObject().MdePositionenAll(0).Errors.AppendError(2, "Artikel gesperrt")
+
+        Assert.True(beleg.bSaveFehler(True, True))
+        Assert.True(beleg.bSaveFehler(True, True))
+        Assert.True(beleg.bSaveFehler(False, False))
+
+        Assert.Equal(2, CInt(Wert("SELECT COUNT(*) FROM abaMdeProtokoll WHERE ProtokollTyp = 3 AND MdeBelID = 1001")))
+        Assert.Equal(1, CInt(Wert("SELECT COUNT(*) FROM abaMdeProtokoll WHERE FehlerText = @p0", "Empfänger fehlt" & vbCrLf & "Artikel gesperrt")))
+    End Sub
+
 End Class
