@@ -100,12 +100,12 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Enum PPS_RUECK_TYPEN
             PPS_RUECK_TYP_AP = 0
             PPS_RUECK_TYP_AR = 1
-            PPS_RUECK_TYP_FF = 2
-            PPS_RUECK_TYP_FM = 3
-            PPS_RUECK_TYP_GFM = 4
-            PPS_RUECK_TYP_GFM2 = 5
-            PPS_RUECK_TYP_KO = 6
-            PPS_RUECK_TYP_SS = 7
+            PPS_RUECK_TYP_KO = 2
+            PPS_RUECK_TYP_FF = 3
+            PPS_RUECK_TYP_SS = 4
+            PPS_RUECK_TYP_FM = 5
+            PPS_RUECK_TYP_GFM = 6
+            PPS_RUECK_TYP_GFM2 = 7
         End Enum
 
         Public Enum SECURITY_APPS
