@@ -1,4 +1,4 @@
-' Helpers of the MDE engine: pallet licence, ERP document kinds, feedback type codes, files, column sizes,
+' Helpers of the MDE engine: pallet licence, ERP document and stock movement kinds, feedback type codes, files, column sizes,
 ' existing MDE target documents and the transaction of the host connection.
 Imports System.Data.SqlClient
 Imports System.IO
@@ -34,6 +34,11 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Function AbfBelegartBezeichnung(man As Mandant, belegkennzeichen As String) As String
             Dim bez = If(Belegart(man, "KHKVKBelegarten", belegkennzeichen), Belegart(man, "KHKEKBelegarten", belegkennzeichen))
             Return If(bez Is Nothing OrElse IsDBNull(bez), "", CStr(bez))
+        End Function
+
+        ''' <summary>True when the ERP stock movement kind exists.</summary>
+        Public Function OLLagerbewegungsart(man As Mandant, kennzeichen As String) As Boolean
+            Return Belegart(man, "KHKLagerbewegungsarten", kennzeichen) IsNot Nothing
         End Function
 
         ''' <summary>Code of a production feedback type: the enum member's name without PPS_RUECK_TYP_ (AP, AR, FF, ...).</summary>

@@ -10,9 +10,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Throw New NotImplementedException()
         End Function
         Public Property MDE_FUELLZEICHEN_MATCHCODE As String
-        Public Function OLLagerbewegungsart(man As Sagede.OfficeLine.Engine.Mandant, kennzeichen As String) As Boolean
-            Throw New NotImplementedException()
-        End Function
         Public Shared Function PPSRueckmeldungstypBezeichnung(lTyp As MdeEnum.PPS_RUECK_TYPEN) As String
             Throw New NotImplementedException()
         End Function
