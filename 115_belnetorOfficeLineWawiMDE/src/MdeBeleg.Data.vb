@@ -72,16 +72,8 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Using r = Command("SELECT * FROM abaMdeBelegePositionen" & KeyClause & " ORDER BY PosIndex, MdeBelPosID").ExecuteReader()
                 While r.Read()
                     Dim p As New MdeBelegPosition With {.Parent = Me, .MachineID = MachineID, .SessionId = SessionId, .MdeBelID = MdeBelID,
-                        .MdeBelPosId = r.GetInt32("MdeBelPosID"), .Artikelnummer = Text(r, "Artikelnummer"), .EANNummer = Text(r, "EANNummer"),
-                        .Bezeichnung1 = Text(r, "Bezeichnung1"), .Bezeichnung2 = Text(r, "Bezeichnung2"), .AuspraegungID = r.GetInt32("AuspraegungID"),
-                        .Menge = r.GetDecimal("Menge"), .MengeBasis = r.GetDecimal("MengeBasis"), .Mengeneinheit = Text(r, "Mengeneinheit"),
                         .MdePosReferenzen = New MdePosReferenzen(), .Errors = New ApplicationStateInfo()}
-                    If Not r.IsDBNull("PosIndex") Then p.PosIndex = r.GetInt32("PosIndex")
-                    If Not r.IsDBNull("LagerplatzID") Then p.LagerplatzID = r.GetInt32("LagerplatzID")
-                    If Not r.IsDBNull("Einzelpreis") Then p.Einzelpreis = r.GetDecimal("Einzelpreis")
-                    If Not r.IsDBNull("Rabatt") Then p.Rabatt = r.GetDecimal("Rabatt")
-                    If Not r.IsDBNull("SollbelegBelPosId") Then p.SollbelegBelPosId = r.GetInt32("SollbelegBelPosId")
-                    If Not r.IsDBNull("PosType") Then p.lPosType = CType(r.GetInt16("PosType"), MdeEnum.aoMdePositionsTypen)
+                    p.Lesen(r)
                     MdePositionen.Add(p)
                     MdePositionenAll.Add(p)
                 End While
@@ -90,9 +82,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
                 While r.Read()
                     Dim posId = r.GetInt32("MdeBelPosID")
                     Dim p = MdePositionenAll.FirstOrDefault(Function(x) x.MdeBelPosId = posId)
-                    If p Is Nothing Then Continue While
-                    p.MdePosReferenzen.Add(New MdePositionReferenz With {.Parent = p, .ReferenzBelPosId = r.GetInt32("ReferenzBelPosID"),
-                        .Menge = r.GetDecimal("Menge"), .MengeBasis = r.GetDecimal("MengeBasis"), .ReferenzTyp = Text(r, "ReferenzTyp")})
+                    If p IsNot Nothing Then p.ReferenzLesen(r)
                 End While
             End Using
             Return True

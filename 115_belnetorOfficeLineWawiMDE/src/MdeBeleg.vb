@@ -70,28 +70,13 @@ Namespace belnetor.OfficeLine.Wawi.MDE
                 UserProperties(name).Value = value
             End Set
         End Property
-        Public Sub Clear()
-            Throw New NotImplementedException()
-        End Sub
-        Public Sub CopyValues(sourceBeleg As MdeBeleg, deepCopy As Boolean, onlyInfos As Boolean)
-            Throw New NotImplementedException()
-        End Sub
-        Public Function Equal(beleg As MdeBeleg) As Boolean
-            Throw New NotImplementedException()
-        End Function
         Public Function SeriennummernInPalettenEinfuegen(modeProgressbar As Short) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function addPosition() As Object
             Throw New NotImplementedException()
         End Function
         Public Function SetEmpfaenger(empfaenger As String) As Boolean
             Throw New NotImplementedException()
         End Function
         Public Property MdeSollbeleg As Object
-        Public Sub Dispose()
-            Throw New NotImplementedException()
-        End Sub
         Public Function SetKonto(empfaenger As String) As Boolean
             Throw New NotImplementedException()
         End Function

@@ -57,37 +57,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Function InitArtikel(artikel As String, auspraegungID As Integer, istArtikelnummer As Boolean) As Boolean
             Throw New NotImplementedException()
         End Function
-        Public Function Save(lSaveMode As MdeEnum.MDE_SAVE_MODE, aenderungsNummer As Integer) As Boolean
-            Throw New NotImplementedException()
-        End Function
         Public Function SaveFehler(overwrite As Boolean) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function Load(machId As String, sessionID As Integer, belegIDAsLong As Object, belPosID As Integer, lSaveMode As MdeEnum.MDE_SAVE_MODE, aenderungsNummer As Integer) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Sub Clear()
-            Throw New NotImplementedException()
-        End Sub
-        Public Function Initialize(man As Sagede.OfficeLine.Engine.Mandant) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function Delete(useOwnTrans As Boolean) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Sub CopyValues(source As MdeBelegPosition, deepCopy As Boolean, onlyInfos As Boolean)
-            Throw New NotImplementedException()
-        End Sub
-        Public Function Equal(pos As MdeBelegPosition) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Sub SetParentMdeBeleg(parent As MdeBeleg)
-            Throw New NotImplementedException()
-        End Sub
-        Public Sub Dispose()
-            Throw New NotImplementedException()
-        End Sub
-        Public Function GetMenge(lMengeArt As OLSysIInterop90.AbfMengenEnum) As Decimal
             Throw New NotImplementedException()
         End Function
         Public Property Eigenschaften As MdeObjektEigenschaften

@@ -1,0 +1,42 @@
+Imports belnetor.OfficeLine.Wawi.MDE.Interop
+
+''' <summary>Positions of an MDE document (MdeBelegPosition): added, saved, loaded, compared, deleted; copies of a document.</summary>
+Public Class PositionTests
+    Inherits BuildTestBase
+
+    <Fact>
+    Public Sub AddedPositionIsSavedUnderItsDocumentLoadsEqualAndIsDeletedWithItsReferences()
+        Seed("VL", "IstVKBeleg", "VVL", "", "A100 2")
+        Dim pos = Laden().addPosition()
+        pos.cMenge = 4D
+        pos.sBezeichnung1 = "Schraube"
+        Assert.True(pos.Save(belteBex.MDE_SAVE_MODE.MDE_SAVE_MODE_NEU, 0))
+        Ausfuehren("INSERT INTO abaMdeBelegePositionenReferenz (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, ReferenzBelPosID) VALUES (1, 'MDE01', 7, 1001, 2, 9)")
+
+        Dim geladen As New MdeBelegPosition()
+        geladen.bInitialize(Man)
+        Assert.True(geladen.bLoad("MDE01", 7, "1001", 2, belteBex.MDE_SAVE_MODE.MDE_SAVE_MODE_AENDERN, 0))
+        Assert.True(geladen.bEqual(pos))
+        Assert.True(geladen.bDelete(False))
+
+        Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM abaMdeBelegePositionenReferenz")))
+        Assert.Equal(1, CInt(Wert("SELECT COUNT(*) FROM abaMdeBelegePositionen")))
+        Assert.False(geladen.bLoad("MDE01", 7, "1001", 2, belteBex.MDE_SAVE_MODE.MDE_SAVE_MODE_AENDERN, 0))
+    End Sub
+
+    <Fact>
+    Public Sub CopyOfTheRecordedValuesEqualsTheDocumentUntilAPositionDiffers()
+        Seed("VL", "IstVKBeleg", "VVL", "", "A100 2", "B200 3")
+        Dim beleg = Laden()
+        Dim kopie As New MdeBeleg()
+        kopie.bInitialize(Man, 2026S, "VL")
+
+        kopie.CopyValues(beleg, True, True)
+
+        Assert.True(kopie.bEqual(beleg))
+        Assert.Equal(0L, kopie.GetRealObject().MdeBelID)
+        kopie.GetRealObject().MdePositionenAll(1).Menge = 4D
+        Assert.False(kopie.bEqual(beleg))
+    End Sub
+
+End Class
