@@ -27,12 +27,17 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             If MdePositionen IsNot Nothing Then MdePositionen.Clear()
         End Sub
 
+        ''' <summary>Every settable property of the object back to its empty value.</summary>
+        Friend Shared Sub Leeren(objekt As Object)
+            For Each p In objekt.GetType().GetProperties().Where(Function(x) x.CanWrite AndAlso x.GetIndexParameters().Length = 0)
+                p.SetValue(objekt, If(p.PropertyType.IsValueType, Activator.CreateInstance(p.PropertyType), Nothing))
+            Next
+        End Sub
+
         ''' <summary>All values back to empty; company, year and MDE type stay.</summary>
         Public Sub Clear()
             Dim man = Mandant, jahr = Belegjahr, kennzeichen = MdeBelegKennzeichen
-            For Each p In GetType(MdeBeleg).GetProperties().Where(Function(x) x.CanWrite AndAlso x.GetIndexParameters().Length = 0)
-                p.SetValue(Me, If(p.PropertyType.IsValueType, Activator.CreateInstance(p.PropertyType), Nothing))
-            Next
+            MdeBeleg.Leeren(Me)
             UserProperties = New Sagede.OfficeLine.Engine.UserDefinedFieldCollection()
             MdePositionenAll = New List(Of MdeBelegPosition)()
             Initialize(man, jahr, kennzeichen)

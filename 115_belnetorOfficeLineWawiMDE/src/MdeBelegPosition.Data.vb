@@ -147,9 +147,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         ''' <summary>All values back to empty; the company stays.</summary>
         Public Sub Clear()
             Dim man = _mandant
-            For Each p In GetType(MdeBelegPosition).GetProperties().Where(Function(x) x.CanWrite AndAlso x.GetIndexParameters().Length = 0)
-                p.SetValue(Me, If(p.PropertyType.IsValueType, Activator.CreateInstance(p.PropertyType), Nothing))
-            Next
+            MdeBeleg.Leeren(Me)
             UserProperties = New UserDefinedFieldCollection()
             Initialize(man)
         End Sub

@@ -119,9 +119,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
 
         Public Sub Clear()
             Dim man = Mandant
-            For Each p In GetType(MdeRueckMeldung).GetProperties().Where(Function(x) x.CanWrite AndAlso x.GetIndexParameters().Length = 0)
-                p.SetValue(Me, If(p.PropertyType.IsValueType, Activator.CreateInstance(p.PropertyType), Nothing))
-            Next
+            MdeBeleg.Leeren(Me)
             Initialize(man)
         End Sub
 
