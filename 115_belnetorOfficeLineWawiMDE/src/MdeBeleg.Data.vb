@@ -20,17 +20,22 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         End Function
 
         Private Function Command(sql As String) As IGenericCommand
-            Dim cmd = Mandant.MainDevice.GenericConnection.CreateSqlStringCommand(sql)
-            cmd.AppendInParameter("Mandant", GetType(Short), Mandant.Id)
-            cmd.AppendInParameter("MachineID", GetType(String), MachineID)
-            cmd.AppendInParameter("SessionID", GetType(Integer), SessionId)
-            cmd.AppendInParameter("MdeBelID", GetType(Long), MdeBelID)
+            Return Schluessel(Mandant, sql, MachineID, SessionId, MdeBelID)
+        End Function
+
+        ''' <summary>A command with the company and the keys of an MDE document (@Mandant, @MachineID, @SessionID, @MdeBelID) as parameters.</summary>
+        Friend Shared Function Schluessel(man As Mandant, sql As String, machineID As String, sessionID As Integer, mdeBelID As Long) As IGenericCommand
+            Dim cmd = man.MainDevice.GenericConnection.CreateSqlStringCommand(sql)
+            cmd.AppendInParameter("Mandant", GetType(Short), man.Id)
+            cmd.AppendInParameter("MachineID", GetType(String), machineID)
+            cmd.AppendInParameter("SessionID", GetType(Integer), sessionID)
+            cmd.AppendInParameter("MdeBelID", GetType(Long), mdeBelID)
             Return cmd
         End Function
 
         Private Const KeyClause As String = " WHERE Mandant = @Mandant AND MachineID = @MachineID AND SessionID = @SessionID AND MdeBelID = @MdeBelID"
 
-        Private Shared Function Text(r As IGenericReader, name As String) As String
+        Friend Shared Function Text(r As IGenericReader, name As String) As String
             Return If(r.IsDBNull(name), "", r.GetString(name))
         End Function
 

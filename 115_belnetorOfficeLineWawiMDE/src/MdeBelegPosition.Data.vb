@@ -27,30 +27,22 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Private Const KeyClause As String = " WHERE Mandant = @Mandant AND MachineID = @MachineID AND SessionID = @SessionID AND MdeBelID = @MdeBelID AND MdeBelPosID = @MdeBelPosID"
 
         Private Function Command(sql As String) As IGenericCommand
-            Dim cmd = Mandant.MainDevice.GenericConnection.CreateSqlStringCommand(sql)
-            cmd.AppendInParameter("Mandant", GetType(Short), Mandant.Id)
-            cmd.AppendInParameter("MachineID", GetType(String), MachineID)
-            cmd.AppendInParameter("SessionID", GetType(Integer), SessionId)
-            cmd.AppendInParameter("MdeBelID", GetType(Long), MdeBelID)
+            Dim cmd = MdeBeleg.Schluessel(Mandant, sql, MachineID, SessionId, MdeBelID)
             cmd.AppendInParameter("MdeBelPosID", GetType(Integer), MdeBelPosId)
             Return cmd
-        End Function
-
-        Private Shared Function Text(r As IGenericReader, name As String) As String
-            Return If(r.IsDBNull(name), "", r.GetString(name))
         End Function
 
         ''' <summary>The values of a row of abaMdeBelegePositionen.</summary>
         Friend Sub Lesen(r As IGenericReader)
             MdeBelPosId = r.GetInt32("MdeBelPosID")
-            Artikelnummer = Text(r, "Artikelnummer")
-            EANNummer = Text(r, "EANNummer")
-            Bezeichnung1 = Text(r, "Bezeichnung1")
-            Bezeichnung2 = Text(r, "Bezeichnung2")
+            Artikelnummer = MdeBeleg.Text(r, "Artikelnummer")
+            EANNummer = MdeBeleg.Text(r, "EANNummer")
+            Bezeichnung1 = MdeBeleg.Text(r, "Bezeichnung1")
+            Bezeichnung2 = MdeBeleg.Text(r, "Bezeichnung2")
             AuspraegungID = r.GetInt32("AuspraegungID")
             Menge = r.GetDecimal("Menge")
             MengeBasis = r.GetDecimal("MengeBasis")
-            Mengeneinheit = Text(r, "Mengeneinheit")
+            Mengeneinheit = MdeBeleg.Text(r, "Mengeneinheit")
             If Not r.IsDBNull("PosIndex") Then PosIndex = r.GetInt32("PosIndex")
             If Not r.IsDBNull("LagerplatzID") Then LagerplatzID = r.GetInt32("LagerplatzID")
             If Not r.IsDBNull("Einzelpreis") Then Einzelpreis = r.GetDecimal("Einzelpreis")
@@ -61,8 +53,10 @@ Namespace belnetor.OfficeLine.Wawi.MDE
 
         ''' <summary>A reference of the position from a row of abaMdeBelegePositionenReferenz.</summary>
         Friend Sub ReferenzLesen(r As IGenericReader)
-            MdePosReferenzen.Add(New MdePositionReferenz With {.Parent = Me, .ReferenzBelPosId = r.GetInt32("ReferenzBelPosID"),
-                .Menge = r.GetDecimal("Menge"), .MengeBasis = r.GetDecimal("MengeBasis"), .ReferenzTyp = Text(r, "ReferenzTyp")})
+            Dim ref As New MdePositionReferenz()
+            ref.SetParent(Me)
+            ref.Lesen(r)
+            MdePosReferenzen.Add(ref)
         End Sub
 
         Public Function Load(machId As String, sessionID As Integer, belegIDAsLong As Object, belPosID As Integer, lSaveMode As MdeEnum.MDE_SAVE_MODE, aenderungsNummer As Integer) As Boolean

@@ -33,53 +33,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Property MdePosRefChargen As MdePosRefChargen
         Public Property MdePosRefPaletten As MdePosRefPaletten
         Public Property Errors As Object
-        Public Property IstFehler As Boolean
-        Public Property IstWarnung As Boolean
-        Public Function Warnungen(del As String) As String
-            Throw New NotImplementedException()
-        End Function
-        Public Function Fehler(del As String) As String
-            Throw New NotImplementedException()
-        End Function
-        Public Sub ClearFehler(unterobjekte As Boolean)
-            Throw New NotImplementedException()
-        End Sub
-        Public Function AddMdePositionSeriennummer(serienNummer As String) As Object
-            Throw New NotImplementedException()
-        End Function
-        Public Function AddMdePositionCharge(charge As String) As Object
-            Throw New NotImplementedException()
-        End Function
-        Public Function AddMdePositionPalette(versandeinheit As String, belegjahr As Short) As Object
-            Throw New NotImplementedException()
-        End Function
-        Public Function Initialize(man As Sagede.OfficeLine.Engine.Mandant) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function Delete(useOwnTrans As Boolean) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function Load(machId As String, sessionID As Integer, res As Object, belPosID As Integer, referenzBelPosId As Integer, referenzBelPosStId As Integer, lSaveMode As MdeEnum.MDE_SAVE_MODE, aenderungsNummer As Integer) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function Save(lSaveMode As MdeEnum.MDE_SAVE_MODE, aenderungsNummer As Integer) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Sub Clear()
-            Throw New NotImplementedException()
-        End Sub
-        Public Sub CopyValues(source As MdePositionReferenz, deepCopy As Boolean, onlyInfos As Boolean)
-            Throw New NotImplementedException()
-        End Sub
-        Public Function Equal(posRef As MdePositionReferenz) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Sub SetParent(parent As MdeBelegPosition)
-            Throw New NotImplementedException()
-        End Sub
-        Public Sub Dispose()
-            Throw New NotImplementedException()
-        End Sub
         Public Property ToLagerPos As Sagede.OfficeLine.Wawi.LagerEngine.LagerPosition
 
     End Class

@@ -1,6 +1,6 @@
 Imports belnetor.OfficeLine.Wawi.MDE.Interop
 
-''' <summary>Positions of an MDE document (MdeBelegPosition): added, saved, loaded, compared, deleted; copies of a document.</summary>
+''' <summary>Positions of an MDE document (MdeBelegPosition): added, saved, loaded, compared, deleted, with their references; copies of a document.</summary>
 Public Class PositionTests
     Inherits BuildTestBase
 
@@ -37,6 +37,23 @@ Public Class PositionTests
         Assert.Equal(0L, kopie.GetRealObject().MdeBelID)
         kopie.GetRealObject().MdePositionenAll(1).Menge = 4D
         Assert.False(kopie.bEqual(beleg))
+    End Sub
+
+    <Fact>
+    Public Sub ReferenceLoadsByItsBomLineAndIsDeletedWithItsPallets()
+        Seed("VL", "IstVKBeleg", "VVL", "", "A100 2")
+        Ausfuehren("INSERT INTO abaMdeBelegePositionenReferenz (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, ReferenzBelPosID, Menge, MengeBasis, ReferenzBelID, ReferenzTyp, ReferenzBelPosStID) VALUES (1, 'MDE01', 7, 1001, 1, 9, 2, 2, 500, 'VK', 3)")
+        Ausfuehren("INSERT INTO abaMdeBelegePositionenReferenzPal (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, MdeBelPosPalID, ReferenzBelPosID, Versandeinheit, Belegjahr) VALUES (1, 'MDE01', 7, 1001, 1, 1, 9, 1001, 2026)")
+        Dim ref As New MdePositionReferenz()
+        ref.bInitialize(Man)
+
+        Assert.False(ref.bLoad("MDE01", 7, "1001", 1, 9, 0, belteBex.MDE_SAVE_MODE.MDE_SAVE_MODE_AENDERN, 0))
+        Assert.True(ref.bLoad("MDE01", 7, "1001", 1, 9, 3, belteBex.MDE_SAVE_MODE.MDE_SAVE_MODE_AENDERN, 0))
+        Assert.Equal(500, ref.GetRealObject().ReferenzBelId)
+        Assert.True(ref.bDelete(False))
+
+        Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM abaMdeBelegePositionenReferenzPal")))
+        Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM abaMdeBelegePositionenReferenz")))
     End Sub
 
 End Class
