@@ -5,42 +5,20 @@ Imports Sagede.OfficeLine.Shared
 Namespace belnetor.OfficeLine.Wawi.MDE
 
     Partial Public Class MdeBeleg
-
-        Friend Shared Function Meldungen(errors As ApplicationStateInfo, schwere As ApplicationStateSeverity, del As String) As String
-            If errors Is Nothing Then Return ""
-            Return String.Join(del, errors.Where(Function(e) e.Severity = schwere).Select(Function(e) e.Description))
-        End Function
-
-        Friend Shared Function Hat(errors As ApplicationStateInfo, schwere As ApplicationStateSeverity) As Boolean
-            Return errors IsNot Nothing AndAlso errors.Any(Function(e) e.Severity = schwere)
-        End Function
+        Inherits MdeMeldungen
 
         Private Function Positionen() As IEnumerable(Of MdeBelegPosition)
             Return If(MdePositionenAll, New List(Of MdeBelegPosition)())
         End Function
 
-        Public ReadOnly Property istFehler As Boolean
+        Protected Overrides ReadOnly Property Meldungsliste As ApplicationStateInfo
             Get
-                Return Hat(Errors, ApplicationStateSeverity.Error)
+                Return Errors
             End Get
         End Property
-
-        Public ReadOnly Property istWarnung As Boolean
-            Get
-                Return Hat(Errors, ApplicationStateSeverity.Warning)
-            End Get
-        End Property
-
-        Public Function Fehler(del As String) As String
-            Return Meldungen(Errors, ApplicationStateSeverity.Error, del)
-        End Function
-
-        Public Function Warnungen(del As String) As String
-            Return Meldungen(Errors, ApplicationStateSeverity.Warning, del)
-        End Function
 
         Public Sub ClearFehler(unterobjekte As Boolean)
-            If Errors IsNot Nothing Then Errors.Clear()
+            MeldungenLeeren()
             If Not unterobjekte Then Return
             For Each p In Positionen()
                 p.ClearFehler(True)
@@ -68,29 +46,16 @@ Namespace belnetor.OfficeLine.Wawi.MDE
     End Class
 
     Partial Public Class MdeBelegPosition
+        Inherits MdeMeldungen
 
-        Public ReadOnly Property istFehler As Boolean
+        Protected Overrides ReadOnly Property Meldungsliste As ApplicationStateInfo
             Get
-                Return MdeBeleg.Hat(Errors, ApplicationStateSeverity.Error)
+                Return Errors
             End Get
         End Property
-
-        Public ReadOnly Property istWarnung As Boolean
-            Get
-                Return MdeBeleg.Hat(Errors, ApplicationStateSeverity.Warning)
-            End Get
-        End Property
-
-        Public Function Fehler(del As String) As String
-            Return MdeBeleg.Meldungen(Errors, ApplicationStateSeverity.Error, del)
-        End Function
-
-        Public Function Warnungen(del As String) As String
-            Return MdeBeleg.Meldungen(Errors, ApplicationStateSeverity.Warning, del)
-        End Function
 
         Public Sub ClearFehler(unterobjekte As Boolean)
-            If Errors IsNot Nothing Then Errors.Clear()
+            MeldungenLeeren()
         End Sub
 
     End Class

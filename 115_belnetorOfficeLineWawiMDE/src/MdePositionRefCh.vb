@@ -16,42 +16,13 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Property Menge As Decimal
         Public Property RowGuid As String
         Public Property Errors As Object
-        Public Property istFehler As Boolean
-        Public Property istWarnung As Boolean
-        Public Function Warnungen(del As String) As String
-            Throw New NotImplementedException()
-        End Function
-        Public Function Fehler(del As String) As String
-            Throw New NotImplementedException()
-        End Function
         Public Function Save(lSaveMode As MdeEnum.MDE_SAVE_MODE, aenderungsNummer As Integer) As Boolean
             Throw New NotImplementedException()
         End Function
         Public Function Load(machId As String, sessionID As Integer, res As Object, belPosID As Integer, mdeBelPosChID As Integer, referenzBelPosId As Integer, referenzBelPosStId As Integer, lSaveMode As MdeEnum.MDE_SAVE_MODE, aenderungsNummer As Integer) As Boolean
             Throw New NotImplementedException()
         End Function
-        Public Sub Clear()
-            Throw New NotImplementedException()
-        End Sub
-        Public Sub ClearFehler()
-            Throw New NotImplementedException()
-        End Sub
-        Public Function Initialize(man As Sagede.OfficeLine.Engine.Mandant) As Boolean
-            Throw New NotImplementedException()
-        End Function
         Public Property Delete As Boolean
-        Public Sub CopyValues(source As MdePositionRefCh, onlyInfos As Boolean)
-            Throw New NotImplementedException()
-        End Sub
-        Public Function Equal(posRefCh As MdePositionRefCh) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Sub SetParent(parent As MdePositionReferenz)
-            Throw New NotImplementedException()
-        End Sub
-        Public Sub Dispose()
-            Throw New NotImplementedException()
-        End Sub
 
     End Class
 

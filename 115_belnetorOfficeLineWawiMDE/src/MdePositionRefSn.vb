@@ -16,42 +16,13 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Property RowGuid As String
         Public Property Errors As Sagede.OfficeLine.Shared.ApplicationStateInfo
         Public Property ToSeriennummernEintrag As Object
-        Public Property istFehler As Boolean
-        Public Property istWarnung As Boolean
-        Public Function Warnungen(arg0 As Object) As String
-            Throw New NotImplementedException()
-        End Function
-        Public Function Fehler(arg0 As Object) As String
-            Throw New NotImplementedException()
-        End Function
-        Public Function Initialize(man As Sagede.OfficeLine.Engine.Mandant) As Boolean
-            Throw New NotImplementedException()
-        End Function
         Public Function Save(lSaveMode As MdeEnum.MDE_SAVE_MODE, aenderungsNummer As Integer) As Boolean
             Throw New NotImplementedException()
         End Function
-        Public Sub Clear()
-            Throw New NotImplementedException()
-        End Sub
-        Public Sub ClearFehler()
-            Throw New NotImplementedException()
-        End Sub
         Public Property Delete As Boolean
         Public Function Load(machId As String, sessionID As Integer, iBelegID As Object, belPosID As Integer, mdeBelPosSnID As Integer, referenzBelPosId As Integer, referenzBelPosStId As Integer, lSaveMode As MdeEnum.MDE_SAVE_MODE, aenderungsNummer As Integer) As Boolean
             Throw New NotImplementedException()
         End Function
-        Public Sub CopyValues(source As MdePositionRefSn, onlyInfos As Boolean)
-            Throw New NotImplementedException()
-        End Sub
-        Public Function Equal(mdePosRefSn As MdePositionRefSn) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Sub SetParent(parent As MdePositionReferenz)
-            Throw New NotImplementedException()
-        End Sub
-        Public Sub Dispose()
-            Throw New NotImplementedException()
-        End Sub
 
     End Class
 

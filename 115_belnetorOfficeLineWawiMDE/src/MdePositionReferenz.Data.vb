@@ -8,6 +8,7 @@ Imports Sagede.OfficeLine.Shared
 Namespace belnetor.OfficeLine.Wawi.MDE
 
     Partial Public Class MdePositionReferenz
+        Inherits MdeMeldungen
 
         Private _mandant As Mandant
 
@@ -99,28 +100,14 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Return True
         End Function
 
-        Public ReadOnly Property IstFehler As Boolean
+        Protected Overrides ReadOnly Property Meldungsliste As ApplicationStateInfo
             Get
-                Return MdeBeleg.Hat(TryCast(Errors, ApplicationStateInfo), ApplicationStateSeverity.Error)
+                Return TryCast(Errors, ApplicationStateInfo)
             End Get
         End Property
-
-        Public ReadOnly Property IstWarnung As Boolean
-            Get
-                Return MdeBeleg.Hat(TryCast(Errors, ApplicationStateInfo), ApplicationStateSeverity.Warning)
-            End Get
-        End Property
-
-        Public Function Fehler(del As String) As String
-            Return MdeBeleg.Meldungen(TryCast(Errors, ApplicationStateInfo), ApplicationStateSeverity.Error, del)
-        End Function
-
-        Public Function Warnungen(del As String) As String
-            Return MdeBeleg.Meldungen(TryCast(Errors, ApplicationStateInfo), ApplicationStateSeverity.Warning, del)
-        End Function
 
         Public Sub ClearFehler(unterobjekte As Boolean)
-            If TypeOf Errors Is ApplicationStateInfo Then CType(Errors, ApplicationStateInfo).Clear()
+            MeldungenLeeren()
         End Sub
 
         ''' <summary>A batch added to the reference under the next number.</summary>

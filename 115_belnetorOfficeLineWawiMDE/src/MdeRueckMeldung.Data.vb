@@ -7,6 +7,7 @@ Imports Sagede.OfficeLine.Shared
 Namespace belnetor.OfficeLine.Wawi.MDE
 
     Partial Public Class MdeRueckMeldung
+        Inherits MdeMeldungen
 
         Public Property Mandant As Mandant
         Public Property SessionId As Integer
@@ -124,28 +125,14 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         End Sub
 
         Public Sub ClearFehler()
-            Errors.Clear()
+            MeldungenLeeren()
         End Sub
 
-        Public ReadOnly Property istFehler As Boolean
+        Protected Overrides ReadOnly Property Meldungsliste As ApplicationStateInfo
             Get
-                Return Errors.Any(Function(e) e.Severity = ApplicationStateSeverity.Error)
+                Return Errors
             End Get
         End Property
-
-        Public ReadOnly Property istWarnung As Boolean
-            Get
-                Return Errors.Any(Function(e) e.Severity = ApplicationStateSeverity.Warning)
-            End Get
-        End Property
-
-        Public Function Fehler(del As String) As String
-            Return String.Join(del, Errors.Where(Function(e) e.Severity = ApplicationStateSeverity.Error).Select(Function(e) e.Description))
-        End Function
-
-        Public Function Warnungen(del As String) As String
-            Return String.Join(del, Errors.Where(Function(e) e.Severity = ApplicationStateSeverity.Warning).Select(Function(e) e.Description))
-        End Function
 
         ''' <summary>The recorded values; without onlyInfos also the keys and the host's state.</summary>
         Public Sub CopyValues(source As MdeRueckMeldung, onlyInfos As Boolean)

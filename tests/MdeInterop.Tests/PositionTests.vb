@@ -56,4 +56,22 @@ Public Class PositionTests
         Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM abaMdeBelegePositionenReferenz")))
     End Sub
 
+    <Fact>
+    Public Sub PalletAddedToAReferenceIsStoredUnderItsNumberAndLoadsEqualWithTheNvesLeadingZero()
+        Seed("VL", "IstVKBeleg", "VVL", "", "A100 2")
+        Ausfuehren("INSERT INTO abaMdeBelegePositionenReferenz (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, ReferenzBelPosID) VALUES (1, 'MDE01', 7, 1001, 1, 9)")
+        Dim ref As New MdePositionReferenz()
+        ref.bInitialize(Man)
+        Assert.True(ref.bLoad("MDE01", 7, "1001", 1, 9, 0, belteBex.MDE_SAVE_MODE.MDE_SAVE_MODE_AENDERN, 0))
+
+        Dim pal = ref.addMdePositionPalette("034012345000000017", 2026)
+        Assert.True(pal.bSave(belteBex.MDE_SAVE_MODE.MDE_SAVE_MODE_NEU, 0))
+
+        Assert.Equal(34012345000000017L, CLng(Wert("SELECT Versandeinheit FROM abaMdeBelegePositionenReferenzPal WHERE MdeBelPosPalID = 1 AND ReferenzBelPosID = 9")))
+        Dim geladen As New MdePositionRefPal()
+        geladen.bInitialize(Man)
+        Assert.True(geladen.bLoad("MDE01", 7, "1001", 1, 1, 9, 0, belteBex.MDE_SAVE_MODE.MDE_SAVE_MODE_AENDERN, 0))
+        Assert.True(geladen.bEqual(pal))
+    End Sub
+
 End Class
