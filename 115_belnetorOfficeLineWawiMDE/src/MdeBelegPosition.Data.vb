@@ -120,6 +120,35 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Return True
         End Function
 
+        ''' <summary>
+        ''' The article of the host by its number (istArtikelnummer; variant auspraegungID) or by the EAN of a variant:
+        ''' number, variant, descriptions, base unit and batch/serial duty taken over. False (and an error) when unknown.
+        ''' </summary>
+        Public Function InitArtikel(artikel As String, auspraegungID As Integer, istArtikelnummer As Boolean) As Boolean
+            Dim cmd = Mandant.MainDevice.GenericConnection.CreateSqlStringCommand("SELECT a.Artikelnummer, a.Bezeichnung1, a.Bezeichnung2, a.Basismengeneinheit, a.Chargenpflicht, a.Nachweispflicht, " &
+                If(istArtikelnummer, "@Auspraegung AS AuspraegungID FROM KHKArtikel a WHERE a.Mandant = @Mandant AND a.Artikelnummer = @Artikel",
+                   "v.AuspraegungID FROM KHKArtikel a JOIN KHKArtikelVarianten v ON v.Mandant = a.Mandant AND v.Artikelnummer = a.Artikelnummer WHERE a.Mandant = @Mandant AND v.EANNummer = @Artikel"))
+            cmd.AppendInParameter("Mandant", GetType(Short), Mandant.Id)
+            cmd.AppendInParameter("Artikel", GetType(String), If(artikel, ""))
+            cmd.AppendInParameter("Auspraegung", GetType(Integer), auspraegungID)
+            Using r = cmd.ExecuteReader()
+                If Not r.Read() Then
+                    If Errors Is Nothing Then Errors = New ApplicationStateInfo()
+                    Errors.AppendError(10, "Artikel " & artikel & " nicht gefunden")
+                    Return False
+                End If
+                Artikelnummer = r.GetString("Artikelnummer")
+                Me.AuspraegungID = r.GetInt32("AuspraegungID")
+                If Not istArtikelnummer Then EANNummer = artikel
+                Bezeichnung1 = MdeBeleg.Text(r, "Bezeichnung1")
+                Bezeichnung2 = MdeBeleg.Text(r, "Bezeichnung2")
+                Mengeneinheit = MdeBeleg.Text(r, "Basismengeneinheit")
+                Chargenpflicht = r.GetInt16("Chargenpflicht")
+                Nachweispflicht = r.GetInt16("Nachweispflicht")
+            End Using
+            Return True
+        End Function
+
         Public Function GetMenge(lMengeArt As OLSysIInterop90.AbfMengenEnum) As Decimal
             Return If(lMengeArt = OLSysIInterop90.AbfMengenEnum.olMengeBasis, MengeBasis, Menge)
         End Function

@@ -54,9 +54,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Function addMdePositionStuecklistenItem(oMdePosSt As MdeBelegPosition) As Boolean
             Throw New NotImplementedException()
         End Function
-        Public Function InitArtikel(artikel As String, auspraegungID As Integer, istArtikelnummer As Boolean) As Boolean
-            Throw New NotImplementedException()
-        End Function
         Public Function SaveFehler(overwrite As Boolean) As Boolean
             Throw New NotImplementedException()
         End Function

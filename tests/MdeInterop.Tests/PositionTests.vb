@@ -74,4 +74,20 @@ Public Class PositionTests
         Assert.True(geladen.bEqual(pal))
     End Sub
 
+    <Fact>
+    Public Sub ArticleIsTakenByNumberOrByTheEanOfAVariant()
+        Ausfuehren("INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Basismengeneinheit, Chargenpflicht) VALUES (1, 'A100', 'Schraube', 'Stk', -1)")
+        Ausfuehren("INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNummer) VALUES (1, 'A100', 3, '4012345000016')")
+        Dim pos As New MdeBelegPosition()
+        pos.bInitialize(Man)
+
+        Assert.True(pos.bInitArtikel("4012345000016", 0, False))
+        Assert.Equal("A100", pos.sArtikelnummer)
+        Assert.Equal(3, pos.lAuspraegungID)
+        Assert.Equal("Schraube", pos.sBezeichnung1)
+        Assert.False(pos.bInitArtikel("4012345000016", 0, True))
+        Assert.True(pos.bInitArtikel("A100", 0, True))
+        Assert.Equal(0, pos.lAuspraegungID)
+    End Sub
+
 End Class
