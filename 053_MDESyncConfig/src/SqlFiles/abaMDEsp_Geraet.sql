@@ -32,3 +32,53 @@ BEGIN
                       AND b.MachineID = abaTmpMDEGescanntePositionen.MachineID AND b.MdeBelID = abaTmpMDEGescanntePositionen.MdeBelID)
 END
 GO
+IF OBJECT_ID('abaMDEsp_getArtikelByEAN') IS NOT NULL
+    DROP PROCEDURE abaMDEsp_getArtikelByEAN
+GO
+-- The article (with its variant) of an EAN number: the variants' EAN or a further EAN of abaArtikelEAN.
+CREATE PROCEDURE abaMDEsp_getArtikelByEAN @Mandant smallint, @EANNummer nvarchar(50)
+AS
+BEGIN
+    SELECT a.*, v.AuspraegungID FROM KHKArtikel a
+        JOIN KHKArtikelVarianten v ON v.Mandant = a.Mandant AND v.Artikelnummer = a.Artikelnummer
+        WHERE a.Mandant = @Mandant AND v.EANNummer = @EANNummer
+    UNION ALL
+    SELECT a.*, e.AuspraegungID FROM KHKArtikel a
+        JOIN abaArtikelEAN e ON e.Mandant = a.Mandant AND e.Artikel = a.Artikelnummer
+        WHERE a.Mandant = @Mandant AND e.EANNummer = @EANNummer
+END
+GO
+IF OBJECT_ID('abaMDEsp_getArtikelByArtikelnummer') IS NOT NULL
+    DROP PROCEDURE abaMDEsp_getArtikelByArtikelnummer
+GO
+CREATE PROCEDURE abaMDEsp_getArtikelByArtikelnummer @Mandant smallint, @Artikelnummer nvarchar(50)
+AS
+BEGIN
+    SELECT a.*, 0 AS AuspraegungID FROM KHKArtikel a WHERE a.Mandant = @Mandant AND a.Artikelnummer = @Artikelnummer
+END
+GO
+IF OBJECT_ID('abaMDEsp_getArtikelByMatchcode') IS NOT NULL
+    DROP PROCEDURE abaMDEsp_getArtikelByMatchcode
+GO
+-- @Matchcode comes with its wildcard (prefix search).
+CREATE PROCEDURE abaMDEsp_getArtikelByMatchcode @Mandant smallint, @Matchcode nvarchar(50)
+AS
+BEGIN
+    SELECT a.*, 0 AS AuspraegungID FROM KHKArtikel a WHERE a.Mandant = @Mandant AND a.Matchcode LIKE @Matchcode ORDER BY a.Artikelnummer
+END
+GO
+IF OBJECT_ID('abaMDEsp_getPalettenBestand') IS NOT NULL
+    DROP PROCEDURE abaMDEsp_getPalettenBestand
+GO
+-- Stock of an article on the active pallets (per pallet, bin and batch) in the given quantity kind.
+CREATE PROCEDURE abaMDEsp_getPalettenBestand @artikelnummer nvarchar(50), @mandant smallint, @mengeArt smallint, @auspraegungID int
+AS
+BEGIN
+    SELECT p.Versandeinheit, p.LagerplatzID, pp.Charge, pp.Menge
+    FROM abaPaletten p
+    JOIN abaPalettenPos pp ON pp.Mandant = p.Mandant AND pp.Versandeinheit = p.Versandeinheit AND pp.Belegjahr = p.Belegjahr
+    WHERE p.Mandant = @mandant AND p.Aktiv = -1 AND pp.Artikelnummer = @artikelnummer
+      AND pp.AuspraegungID = @auspraegungID AND pp.Mengeart = @mengeArt
+    ORDER BY p.Versandeinheit
+END
+GO

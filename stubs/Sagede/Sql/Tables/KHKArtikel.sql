@@ -25,6 +25,7 @@ CREATE TABLE KHKArtikel (
     PlatzID int NOT NULL DEFAULT 0,
     UmrechnungsFaktorLME decimal(21,6) NOT NULL DEFAULT 1,
     UmrechnungsfaktorVK decimal(21,6) NOT NULL DEFAULT 1,
+    UmrechnungsfaktorVPVK decimal(21,6) NOT NULL DEFAULT 1,
     VerpackungseinheitVK varchar(10) NULL,
     PRIMARY KEY (Mandant, Artikelnummer)
 )

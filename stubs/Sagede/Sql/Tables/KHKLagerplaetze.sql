@@ -4,5 +4,7 @@ CREATE TABLE KHKLagerplaetze (
     PlatzID int NOT NULL,
     Lagerkennung varchar(20) NULL,
     Kurzbezeichnung varchar(50) NULL,
+    IstGesperrt smallint NOT NULL DEFAULT 0,
+    IstGesperrtInventur smallint NOT NULL DEFAULT 0,
     PRIMARY KEY (Mandant, PlatzID)
 )
