@@ -1,5 +1,5 @@
-' MDE document: a new position, and clearing, copying and comparing the recorded values of the document
-' (with its positions).
+' MDE document: a new position, the head of a bill-of-materials component, and clearing, copying and comparing
+' the recorded values of the document (with its positions).
 Imports Sagede.OfficeLine.Shared
 
 Namespace belnetor.OfficeLine.Wawi.MDE
@@ -14,6 +14,11 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             MdePositionen.Add(p)
             MdePositionenAll.Add(p)
             Return p
+        End Function
+
+        ''' <summary>The line of the document whose bill of materials holds the component; Nothing when none does.</summary>
+        Public Function GetStuecklistenParentForItem(oMdePosSt As MdeBelegPosition) As Object
+            Return MdePositionenAll.FirstOrDefault(Function(p) p.Stueckliste IsNot Nothing AndAlso p.Stueckliste.Contains(oMdePosSt))
         End Function
 
         ''' <summary>Releases the lock semaphore and the positions.</summary>

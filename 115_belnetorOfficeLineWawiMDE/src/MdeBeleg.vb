@@ -80,9 +80,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Function SetKonto(empfaenger As String) As Boolean
             Throw New NotImplementedException()
         End Function
-        Public Function GetStuecklistenParentForItem(oMdePosSt As MdeBelegPosition) As Object
-            Throw New NotImplementedException()
-        End Function
         Public Property DcmProperties As Sagede.OfficeLine.Shared.ParameterBag
         Public Property Eigenschaften As MdeObjektEigenschaften
 

@@ -149,6 +149,15 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Return True
         End Function
 
+        ''' <summary>Adds the line as a component of this line's bill of materials; this line becomes its head.</summary>
+        Public Function addMdePositionStuecklistenItem(oMdePosSt As MdeBelegPosition) As Boolean
+            If Stueckliste Is Nothing Then Stueckliste = New MdePositionStuecklisten()
+            StuecklistenTyp = MdeEnum.MdeStuecklistenTypen.Kopf
+            oMdePosSt.StuecklistenTyp = MdeEnum.MdeStuecklistenTypen.Komponente
+            Stueckliste.Add(oMdePosSt)
+            Return True
+        End Function
+
         Public Function GetMenge(lMengeArt As OLSysIInterop90.AbfMengenEnum) As Decimal
             Return If(lMengeArt = OLSysIInterop90.AbfMengenEnum.olMengeBasis, MengeBasis, Menge)
         End Function

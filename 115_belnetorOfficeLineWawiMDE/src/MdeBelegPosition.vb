@@ -51,9 +51,6 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             End Set
         End Property
         Public Property addMdePositionReferenz As Object
-        Public Function addMdePositionStuecklistenItem(oMdePosSt As MdeBelegPosition) As Boolean
-            Throw New NotImplementedException()
-        End Function
         Public Function SaveFehler(overwrite As Boolean) As Boolean
             Throw New NotImplementedException()
         End Function

@@ -25,6 +25,17 @@ Public Class PositionTests
     End Sub
 
     <Fact>
+    Public Sub ComponentAddedToALinesBillOfMaterialsFindsThatLineAsItsHead()
+        Seed("VL", "IstVKBeleg", "VVL", "", "SET 1", "A100 2", "B200 3")
+        Dim beleg = Laden()
+        Dim kopf = beleg.oMdePositionen(0)
+        Assert.True(kopf.addMdePositionStuecklistenItem(beleg.oMdePositionen(1)))
+
+        Assert.Equal("SET", beleg.oGetStuecklistenParentForItem(beleg.oMdePositionen(1)).sArtikelnummer)
+        Assert.Null(beleg.oGetStuecklistenParentForItem(beleg.oMdePositionen(2)))
+    End Sub
+
+    <Fact>
     Public Sub CopyOfTheRecordedValuesEqualsTheDocumentUntilAPositionDiffers()
         Seed("VL", "IstVKBeleg", "VVL", "", "A100 2", "B200 3")
         Dim beleg = Laden()
