@@ -8,3 +8,4 @@ INSERT INTO abaSysStrings (ID, Resource, Language, String) VALUES (205, '*', 'De
 INSERT INTO abaSysStrings (ID, Resource, Language, String) VALUES (206, '*', 'Deutsch', 'Menü');
 INSERT INTO abaSysStrings (ID, Resource, Language, String) VALUES (207, '*', 'Deutsch', 'Einstellungen');
 INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5120, 'Deutsch', 'Dieses Gerät wird nicht unterstützt.', 0, 0, 0);
+INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5079, 'Deutsch', 'Beleg speichern?', 4, 32, 0);
