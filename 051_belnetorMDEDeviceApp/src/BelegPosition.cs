@@ -850,7 +850,7 @@ namespace belnetor.MDE.Device.App
         public string GetSqlDeletePosition()
         {
             string sql;
-            sql = "DELETE FROM quateLixBelegePositionen WHERE Mandant = " + Mandant.ToString();
+            sql = "DELETE FROM abaMdeBelegePositionen WHERE Mandant = " + Mandant.ToString();
             sql += " AND MachineID = " + Tools.Str2Sql(MachineID, true);
             sql += " AND SessionID = " + SessionID.ToString();
             sql += " AND MdeBelID = " + MdeBelID.ToString();
@@ -932,7 +932,7 @@ namespace belnetor.MDE.Device.App
 
             // A new row ID is drawn on every save, so the delete that came before cannot hit this
             // row.
-            MdeBelPosID = DBManager.GetTan("quateLixBelegePositionen");
+            MdeBelPosID = DBManager.GetTan("abaMdeBelegePositionen");
             // A sub-position points to its parent's new ID. The parent must therefore be saved
             // first, as savePositionenSub does.
             if (ParentPosition != null && ParentPosition.SaveZulassig && ParentPosition.MdeBelPosID != 0)
@@ -963,7 +963,7 @@ namespace belnetor.MDE.Device.App
             MachineID = DBManager.Konfiguration.MachineID;
             
             //Abspeichern
-            StringBuilder sql = new StringBuilder("INSERT INTO quateLixBelegePositionen ");
+            StringBuilder sql = new StringBuilder("INSERT INTO abaMdeBelegePositionen ");
             sql.Append(@"(Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, PosIndex ");
             sql.Append(@", Bezeichnung1, Bezeichnung2, MengeArt");
             sql.Append(@", Artikelnummer, EANNummer, AuspraegungID, Menge,MengeBasis, Mengeneinheit, LagerplatzID");

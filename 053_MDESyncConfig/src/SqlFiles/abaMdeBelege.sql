@@ -165,6 +165,7 @@ BEGIN
         Kostenstelle nvarchar(50) NULL,
         Kostentraeger nvarchar(50) NULL,
         AnzahlPositionen int NULL,
+        AnzahlGesamtElemente int NULL,
         IstSammelbeleg smallint NOT NULL DEFAULT 0,
         ReferenzTyp nvarchar(50) NULL,
         FarbeID int NULL,
