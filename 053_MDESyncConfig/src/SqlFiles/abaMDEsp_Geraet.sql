@@ -82,3 +82,17 @@ BEGIN
     ORDER BY p.Versandeinheit
 END
 GO
+IF OBJECT_ID('abaMDEsp_setBelegLivePosiIndex') IS NOT NULL
+    DROP PROCEDURE abaMDEsp_setBelegLivePosiIndex
+GO
+-- A position saved live is numbered after the positions the document already holds on the server.
+CREATE PROCEDURE abaMDEsp_setBelegLivePosiIndex @Mandant smallint, @MachineID nvarchar(50), @SessionID int, @MdeBelID bigint, @MdeBelPosID int
+AS
+BEGIN
+    DECLARE @index int
+    SELECT @index = COUNT(*) FROM abaMdeBelegePositionen
+    WHERE Mandant = @Mandant AND MachineID = @MachineID AND SessionID = @SessionID AND MdeBelID = @MdeBelID AND MdeBelPosID <> @MdeBelPosID
+    UPDATE abaMdeBelegePositionen SET PosIndex = @index
+    WHERE Mandant = @Mandant AND MachineID = @MachineID AND SessionID = @SessionID AND MdeBelID = @MdeBelID AND MdeBelPosID = @MdeBelPosID
+END
+GO
