@@ -96,3 +96,28 @@ BEGIN
     WHERE Mandant = @Mandant AND MachineID = @MachineID AND SessionID = @SessionID AND MdeBelID = @MdeBelID AND MdeBelPosID = @MdeBelPosID
 END
 GO
+IF OBJECT_ID('abaMDEsp_SaveGescanntePositionen') IS NOT NULL
+    DROP PROCEDURE abaMDEsp_SaveGescanntePositionen
+GO
+-- The quantity a device has scanned for a position (read by other devices working on the same target document).
+CREATE PROCEDURE abaMDEsp_SaveGescanntePositionen @Mandant smallint, @MachineID nvarchar(50), @MdeBelID bigint, @MdeBelPosID int,
+    @Artikelnummer nvarchar(50), @MengeBasis money, @LagerPlatzId int, @SollBelegMachineId nvarchar(50), @SollBelegMdeBelId bigint,
+    @SollBelegMdeBelPosId int, @Versandeinheit bigint, @Belegjahr smallint, @Charge nvarchar(50), @MdeBelegKennzeichen nvarchar(50),
+    @Bestandswirkung smallint, @IstLagerUmbuchung smallint, @AuspraegungID int, @StID int
+AS
+BEGIN
+    IF EXISTS (SELECT * FROM abaTmpMDEGescanntePositionen WHERE Mandant = @Mandant AND MachineID = @MachineID AND MdeBelID = @MdeBelID AND MdeBelPosID = @MdeBelPosID)
+        UPDATE abaTmpMDEGescanntePositionen SET Artikelnummer = @Artikelnummer, MengeBasis = @MengeBasis, LagerPlatzId = @LagerPlatzId,
+            SollBelegMachineId = @SollBelegMachineId, SollBelegMdeBelId = @SollBelegMdeBelId, SollBelegMdeBelPosId = @SollBelegMdeBelPosId,
+            Versandeinheit = @Versandeinheit, Belegjahr = @Belegjahr, Charge = @Charge, MdeBelegKennzeichen = @MdeBelegKennzeichen,
+            Bestandswirkung = @Bestandswirkung, IstLagerUmbuchung = @IstLagerUmbuchung, AuspraegungID = @AuspraegungID, StID = @StID
+        WHERE Mandant = @Mandant AND MachineID = @MachineID AND MdeBelID = @MdeBelID AND MdeBelPosID = @MdeBelPosID
+    ELSE
+        INSERT INTO abaTmpMDEGescanntePositionen (Mandant, MachineID, MdeBelID, MdeBelPosID, Artikelnummer, MengeBasis, LagerPlatzId,
+            SollBelegMachineId, SollBelegMdeBelId, SollBelegMdeBelPosId, Versandeinheit, Belegjahr, Charge, MdeBelegKennzeichen,
+            Bestandswirkung, IstLagerUmbuchung, AuspraegungID, StID)
+        VALUES (@Mandant, @MachineID, @MdeBelID, @MdeBelPosID, @Artikelnummer, @MengeBasis, @LagerPlatzId, @SollBelegMachineId,
+            @SollBelegMdeBelId, @SollBelegMdeBelPosId, @Versandeinheit, @Belegjahr, @Charge, @MdeBelegKennzeichen, @Bestandswirkung,
+            @IstLagerUmbuchung, @AuspraegungID, @StID)
+END
+GO

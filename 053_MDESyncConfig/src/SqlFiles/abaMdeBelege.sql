@@ -314,6 +314,14 @@ BEGIN
         SollBelegMachineId nvarchar(50) NULL,
         SollBelegMdeBelId bigint NULL,
         SollBelegMdeBelPosId int NULL,
+        Versandeinheit bigint NULL,
+        Belegjahr smallint NULL,
+        Charge nvarchar(50) NULL,
+        MdeBelegKennzeichen nvarchar(50) NULL,
+        Bestandswirkung smallint NULL,
+        IstLagerUmbuchung smallint NULL,
+        AuspraegungID int NULL,
+        StID int NULL,
         CONSTRAINT PK_abaTmpMDEGescanntePositionen PRIMARY KEY (Mandant, MachineID, MdeBelID, MdeBelPosID)
     )
 END
