@@ -35,7 +35,7 @@ GO
 IF OBJECT_ID('abaMDEsp_getArtikelByEAN') IS NOT NULL
     DROP PROCEDURE abaMDEsp_getArtikelByEAN
 GO
--- The article (with its variant) of an EAN number: the variants' EAN or a further EAN of abaArtikelEAN.
+-- The article (with its variant) of an EAN number: the variants' EAN or a further EAN of abaArtikelEAN; then the articles' variants.
 CREATE PROCEDURE abaMDEsp_getArtikelByEAN @Mandant smallint, @EANNummer nvarchar(50)
 AS
 BEGIN
@@ -46,6 +46,8 @@ BEGIN
     SELECT a.*, e.AuspraegungID FROM KHKArtikel a
         JOIN abaArtikelEAN e ON e.Mandant = a.Mandant AND e.Artikel = a.Artikelnummer
         WHERE a.Mandant = @Mandant AND e.EANNummer = @EANNummer
+    -- second result: the variants of the articles found
+    SELECT v.* FROM KHKArtikelVarianten v WHERE v.Mandant = @Mandant AND v.Artikelnummer IN (SELECT x.Artikelnummer FROM KHKArtikelVarianten x WHERE x.Mandant = @Mandant AND x.EANNummer = @EANNummer UNION SELECT e.Artikel FROM abaArtikelEAN e WHERE e.Mandant = @Mandant AND e.EANNummer = @EANNummer)
 END
 GO
 IF OBJECT_ID('abaMDEsp_getArtikelByArtikelnummer') IS NOT NULL
@@ -55,6 +57,8 @@ CREATE PROCEDURE abaMDEsp_getArtikelByArtikelnummer @Mandant smallint, @Artikeln
 AS
 BEGIN
     SELECT a.*, 0 AS AuspraegungID FROM KHKArtikel a WHERE a.Mandant = @Mandant AND a.Artikelnummer = @Artikelnummer
+    -- second result: the variants of the articles found
+    SELECT v.* FROM KHKArtikelVarianten v WHERE v.Mandant = @Mandant AND v.Artikelnummer IN (@Artikelnummer)
 END
 GO
 IF OBJECT_ID('abaMDEsp_getArtikelByMatchcode') IS NOT NULL
@@ -65,6 +69,8 @@ CREATE PROCEDURE abaMDEsp_getArtikelByMatchcode @Mandant smallint, @Matchcode nv
 AS
 BEGIN
     SELECT a.*, 0 AS AuspraegungID FROM KHKArtikel a WHERE a.Mandant = @Mandant AND a.Matchcode LIKE @Matchcode ORDER BY a.Artikelnummer
+    -- second result: the variants of the articles found
+    SELECT v.* FROM KHKArtikelVarianten v WHERE v.Mandant = @Mandant AND v.Artikelnummer IN (SELECT m.Artikelnummer FROM KHKArtikel m WHERE m.Mandant = @Mandant AND m.Matchcode LIKE @Matchcode)
 END
 GO
 IF OBJECT_ID('abaMDEsp_getPalettenBestand') IS NOT NULL
