@@ -880,7 +880,9 @@ namespace belnetor.MDE.Device.App
             DBManager.ExecuteNonQuery(sql);
 
             //Speichern      
-            SetReferenzes();
+            // References are split over target-document positions only when there is a target document (as at the other callers).
+            if (ParentBeleg.Sesion.Sollbeleg != null)
+                SetReferenzes();
             Save(transaction);
 
             if (transaction.TrackingContext != DBManager.GetTransactionErrorNummer())
