@@ -10,6 +10,8 @@ INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, An
 -- the same goods receipt captured live (ScanModus 1: header and each position go straight to the server)
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ScanModus)
     VALUES ('WEL', 'Wareneingang live', -1, 1, 2, 3, 0, -1, 0, 1, -1, 0, 99, 100000, 1)
+-- both goods receipts ask for batch and best-before date of batch articles (proof duty, stock movement group)
+UPDATE abaMDEBelegarten SET IstLagerbewegung = -1, MitNachweispflicht = -1 WHERE Kennzeichen IN ('WE', 'WEL')
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg)
     VALUES ('WA', 'Warenausgang (inaktiv)', 0, 2, 1, 1, 0, -1, 0)
 INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit)
