@@ -13,7 +13,7 @@ namespace MdeDevice.Tests
     [Collection("device folder")]
     public class ServerProcedureTests
     {
-        static void RunScript(string connectionString, string file)
+        internal static void RunScript(string connectionString, string file)
         {
             using (var con = new SqlConnection(connectionString))
             {

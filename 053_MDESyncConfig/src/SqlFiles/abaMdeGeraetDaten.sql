@@ -345,3 +345,6 @@ GO
 IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'KHKLagerorte')
     INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'KHKLagerorte', 0)
 GO
+IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'abaMdeRueckMeldungen')
+    INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'abaMdeRueckMeldungen', 0)
+GO
