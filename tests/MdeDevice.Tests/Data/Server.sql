@@ -30,3 +30,5 @@ INSERT INTO abaAiSchemaDetails (AiSchemaID, AI, Bezeichnung, Kurzbezeichnung, Be
 INSERT INTO abaAiSchemaDetails (AiSchemaID, AI, Bezeichnung, Kurzbezeichnung, BezeichnerLaenge, Datenlaenge, VariableDatenlaenge) VALUES (1, '37', 'Menge', 'MENGE', 2, 8, -1)
 INSERT INTO abaAiSchemaDetails (AiSchemaID, AI, Bezeichnung, Kurzbezeichnung, BezeichnerLaenge, PlatzhalterLaenge, AnbruchLaenge, Datenlaenge, VariableDatenlaenge) VALUES (1, '310', 'Nettogewicht kg', 'NETTO', 3, 1, 0, 6, 0)
 INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNummer) VALUES (1, 'B200', 0, '04000000000002')
+-- the save question as the device reads it from the synced messages (an activity event of the document when shown)
+INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5079, 'Deutsch', 'Beleg speichern?', 4, 32, 0)
