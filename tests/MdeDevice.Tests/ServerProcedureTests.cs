@@ -73,5 +73,27 @@ namespace MdeDevice.Tests
                 SqlConnection.ClearAllPools();
             }
         }
+
+        [Fact]
+        public void ANewBatchFromTheDeviceReachesTheArticlesBatchesOnce()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+            using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
+            {
+                string bin = Path.GetDirectoryName(typeof(ServerProcedureTests).Assembly.Location);
+                Scalar(server.ConnectionString("master"), "CREATE DATABASE MDE");
+                string cs = server.ConnectionString("MDE");
+                Scalar(cs, "CREATE TABLE KHKChargen (Mandant smallint NOT NULL, Artikel varchar(20) NOT NULL, AuspraegungID int NOT NULL, Charge varchar(30) NOT NULL, Verfallsdatum datetime NULL)");
+                RunScript(cs, Path.Combine(bin, "SqlFiles", "abaMDEsp_Geraet.sql"));
+                // the statement as KHKCharge.Save writes it into the DML file, replayed twice
+                string replay = "execute('DECLARE @mhd as datetime; SET @mhd = CONVERT(DATETIME, ''06/30/2027 12:00:00 AM'',101); EXEC [abaMDEsp_InsertCharge] 1,''B200'',0,''CH-02'','''',@mhd;')";
+                Scalar(cs, replay);
+                Scalar(cs, replay);
+
+                Assert.Equal(1, Convert.ToInt32(Scalar(cs, "SELECT COUNT(*) FROM KHKChargen WHERE Artikel = 'B200' AND Charge = 'CH-02'")));
+                Assert.Equal(new DateTime(2027, 6, 30), Convert.ToDateTime(Scalar(cs, "SELECT Verfallsdatum FROM KHKChargen WHERE Charge = 'CH-02'")));
+                SqlConnection.ClearAllPools();
+            }
+        }
     }
 }

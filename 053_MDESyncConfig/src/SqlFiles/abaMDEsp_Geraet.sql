@@ -127,3 +127,16 @@ BEGIN
             @IstLagerUmbuchung, @AuspraegungID, @StID)
 END
 GO
+IF OBJECT_ID('abaMDEsp_InsertCharge') IS NOT NULL
+    DROP PROCEDURE abaMDEsp_InsertCharge
+GO
+-- A batch the device created (replayed from its DML file): added to the article's batches with its best-before date
+-- unless the article already has it (the host's batch table keeps no external batch number).
+CREATE PROCEDURE abaMDEsp_InsertCharge @Mandant smallint, @Artikel nvarchar(50), @AuspraegungID int, @Charge nvarchar(50),
+    @ChargeExtern nvarchar(50), @Verfallsdatum datetime
+AS
+BEGIN
+    IF NOT EXISTS (SELECT * FROM KHKChargen WHERE Mandant = @Mandant AND Artikel = @Artikel AND AuspraegungID = @AuspraegungID AND Charge = @Charge)
+        INSERT INTO KHKChargen (Mandant, Artikel, AuspraegungID, Charge, Verfallsdatum) VALUES (@Mandant, @Artikel, @AuspraegungID, @Charge, @Verfallsdatum)
+END
+GO
