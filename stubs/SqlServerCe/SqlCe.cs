@@ -165,6 +165,10 @@ namespace System.Data.SqlServerCe
             @"^\s*ALTER\s+TABLE\s+(?<table>\S+)\s+ADD\s+CONSTRAINT\s+(?<name>\S+)\s+PRIMARY\s+KEY\s*(?<cols>\(.*\))\s*;?\s*$",
             RegexOptions.IgnoreCase | RegexOptions.Singleline);
 
+        // CONVERT(DATETIME, text, style) names a type where SQLite expects a value: it becomes the function
+        // CONVERT_DATETIME(text, style) of SqlCeFunctions.cs.
+        private static readonly Regex ConvertDateTime = new Regex(@"\bCONVERT\s*\(\s*DATETIME\s*,", RegexOptions.IgnoreCase);
+
         private readonly SQLiteCommand _inner = new SQLiteCommand();
         private SqlCeConnection _connection;
         private SqlCeTransaction _transaction;
@@ -230,7 +234,7 @@ namespace System.Data.SqlServerCe
             var m = AddPrimaryKey.Match(CommandText ?? string.Empty);
             _inner.CommandText = m.Success
                 ? "CREATE UNIQUE INDEX " + m.Groups["name"].Value + " ON " + m.Groups["table"].Value + " " + m.Groups["cols"].Value
-                : CommandText;
+                : ConvertDateTime.Replace(CommandText ?? string.Empty, "CONVERT_DATETIME(");
             _inner.Connection = _connection.Inner;
             _inner.Transaction = _transaction == null ? null : _transaction.Inner;
             return _inner;

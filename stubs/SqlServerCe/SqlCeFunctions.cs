@@ -1,4 +1,5 @@
-// Stand-in for the built-in scalar functions of SQL Server Compact that SQLite lacks (GETDATE, NEWID, ISNULL),
+// Stand-in for the built-in scalar functions of SQL Server Compact that SQLite lacks (GETDATE, NEWID, ISNULL,
+// CONVERT(DATETIME, text, style)),
 // registered with System.Data.SQLite, which binds every [SQLiteFunction] class of the loaded assemblies.
 using System;
 using System.Data.SQLite;
@@ -21,5 +22,17 @@ namespace System.Data.SqlServerCe
     internal sealed class SqlCeIsNull : SQLiteFunction
     {
         public override object Invoke(object[] args) { return args[0] == null || args[0] is DBNull ? args[1] : args[0]; }
+    }
+
+    [SQLiteFunction(Name = "CONVERT_DATETIME", Arguments = 2, FuncType = FunctionType.Scalar)]
+    internal sealed class SqlCeConvertDateTime : SQLiteFunction
+    {
+        public override object Invoke(object[] args)
+        {
+            if (args[0] == null || args[0] is DBNull) return DBNull.Value;
+            // style 101 is the US form mm/dd/yyyy; the stored form is the one GETDATE gives
+            var culture = Convert.ToInt32(args[1]) == 101 ? Globalization.CultureInfo.GetCultureInfo("en-US") : Globalization.CultureInfo.InvariantCulture;
+            return DateTime.Parse(Convert.ToString(args[0]), culture).ToString("yyyy-MM-dd HH:mm:ss.fff");
+        }
     }
 }
