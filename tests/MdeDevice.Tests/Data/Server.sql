@@ -34,3 +34,26 @@ INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNumme
 INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5079, 'Deutsch', 'Beleg speichern?', 4, 32, 0)
 -- a new batch entered in the batch form: the form goes on only on Yes
 INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5069, 'Deutsch', '''{0}'' ist nicht vorhanden! Diese Charge wird für Artikel ''{1}'' neu angelegt.', 4, 32, 0)
+-- target documents: a goods receipt against a target document chosen offline from the device database (ScanModus 3),
+-- the same chosen live on the server with the document locked (ScanModus 1, lock mode 1),
+-- and a goods receipt that asks for its supplier (purchase document with recipient)
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ScanModus, SollbelegSperrModus)
+    VALUES ('WES', 'Wareneingang Soll', -1, 1, 3, 3, 0, -1, -1, 1, -1, 0, 99, 100000, 3, 0)
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ScanModus, SollbelegSperrModus)
+    VALUES ('WESL', 'Wareneingang Soll live', -1, 1, 4, 3, 0, -1, -1, 1, -1, 0, 99, 100000, 1, 1)
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, IstEKBeleg)
+    VALUES ('WEE', 'Wareneingang Lieferant', -1, 1, 5, 3, 0, 0, 0, 1, -1, 0, 99, 100000, -1)
+INSERT INTO KHKKontokorrent (Mandant, Kto, KtoArt, Matchcode, IstGesperrt) VALUES (1, '70001', 'K', 'Farbwerk Nord', 0)
+INSERT INTO KHKKontokorrent (Mandant, Kto, KtoArt, Matchcode, IstGesperrt) VALUES (1, '70002', 'K', 'Schraubenhandel Sued', 0)
+INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, Empfaenger, Belegdatum, Referenznummer, ReferenzBelID, IstSollBeleg, Matchcode)
+    VALUES (1, 'ERP', 1, 9001, 'WES', '70001', '2026-12-14', 'BE-9001', 501, -1, 'Farbwerk Nord')
+INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, PosIndex, Artikelnummer, Bezeichnung1, MengeArt, Menge, MengeBasis, Mengeneinheit, MengeUmrechnung)
+    VALUES (1, 'ERP', 1, 9001, 1, 0, 'A100', 'Schraube M8', 0, 5, 5, 'Stk', 1), (1, 'ERP', 1, 9001, 2, 1, 'B200', 'Farbe weiss', 0, 3, 3, 'Eimer', 1)
+INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, Empfaenger, Belegdatum, Referenznummer, ReferenzBelID, IstSollBeleg, Matchcode)
+    VALUES (1, 'ERP', 1, 9002, 'WESL', '70002', '2026-12-14', 'BE-9002', 502, -1, 'Schraubenhandel Sued')
+INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, PosIndex, Artikelnummer, Bezeichnung1, MengeArt, Menge, MengeBasis, Mengeneinheit, MengeUmrechnung)
+    VALUES (1, 'ERP', 1, 9002, 1, 0, 'A100', 'Schraube M8', 0, 10, 10, 'Stk', 1)
+-- the columns of the target-document lists
+UPDATE abaMDEBelegarten SET SollBelegBrowserID = 1 WHERE Kennzeichen IN ('WES', 'WESL')
+INSERT INTO abaMdeBrowser (ID, [Table]) VALUES (1, 'abaMdeBelege')
+INSERT INTO abaMdeBrowserFields (ID, [INDEX], FieldName, Caption, ColumnWidth) VALUES (1, 1, 'Referenznummer', 'Bestellung', 90), (1, 2, 'Matchcode', 'Lieferant', 140)

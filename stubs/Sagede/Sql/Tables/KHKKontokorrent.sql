@@ -7,5 +7,8 @@ CREATE TABLE KHKKontokorrent (
     EULand varchar(3) NULL,
     Formularvariante varchar(50) NULL,
     KtoArt varchar(1) NULL,
+    Matchcode varchar(50) NULL,
+    IstGesperrt smallint NULL,
+    Gruppe varchar(10) NULL,
     PRIMARY KEY (Mandant, Kto)
 )
