@@ -240,6 +240,8 @@ BEGIN
         MengeNKS smallint NULL,
         MengeBasiseinheit nvarchar(10) NULL,
         MengeBasisNKS smallint NULL,
+        MengeVerarbeitet decimal(18, 4) NULL,
+        RabattBetrag decimal(18, 4) NULL,
         InBearbeitung nvarchar(255) NULL,
         SperrStatus smallint NOT NULL DEFAULT 0,
         RowGuid uniqueidentifier NOT NULL DEFAULT (NEWID()),
@@ -266,6 +268,7 @@ BEGIN
         ReferenzTyp nvarchar(50) NULL,
         IstVerarbeitet smallint NOT NULL DEFAULT 0,
         ReferenzBelPosStID int NULL,
+        MengeVerarbeitet decimal(18, 4) NULL,
         RowGuid uniqueidentifier NOT NULL DEFAULT (NEWID()),
         CONSTRAINT PK_abaMdeBelegePositionenReferenz PRIMARY KEY (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, ReferenzBelPosID)
     )
