@@ -1,0 +1,142 @@
+using System;
+using System.Data;
+using System.Data.SqlClient;
+using System.IO;
+using System.Runtime.Serialization;
+using belnetor.MDE.Device.App;
+using SqlServerStandIn;
+using Xunit;
+
+namespace MdeDevice.Tests
+{
+    /// <summary>Starting a document with a target document (offline from the rebuilt device database, live on the server) and a recipient.</summary>
+    [Collection("device folder")]
+    public class SollbelegTests
+    {
+        static void Exec(string cs, string sql)
+        {
+            using (var con = new SqlConnection(cs))
+            using (var cmd = new SqlCommand(sql, con)) { con.Open(); cmd.ExecuteNonQuery(); }
+        }
+
+        static object Scalar(string cs, string sql)
+        {
+            using (var con = new SqlConnection(cs))
+            using (var cmd = new SqlCommand(sql, con)) { con.Open(); return cmd.ExecuteScalar(); }
+        }
+
+        /// <summary>The MDE database from 053's scripts with a goods receipt type against target documents, two target documents, an own document and a supplier.</summary>
+        static string ServerDatabase(Server server)
+        {
+            string bin = Path.GetDirectoryName(typeof(SollbelegTests).Assembly.Location);
+            Exec(server.ConnectionString("master"), "CREATE DATABASE MDE");
+            string cs = server.ConnectionString("MDE");
+            foreach (string script in new[] { "abaSync_abaMdeBelegerfassungCE35.sql", "abaMdeBelege.sql", "abaMdeGeraetDaten.sql", "abaEigenschaften.sql", "abaSync_Sollbelege.sql",
+                                              "abaMDEsp_GetSollBeleg.sql", "abaMDEsp_entschperrenSollBelege.sql",
+                                              "USysClassFields.sql", "KHKKontokorrent.sql", "KHKAdressen.sql" })
+                ServerProcedureTests.RunScript(cs, Path.Combine(bin, "SqlFiles", script));
+            Exec(cs, "INSERT INTO KHKKontokorrent (Mandant, Kto, KtoArt, Matchcode, IstGesperrt) VALUES (1, '70001', 'K', 'Farbwerk Nord', 0)");
+            Exec(cs, "INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ScanModus, SollbelegSperrModus)"
+                + " VALUES ('WES', 'Wareneingang Soll', -1, 1, 3, 3, 0, -1, -1, 1, -1, 0, 99, 100000, 3, 1)");
+            Exec(cs, "INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, Empfaenger, Referenznummer, ReferenzBelID, IstSollBeleg) VALUES (1, 'ERP', 1, 9001, 'WES', '70001', 'BE-9001', 501, -1), (1, 'ERP', 1, 9002, 'WES', '70001', 'BE-9002', 502, -1), (1, 'DEV', 1, 7, 'WES', '70001', 'LS-1', 0, 0)");
+            Exec(cs, "INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, PosIndex, Artikelnummer, MengeArt, Menge, MengeBasis, Mengeneinheit, MengeUmrechnung, Einzelpreis)"
+                + " VALUES (1, 'ERP', 1, 9001, 1, 0, 'A100', 0, 5, 5, 'Stk', 1, 0.5), (1, 'ERP', 1, 9001, 2, 1, 'B200', 0, 3, 3, 'Eimer', 1, 12), (1, 'DEV', 1, 7, 1, 0, 'A100', 0, 1, 1, 'Stk', 1, 0.5)");
+            return cs;
+        }
+
+        /// <summary>The device database as the sync service builds it, and the device on it offline (operator Lager1).</summary>
+        static DBManager Device(DeviceFolder folder, Server server, string cs)
+        {
+            new belnetor.MDE.SqlCeTools.DbManager().GenerateSqlCeDB(folder.Path, "DEV", cs, false);
+            Konfigurator konfigurator = new Konfigurator();
+            konfigurator.DataBasePath = Path.Combine(folder.Path, "DEV.sdf");
+            konfigurator.Server = "127.0.0.1," + server.Port;
+            konfigurator.ServerDatabase = "MDE";
+            konfigurator.ServerLogin = "sa";
+            konfigurator.Settings.Erfasser = "Lager1";
+            konfigurator.Settings.Online = false;
+            DBManager db = new DBManager(konfigurator);
+            db.OpenConnectionCE();
+            return db;
+        }
+
+        static SollBeleg NewSollBeleg(DBManager db)
+        {
+            Mandant mandant = new Mandant(1, 2026, db);
+            mandant.Erfasser = db.Konfiguration.Settings.Erfasser;
+            Tools tools = new Tools(db, 1);
+            Belegarten belegarten = new Belegarten(db, tools, 1);
+            belnetor.MDE.Device.App.Session session = new belnetor.MDE.Device.App.Session(db, mandant, belegarten, tools);
+            session.InitSession(0, belegarten.GetBelegart("WES"), "Lager1", db.Konfiguration.MachineID);
+            session.aktuellerBeleg = (Beleg)FormatterServices.GetUninitializedObject(typeof(Beleg));
+            session.aktuellerBeleg.Belegart = session.Belegart;
+            return new SollBeleg(session, db, mandant, belegarten, null);
+        }
+
+        [Fact]
+        public void OfflineTheTargetDocumentIsReadFromTheRebuiltDeviceDatabaseWithItsTargetQuantities()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+            using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
+            {
+                DBManager db = Device(folder, server, ServerDatabase(server));
+                SollBeleg soll = NewSollBeleg(db);
+
+                Assert.True(soll.ReadBeleg("ERP", 1, 9001));
+                Assert.Equal("BE-9001", soll.Referenznummer);
+                Assert.Equal(2, soll.dtBelegePositionen.Rows.Count);
+                Assert.Equal(5m, soll.GetMenge2Artikel(1, "A100", 0, 0, "Stk", 1, 0, 0.5m, 0));
+                // only target documents reach the device
+                Assert.Equal(2, db.GetDataTable("SELECT MdeBelID FROM abaMdeBelege", "abaMdeBelege").Rows.Count);
+                db.CloseConnection();
+                SqlConnection.ClearAllPools();
+            }
+        }
+
+        [Fact]
+        public void LiveTheChosenTargetDocumentIsLockedForTheOperatorUntilHisListOpensAgain()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+            using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
+            {
+                string cs = ServerDatabase(server);
+                DBManager db = Device(folder, server, cs);
+                db.Konfiguration.Settings.Online = true;
+
+                DataSet first = NewSollBeleg(db).GetSollbeleg("ERP", 1, 9002);
+                Assert.Equal((short)0, first.Tables[0].Rows[0]["SperrStatus"]);
+                Assert.Equal("BE-9002", first.Tables["abaMdeBelege"].Rows[0]["Referenznummer"]);
+                Assert.Equal("Lager1", Scalar(cs, "SELECT InBearbeitung FROM abaMdeBelege WHERE MdeBelID = 9002 AND SperrStatus = 1"));
+
+                // another operator gets the lock state the device refuses
+                db.Konfiguration.Settings.Erfasser = "Lager2";
+                Assert.Equal((short)1, NewSollBeleg(db).GetSollbeleg("ERP", 1, 9002).Tables[0].Rows[0]["SperrStatus"]);
+
+                // the statement the target-document list sends when it opens frees the operator's documents
+                db.ExecuteNonQueryPublisher("exec abaMDEsp_entschperrenSollBelege" + Tools.Str2Sql("Lager1") + ";");
+                Assert.Equal(0, Convert.ToInt32(Scalar(cs, "SELECT SperrStatus FROM abaMdeBelege WHERE MdeBelID = 9002")));
+                db.CloseConnection();
+                SqlConnection.ClearAllPools();
+            }
+        }
+
+        [Fact]
+        public void TheRecipientIsReadFromTheAccountsInTheDeviceDatabase()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+            using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
+            {
+                DBManager db = Device(folder, server, ServerDatabase(server));
+                Empfaenger empfaenger = new Empfaenger(db, 1);
+
+                empfaenger.Read("70001");
+
+                Assert.True(empfaenger.IsInitialize);
+                Assert.Equal("Farbwerk Nord", empfaenger.Matchcode);
+                Assert.Equal("K", empfaenger.KtoArt);
+                db.CloseConnection();
+                SqlConnection.ClearAllPools();
+            }
+        }
+    }
+}
