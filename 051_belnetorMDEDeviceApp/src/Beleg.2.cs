@@ -596,12 +596,12 @@ namespace belnetor.MDE.Device.App
                 return;
             }
 
-            where = "	WHERE obvetorMdeBelegePositionen.Mandant = " + this.MandantID.ToString() +
-                " AND obvetorMdeBelegePositionen.MachineID = " + Tools.Str2Sql(MachineID) +
-                " AND obvetorMdeBelegePositionen.SessionID = " + SessionID.ToString() +
-                " AND obvetorMdeBelegePositionen.MdeBelID = " + BelID.ToString();
+            where = "	WHERE abaMdeBelegePositionen.Mandant = " + this.MandantID.ToString() +
+                " AND abaMdeBelegePositionen.MachineID = " + Tools.Str2Sql(MachineID) +
+                " AND abaMdeBelegePositionen.SessionID = " + SessionID.ToString() +
+                " AND abaMdeBelegePositionen.MdeBelID = " + BelID.ToString();
 
-            sb.Append("SELECT * FROM obvetorMdeBelegePositionen");
+            sb.Append("SELECT * FROM abaMdeBelegePositionen");
             sb.Append(where);
             sb.Append(" ORDER BY MdeBelPosID");
 
@@ -626,7 +626,7 @@ namespace belnetor.MDE.Device.App
             // The filter uses the MdeBelID property, not the BelID parameter. The same holds for
             // the CH, SN and Pal queries.
             string sql = "SELECT * " +
-            "FROM obvetorMdeBelegePositionenReferenz " +
+            "FROM abaMdeBelegePositionenReferenz " +
                 "WHERE Mandant = " + MandantID.ToString() + " AND MachineID = " + Tools.Str2Sql(MachineID) + " AND SessionID = " + SessionID.ToString() + " AND MdeBelID = " + MdeBelID.ToString();
 
             Tools.SystemIdleTimerReset();
@@ -649,7 +649,7 @@ namespace belnetor.MDE.Device.App
             }
 
             string sql = "SELECT * " +
-           "FROM obvetorMdeBelegePositionenReferenzCH " +
+           "FROM abaMdeBelegePositionenReferenzCH " +
                "WHERE Mandant = " + MandantID.ToString() + " AND MachineID = " + Tools.Str2Sql(MachineID) + " AND SessionID = " + SessionID.ToString() + " AND MdeBelID = " + MdeBelID.ToString();
 
             Tools.SystemIdleTimerReset();
@@ -669,7 +669,7 @@ namespace belnetor.MDE.Device.App
             }
 
             string sql = "SELECT * " +
-           "FROM obvetorMdeBelegePositionenReferenzSN " +
+           "FROM abaMdeBelegePositionenReferenzSN " +
                "WHERE Mandant = " + MandantID.ToString() + " AND MachineID = " + Tools.Str2Sql(MachineID) + " AND SessionID = " + SessionID.ToString() + " AND MdeBelID = " + MdeBelID.ToString();
 
             Tools.SystemIdleTimerReset();
@@ -692,21 +692,21 @@ namespace belnetor.MDE.Device.App
             // keeps references with no known pallet or place.
             if (this._dbManager.MitRueckverfolgbarkeit == true)
             {
-                sql = "SELECT obvetorMdeBelegePositionenReferenzPal.*, KHKLagerplaetze.PlatzID,KHKLagerplaetze.Kurzbezeichnung " +
-                        " FROM obvetorMdeBelegePositionenReferenzPal " +
-                        " LEFT JOIN obvetorPaletten ON " +
-                        " (obvetorMdeBelegePositionenReferenzPal.Versandeinheit = obvetorPaletten.Versandeinheit " +
-                        " AND obvetorMdeBelegePositionenReferenzPal.Mandant = obvetorPaletten.Mandant) " +
+                sql = "SELECT abaMdeBelegePositionenReferenzPal.*, KHKLagerplaetze.PlatzID,KHKLagerplaetze.Kurzbezeichnung " +
+                        " FROM abaMdeBelegePositionenReferenzPal " +
+                        " LEFT JOIN abaPaletten ON " +
+                        " (abaMdeBelegePositionenReferenzPal.Versandeinheit = abaPaletten.Versandeinheit " +
+                        " AND abaMdeBelegePositionenReferenzPal.Mandant = abaPaletten.Mandant) " +
                         " LEFT JOIN KHKLagerplaetze ON " +
-                        " (obvetorPaletten.LagerplatzID = KHKLagerplaetze.PlatzID " +
-                        " AND obvetorPaletten.Mandant = KHKLagerplaetze.Mandant) " +
-                        " WHERE obvetorMdeBelegePositionenReferenzPal.Mandant = " + MandantID.ToString() + " AND obvetorMdeBelegePositionenReferenzPal.MachineID = " + Tools.Str2Sql(MachineID) + " AND obvetorMdeBelegePositionenReferenzPal.SessionID = " + SessionID.ToString() + " AND obvetorMdeBelegePositionenReferenzPal.MdeBelID = " + MdeBelID.ToString() + " " +
-                        " ORDER BY obvetorMdeBelegePositionenReferenzPal.GescanntMitVersandeinheit, obvetorMdeBelegePositionenReferenzPal.MdeBelPosPalID ";
+                        " (abaPaletten.LagerplatzID = KHKLagerplaetze.PlatzID " +
+                        " AND abaPaletten.Mandant = KHKLagerplaetze.Mandant) " +
+                        " WHERE abaMdeBelegePositionenReferenzPal.Mandant = " + MandantID.ToString() + " AND abaMdeBelegePositionenReferenzPal.MachineID = " + Tools.Str2Sql(MachineID) + " AND abaMdeBelegePositionenReferenzPal.SessionID = " + SessionID.ToString() + " AND abaMdeBelegePositionenReferenzPal.MdeBelID = " + MdeBelID.ToString() + " " +
+                        " ORDER BY abaMdeBelegePositionenReferenzPal.GescanntMitVersandeinheit, abaMdeBelegePositionenReferenzPal.MdeBelPosPalID ";
             }
             else
             {
                 sql = "SELECT * " +
-                "FROM obvetorMdeBelegePositionenReferenzPal " +
+                "FROM abaMdeBelegePositionenReferenzPal " +
                     "WHERE Mandant = " + MandantID.ToString() + " AND MachineID = " + Tools.Str2Sql(MachineID) + " AND SessionID = " + SessionID.ToString() + " AND MdeBelID = " + MdeBelID.ToString() + " " +
                     "ORDER BY GescanntMitVersandeinheit, MdeBelPosPalID";
             }
