@@ -169,6 +169,10 @@ namespace System.Data.SqlServerCe
         // CONVERT_DATETIME(text, style) of SqlCeFunctions.cs.
         private static readonly Regex ConvertDateTime = new Regex(@"\bCONVERT\s*\(\s*DATETIME\s*,", RegexOptions.IgnoreCase);
 
+        // SELECT TOP(n) ... (SQL Server Compact's row limit) is SELECT ... LIMIT n in SQLite.
+        private static readonly Regex SelectTop = new Regex(@"^\s*SELECT\s+TOP\s*\(?\s*(?<n>\d+)\s*\)?\s+(?<rest>.*?)\s*;?\s*$",
+            RegexOptions.IgnoreCase | RegexOptions.Singleline);
+
         private readonly SQLiteCommand _inner = new SQLiteCommand();
         private SqlCeConnection _connection;
         private SqlCeTransaction _transaction;
@@ -234,7 +238,7 @@ namespace System.Data.SqlServerCe
             var m = AddPrimaryKey.Match(CommandText ?? string.Empty);
             _inner.CommandText = m.Success
                 ? "CREATE UNIQUE INDEX " + m.Groups["name"].Value + " ON " + m.Groups["table"].Value + " " + m.Groups["cols"].Value
-                : ConvertDateTime.Replace(CommandText ?? string.Empty, "CONVERT_DATETIME(");
+                : SelectTop.Replace(ConvertDateTime.Replace(CommandText ?? string.Empty, "CONVERT_DATETIME("), "SELECT ${rest} LIMIT ${n}");
             _inner.Connection = _connection.Inner;
             _inner.Transaction = _transaction == null ? null : _transaction.Inner;
             return _inner;
