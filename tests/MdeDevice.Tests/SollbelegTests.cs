@@ -48,6 +48,7 @@ namespace MdeDevice.Tests
         static DBManager Device(DeviceFolder folder, Server server, string cs)
         {
             new belnetor.MDE.SqlCeTools.DbManager().GenerateSqlCeDB(folder.Path, "DEV", cs, false);
+            folder.CreateDatabase("Resources35.sdf", "Resources35.sql");
             Konfigurator konfigurator = new Konfigurator();
             konfigurator.DataBasePath = Path.Combine(folder.Path, "DEV.sdf");
             konfigurator.Server = "127.0.0.1," + server.Port;
@@ -121,19 +122,25 @@ namespace MdeDevice.Tests
         }
 
         [Fact]
-        public void TheRecipientIsReadFromTheAccountsInTheDeviceDatabase()
+        public void TheRecipientDialogFindsTheSupplierByMatchcodeInTheDeviceDatabase()
         {
             using (DeviceFolder folder = new DeviceFolder())
             using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
             {
                 DBManager db = Device(folder, server, ServerDatabase(server));
-                Empfaenger empfaenger = new Empfaenger(db, 1);
+                SollBeleg soll = NewSollBeleg(db);
+                using (frmEmpfaenger dialog = new frmEmpfaenger("Lieferant", soll.Sesion.Belegart, db, soll.Sesion.Mandant))
+                {
+                    string matchcode = "Farb", kto;
+                    bool gesperrt;
 
-                empfaenger.Read("70001");
-
-                Assert.True(empfaenger.IsInitialize);
-                Assert.Equal("Farbwerk Nord", empfaenger.Matchcode);
-                Assert.Equal("K", empfaenger.KtoArt);
+                    Assert.True(dialog.suchenEmpfaengerMitMatchcode(ref matchcode, 'K', 1, out kto, out gesperrt));
+                    Assert.Equal("70001", kto);
+                    Assert.Equal("Farbwerk Nord", matchcode);
+                    // customers ('D') are not suppliers
+                    matchcode = "Farb";
+                    Assert.False(dialog.suchenEmpfaengerMitMatchcode(ref matchcode, 'D', 1, out kto, out gesperrt));
+                }
                 db.CloseConnection();
                 SqlConnection.ClearAllPools();
             }
