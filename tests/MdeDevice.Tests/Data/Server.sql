@@ -57,3 +57,6 @@ INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, Mde
 UPDATE abaMDEBelegarten SET SollBelegBrowserID = 1 WHERE Kennzeichen IN ('WES', 'WESL')
 INSERT INTO abaMdeBrowser (ID, [Table]) VALUES (1, 'abaMdeBelege')
 INSERT INTO abaMdeBrowserFields (ID, [INDEX], FieldName, Caption, ColumnWidth) VALUES (1, 1, 'Referenznummer', 'Bestellung', 90), (1, 2, 'Matchcode', 'Lieferant', 140)
+-- the offline target type refuses more than a target position's maximum (tolerance check 1)
+UPDATE abaMDEBelegarten SET ToleranzPruefung = 1 WHERE Kennzeichen = 'WES'
+UPDATE abaMdeBelegePositionen SET MengeBasisMax = MengeBasis WHERE MachineID = 'ERP' AND MdeBelID = 9001
