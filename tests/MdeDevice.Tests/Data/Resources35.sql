@@ -9,3 +9,7 @@ INSERT INTO abaSysStrings (ID, Resource, Language, String) VALUES (206, '*', 'De
 INSERT INTO abaSysStrings (ID, Resource, Language, String) VALUES (207, '*', 'Deutsch', 'Einstellungen');
 INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5120, 'Deutsch', 'Dieses Gerät wird nicht unterstützt.', 0, 0, 0);
 INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5079, 'Deutsch', 'Beleg speichern?', 4, 32, 0);
+INSERT INTO abaSysStrings (ID, Resource, Language, String) VALUES (205, '*', 'English', 'Exit');
+INSERT INTO abaSysStrings (ID, Resource, Language, String) VALUES (206, '*', 'English', 'Menu');
+INSERT INTO abaSysStrings (ID, Resource, Language, String) VALUES (207, '*', 'English', 'Settings');
+INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5120, 'English', 'This device is not supported.', 0, 0, 0);
