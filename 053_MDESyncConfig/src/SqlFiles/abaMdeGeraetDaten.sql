@@ -107,10 +107,10 @@ BEGIN
     -- device app versions for the self-update: the CAB file valid from GueltigVon to GueltigBis
     CREATE TABLE abaMdeGeraeteSetup (
         ID int NOT NULL,
-        CabMajor int NOT NULL,
-        CabMinor int NOT NULL,
-        CabBuild int NOT NULL,
-        CabRevision int NOT NULL,
+        CabMajor smallint NOT NULL,
+        CabMinor smallint NOT NULL,
+        CabBuild smallint NOT NULL,
+        CabRevision smallint NOT NULL,
         GueltigVon datetime NULL,
         GueltigBis datetime NULL,
         CabFile varbinary(max) NULL,
