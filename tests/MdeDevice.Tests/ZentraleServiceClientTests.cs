@@ -17,7 +17,7 @@ namespace MdeDevice.Tests
     public class ZentraleServiceClientTests
     {
         [ServiceBehavior(InstanceContextMode = InstanceContextMode.Single, IncludeExceptionDetailInFaults = true)]
-        class Zentrale : Server.IZentraleService
+        internal class Zentrale : Server.IZentraleService
         {
             public string LastSql;
 
