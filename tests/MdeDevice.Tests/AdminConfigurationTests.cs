@@ -1,4 +1,3 @@
-using System.Collections.Generic;
 using System.Net;
 using System.Net.Sockets;
 using System.ServiceModel;
@@ -46,7 +45,7 @@ namespace MdeDevice.Tests
                     ZentraleServiceManager.Init(konfigurator.WCFZentraleServiceUrl, konfigurator.MdeHttpClientCredentialType, konfigurator.ClientCertThumbprint,
                         konfigurator.WCFProxy, konfigurator.WCFProxyIP, konfigurator.WCFProxyPort, konfigurator.WCFProxyUser, konfigurator.WCFProxyPasswort);
                     Assert.Equal("1.2.3", ZentraleServiceManager.ServerVersion(out message));
-                    Assert.Equal(new List<string> { "Mandant1", "Mandant2" }, ZentraleServiceManager.GetSyncWcfAliaceList());
+                    Assert.Equal(new[] { "Mandant1", "Mandant2" }, ZentraleServiceManager.GetSyncWcfAliaceList().ToArray());
 
                     sqlServer.Stop();
                     Assert.False(new DBManager(konfigurator).PingSqlServer(out message));
