@@ -81,12 +81,12 @@ namespace belnetor.MDE.Device.App
         public const short SCHALTEN = 3;
     }
 
-    /// <summary>Typ of abaMdeRueckMeldungen.</summary>
-    public enum Typ_MDeRueckmeldungen { Zeit = 0, Stillstand = 1 }
+    /// <summary>Typ of abaMdeRueckMeldungen: the time capture form saves a begin as 1 and looks for a standstill as 5.</summary>
+    public enum Typ_MDeRueckmeldungen { Zeit = 1, Stillstand = 5 }
 
     public static class Gridview
     {
-        public enum BelegTyp { Arbeitsgang = 0, Stillstand = 1 }
+        public enum BelegTyp { Arbeitsgang = 1, Stillstand = 5 }
     }
 
     public enum MengenNachkommaStellen { Null = 0, Zwei = 2, Drei = 3, Vier = 4 }

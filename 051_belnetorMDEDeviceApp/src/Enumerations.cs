@@ -225,7 +225,7 @@ namespace belnetor.MDE.Device.App
 
         public enum MdeTyp
         {
-            Arbeitsgang = 0
+            Arbeitsgang = 1
         }
 
         public static class MessageNr

@@ -30,8 +30,13 @@ namespace SqlServerStandIn
             "CREATE TEMP VIEW sys_database_principals AS SELECT 'dbo' AS name, 1 AS principal_id, 'S' AS type",
             "CREATE TEMP VIEW sys_columns AS SELECT tsql_objid(m.name) AS object_id, p.name AS name, p.cid + 1 AS column_id, tsql_typeid(p.type) AS system_type_id, tsql_typeid(p.type) AS user_type_id, " +
                 "tsql_typelen(p.type) AS max_length, tsql_typeprec(p.type, 0) AS precision, tsql_typeprec(p.type, 1) AS scale, " +
-                "1 - p.\"notnull\" AS is_nullable, CASE WHEN p.pk = 1 AND upper(p.type) = 'INTEGER' THEN 1 ELSE 0 END AS is_identity, p.type AS type_name " +
+                "1 - p.\"notnull\" AS is_nullable, CASE WHEN p.pk = 1 AND upper(p.type) = 'INTEGER' THEN 1 ELSE 0 END AS is_identity, p.type AS type_name, " +
+                "CASE WHEN p.dflt_value IS NULL THEN 0 ELSE tsql_objid('DF_' || m.name || '_' || p.name) END AS default_object_id " +
                 "FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type IN ('table', 'view') AND m.name NOT LIKE '\\_\\_%' ESCAPE '\\'",
+            // a column's DEFAULT is its default constraint DF_<table>_<column>; the definition is the (translated) expression in parentheses
+            "CREATE TEMP VIEW sys_default_constraints AS SELECT tsql_objid('DF_' || m.name || '_' || p.name) AS object_id, 'DF_' || m.name || '_' || p.name AS name, 'D' AS type, " +
+                "tsql_objid(m.name) AS parent_object_id, p.cid + 1 AS parent_column_id, '(' || p.dflt_value || ')' AS definition " +
+                "FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type = 'table' AND p.dflt_value IS NOT NULL AND m.name NOT LIKE '\\_\\_%' ESCAPE '\\'",
             // the primary key is index 1 (SQLite keeps no index for an INTEGER PRIMARY KEY); other indexes are numbered by name
             "CREATE TEMP VIEW sys_indexes AS SELECT tsql_objid(m.name) AS object_id, 1 AS index_id, 'PK_' || m.name AS name, 1 AS is_primary_key, 1 AS is_unique, 1 AS type " +
                 "FROM main.sqlite_master m WHERE m.type = 'table' AND EXISTS (SELECT 1 FROM pragma_table_info(m.name) p WHERE p.pk > 0) " +

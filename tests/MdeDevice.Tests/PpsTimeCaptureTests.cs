@@ -8,12 +8,12 @@ using Xunit;
 
 namespace MdeDevice.Tests
 {
-    /// <summary>PPS time capture offline: the rebuilt device database holds abaMdeRueckMeldungen, where the open begin of a worker is found.</summary>
+    /// <summary>PPS time capture offline: the rebuilt device database holds abaMdeRueckMeldungen with its column defaults, so a begin saved there is found open and closed by its end; both go to the DML file.</summary>
     [Collection("device folder")]
     public class PpsTimeCaptureTests
     {
         [Fact]
-        public void ABeginRecordedOfflineIsFoundOpenInTheRebuiltDeviceDatabase()
+        public void ABeginAndEndRecordedOfflineGoToTheRebuiltDeviceDatabaseAndTheDmlFile()
         {
             using (DeviceFolder folder = new DeviceFolder())
             using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
@@ -43,12 +43,16 @@ namespace MdeDevice.Tests
                 session.aktuellerBeleg = (Beleg)FormatterServices.GetUninitializedObject(typeof(Beleg));
                 session.aktuellerBeleg.Belegart = (Belegart)FormatterServices.GetUninitializedObject(typeof(Belegart));
                 PPSZeitErfassung pps = new PPSZeitErfassung(mandant, "Lager1", db, session);
-                // the begin record as PositionSave stores it (its CONVERT(DATETIME, ..., 101) is not run by the SQL CE stand-in)
-                db.ExecuteNonQueryCE("INSERT INTO abaMdeRueckMeldungen (Mandant, MachineID, MdeRueckMeldungID, ReferenzBelID, ReferenzBelPosID, Typ, Mitarbeiternummer, IstRuesten, DatumZeitStart, Menge, MengeGut, IstEnde, Status, AenderungsNummer, RowGuid)"
-                    + " VALUES (1, 'M', 1, 4711, 1, " + (int)Typ_MDeRueckmeldungen.Zeit + ", 'M1', 0, '2026-12-14 08:30:00', 0, 0, 0, 0, 0, NEWID())", false);
+                // the begin as the time capture form saves it: the columns it leaves out (Status, AenderungsNummer, RowGuid) take the defaults the rebuilt table carries
+                Structurs.RueckMeldung begin = new Structurs.RueckMeldung { ReferenzBelID = 4711, ReferenzBelPosID = 1, MdeErfasserStart = "Lager1", Typ = (short)Typ_MDeRueckmeldungen.Zeit,
+                    Mitarbeiter = "M1", DatumZeitStart = new DateTime(2026, 12, 14, 8, 30, 0), Arbeitsplatznummer = "AP1" };
+                Assert.Equal(1, pps.PositionSave(begin));
 
                 Assert.Equal(new DateTime(2026, 12, 14, 8, 30, 0), pps.GetPositionDatumZeitStart(4711, 1, "M1"));
                 Assert.Equal(new DateTime(), pps.GetPositionDatumZeitStart(4711, 1, "M2"));
+                Assert.Equal(1, pps.PositionEnde(4711, 1, true, false, "M1", 5, 4, new DateTime(2026, 12, 14, 9, 45, 0)));
+                Assert.Equal(new DateTime(), pps.GetPositionDatumZeitStart(4711, 1, "M1"));
+                Assert.Equal(2, File.ReadAllLines(Path.Combine(folder.Path, "DML", konfigurator.ServerDatabase, konfigurator.MachineID + ".dat")).Length);
                 db.CloseConnection();
                 SqlConnection.ClearAllPools();
             }

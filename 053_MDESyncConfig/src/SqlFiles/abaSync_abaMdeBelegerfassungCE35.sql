@@ -64,14 +64,15 @@ GO
 IF OBJECT_ID('abaMDEsp_getScriptCreateTables') IS NOT NULL
     DROP PROCEDURE abaMDEsp_getScriptCreateTables
 GO
--- One row per synced table: CREATE TABLE and the primary key for SQL Server Compact.
+-- One row per synced table: CREATE TABLE (columns with their defaults) and the primary key for SQL Server Compact.
 CREATE PROCEDURE abaMDEsp_getScriptCreateTables
 AS
 BEGIN
     SELECT 'CREATE TABLE [' + t.name + '] ('
             + (SELECT STRING_AGG('[' + c.name + '] ' + dbo.abaMDEfn_getColumnType(TYPE_NAME(c.user_type_id), c.max_length, c.precision, c.scale)
+                    + ISNULL(' DEFAULT ' + d.definition, '')
                     + CASE WHEN c.is_nullable = 1 THEN ' NULL' ELSE ' NOT NULL' END, ', ') WITHIN GROUP (ORDER BY c.column_id)
-               FROM sys.columns c WHERE c.object_id = t.object_id) + ')' AS create_table,
+               FROM sys.columns c LEFT JOIN sys.default_constraints d ON d.object_id = c.default_object_id WHERE c.object_id = t.object_id) + ')' AS create_table,
         (SELECT 'ALTER TABLE [' + t.name + '] ADD CONSTRAINT [' + MAX(i.name) + '] PRIMARY KEY ('
                 + STRING_AGG('[' + c.name + ']', ', ') WITHIN GROUP (ORDER BY ic.key_ordinal) + ')'
            FROM sys.indexes i
@@ -87,14 +88,15 @@ GO
 IF OBJECT_ID('abaMDEsp_getScriptCreateTablesSQLite') IS NOT NULL
     DROP PROCEDURE abaMDEsp_getScriptCreateTablesSQLite
 GO
--- One row per synced table: CREATE TABLE with its primary key for SQLite.
+-- One row per synced table: CREATE TABLE (columns with their defaults) with its primary key for SQLite.
 CREATE PROCEDURE abaMDEsp_getScriptCreateTablesSQLite
 AS
 BEGIN
     SELECT 'CREATE TABLE [' + t.name + '] ('
             + (SELECT STRING_AGG('[' + c.name + '] ' + dbo.abaMDEfn_getColumnType(TYPE_NAME(c.user_type_id), c.max_length, c.precision, c.scale)
+                    + ISNULL(' DEFAULT ' + d.definition, '')
                     + CASE WHEN c.is_nullable = 1 THEN ' NULL' ELSE ' NOT NULL' END, ', ') WITHIN GROUP (ORDER BY c.column_id)
-               FROM sys.columns c WHERE c.object_id = t.object_id)
+               FROM sys.columns c LEFT JOIN sys.default_constraints d ON d.object_id = c.default_object_id WHERE c.object_id = t.object_id)
             + ISNULL((SELECT ', PRIMARY KEY (' + STRING_AGG('[' + c.name + ']', ', ') WITHIN GROUP (ORDER BY ic.key_ordinal) + ')'
                  FROM sys.indexes i
                  JOIN sys.index_columns ic ON ic.object_id = i.object_id AND ic.index_id = i.index_id
