@@ -348,3 +348,9 @@ GO
 IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'abaMdeRueckMeldungen')
     INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'abaMdeRueckMeldungen', 0)
 GO
+IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'KHKMitarbeiter')
+    INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'KHKMitarbeiter', 0)
+GO
+IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'KHKPpsStillstandsbegruendungen')
+    INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'KHKPpsStillstandsbegruendungen', 0)
+GO

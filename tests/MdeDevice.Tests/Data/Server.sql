@@ -34,3 +34,14 @@ INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNumme
 INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5079, 'Deutsch', 'Beleg speichern?', 4, 32, 0)
 -- a new batch entered in the batch form: the form goes on only on Yes
 INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5069, 'Deutsch', '''{0}'' ist nicht vorhanden! Diese Charge wird für Artikel ''{1}'' neu angelegt.', 4, 32, 0)
+-- production: a PPS time capture document type (ZeitErfassungModus: the type opens the time capture, no document),
+-- employees (Meier is preselected for device user Lager1), production order 4711 with work step AG10 on line 1, a standstill reason
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, IstPPS, ZeitErfassungModus)
+    VALUES ('PZ', 'PPS Zeiterfassung', -1, 4, 1, 0, 0, -1, 0, -1, 1)
+INSERT INTO KHKMitarbeiter (Mandant, Nummer, Matchcode, UserName, Aktiv) VALUES (1, 'M1', 'Meier', 'Lager1', -1)
+INSERT INTO KHKMitarbeiter (Mandant, Nummer, Matchcode, UserName, Aktiv) VALUES (1, 'M2', 'Schulz', NULL, -1)
+INSERT INTO KHKPpsFaBelege (Mandant, BelID, Matchcode, Artikelnummer, Sollmenge, PlatzID, IstEingelastet) VALUES (1, 4711, 'Tisch 120', 'A100', 10, 1, -1)
+INSERT INTO KHKPpsFaBelegePositionen (Mandant, BelID, BelPosID, RessourceTyp, RessourceNummer, RessourcenummerAp, Matchcode, Dimensionstext, Sollmenge)
+    VALUES (1, 4711, 1, 'AG', 'AG10', 'AP1', 'Zuschnitt', 'Platte 120 x 80', 10)
+INSERT INTO KHKPpsArbeitsgaenge (Mandant, Arbeitsgangnummer, Matchcode) VALUES (1, 'AG10', 'Zuschnitt')
+INSERT INTO KHKPpsStillstandsbegruendungen (Mandant, Stillstandnummer, Bezeichnung) VALUES (1, 'S1', 'Maschinenstoerung')
