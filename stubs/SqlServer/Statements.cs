@@ -138,11 +138,35 @@ namespace SqlServerStandIn
                     if (h != null) h.Name = named ? null : "";
                     return h;
                 }).ToList();
+                AggregateHints(seq, start, items, hints);
             }
             var r = Query(Text(Rewrite(seq)), hints);
             rowcount = r.rows.Count;
             if (r.cols.Count > 0) o.Rows(r.cols, r.rows);
             o.Count(nocount ? -1 : r.rows.Count, true);
+        }
+
+        // SUM/MIN/MAX/AVG(column) of a decimal or money column is decimal/money in SQL Server; SQLite declares no type for an
+        // aggregate, so the column's declared type is read from the same query with the bare column in the aggregate's place.
+        void AggregateHints(List<Node> seq, int start, List<List<Node>> items, List<Column> hints)
+        {
+            var agg = items.Take(hints.Count).Select(i => i.Count >= 2 && i[1].Paren && new[] { "sum", "min", "max", "avg" }.Contains(i[0].T.Text.ToLowerInvariant())
+                && i[1].Kids.Count > 0 && i[1].Kids.All(n => !n.Group && (n.T.IsName || n.Is(".")))).ToList();
+            if (!agg.Contains(true)) return;
+            var probe = new List<Node>(seq);
+            probe.RemoveRange(start, Join(items).Count);
+            probe.InsertRange(start, Join(items.Select((i, k) => k < agg.Count && agg[k] ? i[1].Kids : i).ToList()));
+            try
+            {
+                using (var cmd = Command("SELECT * FROM (" + Text(Rewrite(probe)) + ") LIMIT 0"))
+                using (var rd = cmd.ExecuteReader())
+                    for (int k = 0; k < agg.Count; k++)
+                    {
+                        var c = agg[k] ? TypeOf(null, DeclType(rd, k), new object[0]) : null;
+                        if (c != null && (c.Type == ColType.Decimal || c.Type == ColType.Money)) hints[k] = new Column(hints[k]?.Name, c.Type, c.Scale);
+                    }
+            }
+            catch (SqliteException) { }
         }
 
         // The column type a select item has in SQL Server where SQLite cannot tell (no declared column behind it).

@@ -45,3 +45,12 @@ INSERT INTO KHKPpsFaBelegePositionen (Mandant, BelID, BelPosID, RessourceTyp, Re
     VALUES (1, 4711, 1, 'AG', 'AG10', 'AP1', 'Zuschnitt', 'Platte 120 x 80', 10)
 INSERT INTO KHKPpsArbeitsgaenge (Mandant, Arbeitsgangnummer, Matchcode) VALUES (1, 'AG10', 'Zuschnitt')
 INSERT INTO KHKPpsStillstandsbegruendungen (Mandant, Stillstandnummer, Bezeichnung) VALUES (1, 'S1', 'Maschinenstoerung')
+-- production documents: asking the production order number at the start (property 49 FertigungsauftragIDAbfrageModus 1),
+-- origin of material (PpsLagerplatzFestlegen -1: order line and bin) and target of a finish report (PpsLagerplatzFestlegen 1: order and bin)
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, IstPPS, MengeAenderbarModus, IstLagerplatzAenderbar, MaxAnzahlPositionen, MaxMenge)
+    VALUES ('PA', 'PPS Auftrag', -1, 4, 2, 0, 0, -1, 0, -1, 1, -1, 99, 100000)
+INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 49, 'PA', 'FertigungsauftragIDAbfrageModus', '1', 0, 0)
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, IstPPS, PpsLagerplatzFestlegen)
+    VALUES ('PH', 'PPS Materialherkunft', -1, 4, 3, 0, 0, -1, 0, -1, -1)
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, IstPPS, PpsLagerplatzFestlegen)
+    VALUES ('PF', 'PPS Fertigmeldung Ziel', -1, 4, 4, 0, 0, -1, 0, -1, 1)
