@@ -22,6 +22,31 @@ namespace SqlServerStandIn
 
         static int applyCount;
 
+        // A function's rows as its SELECT returns them, and the SQL Server type of a column as the temp table declares it.
+        sealed class Capture : IOutput
+        {
+            public List<Column> cols = new List<Column>();
+            public List<object[]> rows = new List<object[]>();
+            public void Rows(IList<Column> columns, IList<object[]> r) { cols = columns.ToList(); rows = r.ToList(); }
+            public void Count(long count, bool select) { }
+            public void Message(string text) { }
+            public void Database(string now, string old) { }
+        }
+
+        static string Decl(Column c)
+        {
+            switch (c.Type)
+            {
+                case ColType.Decimal: return "decimal(38," + c.Scale + ")";
+                case ColType.NVarChar: return "nvarchar(4000)";
+                case ColType.NVarCharMax: return "nvarchar(max)";
+                case ColType.VarBinary: return "varbinary(8000)";
+                case ColType.VarBinaryMax: return "varbinary(max)";
+                case ColType.Guid: return "uniqueidentifier";
+                default: return c.Type.ToString().ToLowerInvariant();
+            }
+        }
+
         // Inline table-valued functions (CROSS/OUTER APPLY dbo.f(a, b) or FROM dbo.f(...)): SQLite has no lateral joins, so the
         // function's rows for each distinct argument tuple go into a temp table that the query joins on the arguments.
         List<string> Materialize(List<Node> seq)
@@ -52,11 +77,12 @@ namespace SqlServerStandIn
                 {
                     var saved = vars;
                     vars = Bind(fn.parms, tuple.Select(v => new Arg { Value = v }).ToList(), seq[f].T.Text);
-                    var res = Query(Translate(body), null);
+                    var res = new Capture();
+                    Select(body, res); // typed as a SELECT of its own (CONVERT/CAST, aggregates)
                     vars = saved;
                     if (!created)
                     {
-                        Run(Conn(), $"CREATE TEMP TABLE \"{table}\" ({string.Join(", ", Enumerable.Range(0, apply ? tuple.Length : 0).Select(i => "p" + i).Concat(res.cols.Select(c => "\"" + c.Name + "\"")))})");
+                        Run(Conn(), $"CREATE TEMP TABLE \"{table}\" ({string.Join(", ", Enumerable.Range(0, apply ? tuple.Length : 0).Select(i => "p" + i).Concat(res.cols.Select(c => "\"" + c.Name + "\" " + Decl(c))))})");
                         made.Add(table); created = true;
                     }
                     foreach (var row in res.rows)
@@ -120,7 +146,7 @@ namespace SqlServerStandIn
                 return;
             }
             List<Column> hints = null;
-            if (first == 0)
+            if (first == 0 || seq[0].Is("with"))
             {
                 // name = expr -> expr AS name; SQL Server leaves an expression without alias unnamed
                 items = items.Select(i => i.Count > 2 && i[0].T.IsName && i[1].Is("=") ? i.Skip(2).Concat(new[] { Word("AS"), i[0] }).ToList() : i).ToList();
