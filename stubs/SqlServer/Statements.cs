@@ -22,6 +22,31 @@ namespace SqlServerStandIn
 
         static int applyCount;
 
+        // A function's rows as its SELECT returns them, and the SQL Server type of a column as the temp table declares it.
+        sealed class Capture : IOutput
+        {
+            public List<Column> cols = new List<Column>();
+            public List<object[]> rows = new List<object[]>();
+            public void Rows(IList<Column> columns, IList<object[]> r) { cols = columns.ToList(); rows = r.ToList(); }
+            public void Count(long count, bool select) { }
+            public void Message(string text) { }
+            public void Database(string now, string old) { }
+        }
+
+        static string Decl(Column c)
+        {
+            switch (c.Type)
+            {
+                case ColType.Decimal: return "decimal(38," + c.Scale + ")";
+                case ColType.NVarChar: return "nvarchar(4000)";
+                case ColType.NVarCharMax: return "nvarchar(max)";
+                case ColType.VarBinary: return "varbinary(8000)";
+                case ColType.VarBinaryMax: return "varbinary(max)";
+                case ColType.Guid: return "uniqueidentifier";
+                default: return c.Type.ToString().ToLowerInvariant();
+            }
+        }
+
         // Inline table-valued functions (CROSS/OUTER APPLY dbo.f(a, b) or FROM dbo.f(...)): SQLite has no lateral joins, so the
         // function's rows for each distinct argument tuple go into a temp table that the query joins on the arguments.
         List<string> Materialize(List<Node> seq)
@@ -52,11 +77,12 @@ namespace SqlServerStandIn
                 {
                     var saved = vars;
                     vars = Bind(fn.parms, tuple.Select(v => new Arg { Value = v }).ToList(), seq[f].T.Text);
-                    var res = Query(Translate(body), null);
+                    var res = new Capture();
+                    Select(body, res); // typed as a SELECT of its own (CONVERT/CAST, aggregates)
                     vars = saved;
                     if (!created)
                     {
-                        Run(Conn(), $"CREATE TEMP TABLE \"{table}\" ({string.Join(", ", Enumerable.Range(0, apply ? tuple.Length : 0).Select(i => "p" + i).Concat(res.cols.Select(c => "\"" + c.Name + "\"")))})");
+                        Run(Conn(), $"CREATE TEMP TABLE \"{table}\" ({string.Join(", ", Enumerable.Range(0, apply ? tuple.Length : 0).Select(i => "p" + i).Concat(res.cols.Select(c => "\"" + c.Name + "\" " + Decl(c))))})");
                         made.Add(table); created = true;
                     }
                     foreach (var row in res.rows)
@@ -120,7 +146,7 @@ namespace SqlServerStandIn
                 return;
             }
             List<Column> hints = null;
-            if (first == 0)
+            if (first == 0 || seq[0].Is("with"))
             {
                 // name = expr -> expr AS name; SQL Server leaves an expression without alias unnamed
                 items = items.Select(i => i.Count > 2 && i[0].T.IsName && i[1].Is("=") ? i.Skip(2).Concat(new[] { Word("AS"), i[0] }).ToList() : i).ToList();
@@ -138,11 +164,35 @@ namespace SqlServerStandIn
                     if (h != null) h.Name = named ? null : "";
                     return h;
                 }).ToList();
+                AggregateHints(seq, start, items, hints);
             }
             var r = Query(Text(Rewrite(seq)), hints);
             rowcount = r.rows.Count;
             if (r.cols.Count > 0) o.Rows(r.cols, r.rows);
             o.Count(nocount ? -1 : r.rows.Count, true);
+        }
+
+        // SUM/MIN/MAX/AVG(column) of a decimal or money column is decimal/money in SQL Server; SQLite declares no type for an
+        // aggregate, so the column's declared type is read from the same query with the bare column in the aggregate's place.
+        void AggregateHints(List<Node> seq, int start, List<List<Node>> items, List<Column> hints)
+        {
+            var agg = items.Take(hints.Count).Select(i => i.Count >= 2 && i[1].Paren && new[] { "sum", "min", "max", "avg" }.Contains(i[0].T.Text.ToLowerInvariant())
+                && i[1].Kids.Count > 0 && i[1].Kids.All(n => !n.Group && (n.T.IsName || n.Is(".")))).ToList();
+            if (!agg.Contains(true)) return;
+            var probe = new List<Node>(seq);
+            probe.RemoveRange(start, Join(items).Count);
+            probe.InsertRange(start, Join(items.Select((i, k) => k < agg.Count && agg[k] ? i[1].Kids : i).ToList()));
+            try
+            {
+                using (var cmd = Command("SELECT * FROM (" + Text(Rewrite(probe)) + ") LIMIT 0"))
+                using (var rd = cmd.ExecuteReader())
+                    for (int k = 0; k < agg.Count; k++)
+                    {
+                        var c = agg[k] ? TypeOf(null, DeclType(rd, k), new object[0]) : null;
+                        if (c != null && (c.Type == ColType.Decimal || c.Type == ColType.Money)) hints[k] = new Column(hints[k]?.Name, c.Type, c.Scale);
+                    }
+            }
+            catch (SqliteException) { }
         }
 
         // The column type a select item has in SQL Server where SQLite cannot tell (no declared column behind it).

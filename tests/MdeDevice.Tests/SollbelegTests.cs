@@ -32,9 +32,10 @@ namespace MdeDevice.Tests
             Exec(server.ConnectionString("master"), "CREATE DATABASE MDE");
             string cs = server.ConnectionString("MDE");
             foreach (string script in new[] { "abaSync_abaMdeBelegerfassungCE35.sql", "abaMdeBelege.sql", "abaMdeGeraetDaten.sql", "abaEigenschaften.sql", "abaSync_Sollbelege.sql",
-                                              "abaMDEsp_GetSollBeleg.sql", "abaMDEsp_entschperrenSollBelege.sql",
-                                              "USysClassFields.sql", "KHKKontokorrent.sql", "KHKAdressen.sql" })
+                                              "abaMDEsp_GetSollBeleg.sql", "abaMDEsp_entschperrenSollBelege.sql" })
                 ServerProcedureTests.RunScript(cs, Path.Combine(bin, "SqlFiles", script));
+            foreach (string table in new[] { "USysClassFields.sql", "KHKKontokorrent.sql", "KHKAdressen.sql" })
+                ServerProcedureTests.RunScript(cs, Path.Combine(bin, "Tables", table));
             Exec(cs, "INSERT INTO KHKKontokorrent (Mandant, Kto, KtoArt, Matchcode, IstGesperrt) VALUES (1, '70001', 'K', 'Farbwerk Nord', 0)");
             Exec(cs, "INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ScanModus, SollbelegSperrModus)"
                 + " VALUES ('WES', 'Wareneingang Soll', -1, 1, 3, 3, 0, -1, -1, 1, -1, 0, 99, 100000, 3, 1)");

@@ -107,10 +107,10 @@ BEGIN
     -- device app versions for the self-update: the CAB file valid from GueltigVon to GueltigBis
     CREATE TABLE abaMdeGeraeteSetup (
         ID int NOT NULL,
-        CabMajor int NOT NULL,
-        CabMinor int NOT NULL,
-        CabBuild int NOT NULL,
-        CabRevision int NOT NULL,
+        CabMajor smallint NOT NULL,
+        CabMinor smallint NOT NULL,
+        CabBuild smallint NOT NULL,
+        CabRevision smallint NOT NULL,
         GueltigVon datetime NULL,
         GueltigBis datetime NULL,
         CabFile varbinary(max) NULL,
@@ -347,4 +347,10 @@ IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'K
 GO
 IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'abaMdeRueckMeldungen')
     INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'abaMdeRueckMeldungen', 0)
+GO
+IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'KHKMitarbeiter')
+    INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'KHKMitarbeiter', 0)
+GO
+IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'KHKPpsStillstandsbegruendungen')
+    INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'KHKPpsStillstandsbegruendungen', 0)
 GO

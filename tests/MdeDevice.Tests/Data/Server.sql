@@ -34,6 +34,32 @@ INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNumme
 INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5079, 'Deutsch', 'Beleg speichern?', 4, 32, 0)
 -- a new batch entered in the batch form: the form goes on only on Yes
 INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5069, 'Deutsch', '''{0}'' ist nicht vorhanden! Diese Charge wird für Artikel ''{1}'' neu angelegt.', 4, 32, 0)
+-- production: a PPS time capture document type (ZeitErfassungModus: the type opens the time capture, no document),
+-- employees (Meier is preselected for device user Lager1), production order 4711 with work step AG10 on line 1, a standstill reason
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, IstPPS, ZeitErfassungModus)
+    VALUES ('PZ', 'PPS Zeiterfassung', -1, 4, 1, 0, 0, -1, 0, -1, 1)
+INSERT INTO KHKMitarbeiter (Mandant, Nummer, Matchcode, UserName, Aktiv) VALUES (1, 'M1', 'Meier', 'Lager1', -1)
+INSERT INTO KHKMitarbeiter (Mandant, Nummer, Matchcode, UserName, Aktiv) VALUES (1, 'M2', 'Schulz', NULL, -1)
+INSERT INTO KHKPpsFaBelege (Mandant, BelID, Matchcode, Artikelnummer, Sollmenge, PlatzID, IstEingelastet) VALUES (1, 4711, 'Tisch 120', 'A100', 10, 1, -1)
+INSERT INTO KHKPpsFaBelegePositionen (Mandant, BelID, BelPosID, RessourceTyp, RessourceNummer, RessourcenummerAp, Matchcode, Dimensionstext, Sollmenge)
+    VALUES (1, 4711, 1, 'AG', 'AG10', 'AP1', 'Zuschnitt', 'Platte 120 x 80', 10)
+INSERT INTO KHKPpsArbeitsgaenge (Mandant, Arbeitsgangnummer, Matchcode) VALUES (1, 'AG10', 'Zuschnitt')
+INSERT INTO KHKPpsStillstandsbegruendungen (Mandant, Stillstandnummer, Bezeichnung) VALUES (1, 'S1', 'Maschinenstoerung')
+-- production documents: asking the production order number at the start (property 49 FertigungsauftragIDAbfrageModus 1),
+-- origin of material (PpsLagerplatzFestlegen -1: order line and bin) and target of a finish report (PpsLagerplatzFestlegen 1: order and bin)
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, IstPPS, MengeAenderbarModus, IstLagerplatzAenderbar, MaxAnzahlPositionen, MaxMenge)
+    VALUES ('PA', 'PPS Auftrag', -1, 4, 2, 0, 0, -1, 0, -1, 1, -1, 99, 100000)
+INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 49, 'PA', 'FertigungsauftragIDAbfrageModus', '1', 0, 0)
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, IstPPS, PpsLagerplatzFestlegen)
+    VALUES ('PH', 'PPS Materialherkunft', -1, 4, 3, 0, 0, -1, 0, -1, -1)
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, IstPPS, PpsLagerplatzFestlegen)
+    VALUES ('PF', 'PPS Fertigmeldung Ziel', -1, 4, 4, 0, 0, -1, 0, -1, 1)
+-- direct production (OnlineProduktionModus 2): the table T120 is made of 4 A100 per unit (the device books the resources of its bill of materials)
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, IstPPS, OnlineProduktionModus, MengeAenderbarModus, IstLagerplatzAenderbar, MaxAnzahlPositionen, MaxMenge)
+    VALUES ('PD', 'PPS Direktproduktion', -1, 4, 5, 0, 0, -1, 0, -1, 2, 1, -1, 99, 100000)
+INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit)
+    VALUES (1, 'T120', 'Tisch 120', 'Stk', 'Stk', 'Stk', 'Stk')
+INSERT INTO KHKArtikelStueckliste (Mandant, Stueckliste, Element, AuspraegungID, Menge, Sortierung) VALUES (1, 'T120', 'A100', 0, 4, 1)
 -- target documents: a goods receipt against a target document chosen offline from the device database (ScanModus 3),
 -- the same chosen live on the server with the document locked (ScanModus 1, lock mode 1),
 -- and a goods receipt that asks for its supplier (purchase document with recipient)
