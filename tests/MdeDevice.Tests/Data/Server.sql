@@ -86,3 +86,5 @@ INSERT INTO abaMdeBrowserFields (ID, [INDEX], FieldName, Caption, ColumnWidth) V
 -- the offline target type refuses more than a target position's maximum (tolerance check 1)
 UPDATE abaMDEBelegarten SET ToleranzPruefung = 1 WHERE Kennzeichen = 'WES'
 UPDATE abaMdeBelegePositionen SET MengeBasisMax = MengeBasis WHERE MachineID = 'ERP' AND MdeBelID = 9001
+-- a target document chosen live that has a live document in progress: continue it (Yes), start a new one (No) or cancel
+INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5329, 'Deutsch', 'Zu ''{0}'' gibt es einen Beleg in Bearbeitung. Fortsetzen?', 3, 32, 0)
