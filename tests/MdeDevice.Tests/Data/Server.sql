@@ -34,3 +34,6 @@ INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNumme
 INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5079, 'Deutsch', 'Beleg speichern?', 4, 32, 0)
 -- a new batch entered in the batch form: the form goes on only on Yes
 INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5069, 'Deutsch', '''{0}'' ist nicht vorhanden! Diese Charge wird für Artikel ''{1}'' neu angelegt.', 4, 32, 0)
+-- an article with serial-number duty (Nachweispflicht 1): its scan opens the serial-number form
+INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit, Nachweispflicht)
+    VALUES (1, 'S300', 'Akkuschrauber', 'Stk', 'Stk', 'Stk', 'Stk', 1)
