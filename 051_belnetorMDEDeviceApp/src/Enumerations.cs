@@ -124,7 +124,8 @@ namespace belnetor.MDE.Device.App
             public const int KopfEingabe = 0;
         }
 
-        public enum FreigabeStatus
+        // stored in smallint columns (abaPaletten, KHKChargen), which the app unboxes straight into this type
+        public enum FreigabeStatus : short
         {
             Gesperrt = 2,
             Ungeprueft = 0,

@@ -76,16 +76,19 @@ GO
 IF OBJECT_ID('abaMDEsp_getPalettenBestand') IS NOT NULL
     DROP PROCEDURE abaMDEsp_getPalettenBestand
 GO
--- Stock of an article on the active pallets (per pallet, bin and batch) in the given quantity kind.
+-- Stock of an article on the active pallets in stock, per bin (LagerplatzID, its Kurzbezeichnung, Menge as the
+-- device's stock dialog lists them) in the given quantity kind.
 CREATE PROCEDURE abaMDEsp_getPalettenBestand @artikelnummer nvarchar(50), @mandant smallint, @mengeArt smallint, @auspraegungID int
 AS
 BEGIN
-    SELECT p.Versandeinheit, p.LagerplatzID, pp.Charge, pp.Menge
+    SELECT p.LagerplatzID, l.Kurzbezeichnung, CONVERT(decimal(21,6), SUM(pp.Menge)) AS Menge
     FROM abaPaletten p
     JOIN abaPalettenPos pp ON pp.Mandant = p.Mandant AND pp.Versandeinheit = p.Versandeinheit AND pp.Belegjahr = p.Belegjahr
-    WHERE p.Mandant = @mandant AND p.Aktiv = -1 AND pp.Artikelnummer = @artikelnummer
+    LEFT JOIN KHKLagerplaetze l ON l.Mandant = p.Mandant AND l.PlatzID = p.LagerplatzID
+    WHERE p.Mandant = @mandant AND p.Aktiv = -1 AND p.IstInBestand = -1 AND pp.Artikelnummer = @artikelnummer
       AND pp.AuspraegungID = @auspraegungID AND pp.Mengeart = @mengeArt
-    ORDER BY p.Versandeinheit
+    GROUP BY p.LagerplatzID, l.Kurzbezeichnung
+    ORDER BY p.LagerplatzID
 END
 GO
 IF OBJECT_ID('abaMDEsp_setBelegLivePosiIndex') IS NOT NULL

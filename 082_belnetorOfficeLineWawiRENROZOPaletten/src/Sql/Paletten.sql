@@ -254,3 +254,29 @@ CREATE TABLE abaEtikettenConfig (
     PRIMARY KEY (Mandant, Artikelnummer, AuspraegungID, Kto, Name)
 )
 GO
+-- Serial numbers of a pallet line (the handheld app reads Seriennummer, its offline save writes Tag).
+CREATE TABLE abaPalettenPosSerienNr (
+    Mandant smallint NOT NULL,
+    Versandeinheit bigint NOT NULL,
+    Belegjahr smallint NOT NULL,
+    StID int NOT NULL,
+    Seriennummer varchar(50) NULL,
+    Tag varchar(50) NULL
+)
+GO
+-- Load carrier of a pallet with its measures (handheld app, 051).
+CREATE TABLE abaPalettenLadungstraeger (
+    Mandant smallint NOT NULL,
+    Versandeinheit bigint NOT NULL,
+    BelegJahr smallint NOT NULL,
+    Ladungstraeger varchar(20) NULL,
+    Laenge decimal(21,6) NULL,
+    Breite decimal(21,6) NULL,
+    Hoehe decimal(21,6) NULL,
+    Gewicht decimal(21,6) NULL,
+    Lademeter decimal(21,6) NULL,
+    GewichtsFaktor decimal(21,6) NULL,
+    Artikelnummer varchar(50) NULL,
+    PRIMARY KEY (Mandant, Versandeinheit, BelegJahr)
+)
+GO

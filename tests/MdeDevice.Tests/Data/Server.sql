@@ -37,3 +37,9 @@ INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES
 -- an article with serial-number duty (Nachweispflicht 1): its scan opens the serial-number form
 INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit, Nachweispflicht)
     VALUES (1, 'S300', 'Akkuschrauber', 'Stk', 'Stk', 'Stk', 'Stk', 1)
+-- a pallet in stock on bin 1 (NVE 340012340000000015, scanned as 00340012340000000015) with 20 pieces of A100
+INSERT INTO abaPaletten (Mandant, Versandeinheit, Belegjahr, PalID, Aktiv, IstGeloescht, LagerplatzID, IstInBestand, FreigabeStatus, IstFreigegeben, Nettogewicht, Bruttogewicht, IstAnbruchPalette, IstScanVerarbeitet, AktuelleInventurBelegID, ProdAuftragNr)
+    VALUES (1, 340012340000000015, 2026, 1, -1, 0, 1, -1, 1, -1, 20, 25, 0, 0, 0, 0)
+INSERT INTO abaPalettenPos (Mandant, Versandeinheit, Belegjahr, StID, ReferenzStID, ReferenzBelPosStID, StuecklistenTyp, StuecklistenAndruck, Artikelnummer, AuspraegungID, Bezeichnung1, Bezeichnung2, Menge, MengeBasis, MengeBasisEinheit, MengeBasisNKS,
+    MengeHandelseinheiten, MEHandelseinheit, MengeartHandelseinheit, MengeHandelseinheitUmrechnung, MengeVKNKS, MengeEKNKS, MengeLagerNKS, MengeVPNKS, MengeVKUmrechnung, MengeEKUmrechnung, MengeVPUmrechnung, MengeLagerUmrechnung)
+    VALUES (1, 340012340000000015, 2026, 1, 0, 0, 0, 0, 'A100', 0, 'Schraube M8', '', 20, 20, 'Stk', 0, 20, 'Stk', 0, 1, 0, 0, 0, 0, 1, 1, 1, 1)

@@ -1,0 +1,71 @@
+using System;
+using System.Data.SqlClient;
+using System.IO;
+using belnetor.MDE.Device.App;
+using SqlServerStandIn;
+using Xunit;
+
+namespace MdeDevice.Tests
+{
+    /// <summary>Pallets: a scanned NVE is found offline in the device database the server builds (pallet tables synced from 082's definitions).</summary>
+    [Collection("device folder")]
+    public class PalletTests
+    {
+        [Fact]
+        public void AScannedNveLoadsThePalletWithItsArticleFromTheDeviceDatabase()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+            using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
+            {
+                string bin = Path.GetDirectoryName(typeof(PalletTests).Assembly.Location);
+                string cs = server.ConnectionString("MDE");
+                using (var con = new SqlConnection(server.ConnectionString("master"))) { con.Open(); new SqlCommand("CREATE DATABASE MDE", con).ExecuteNonQuery(); }
+                foreach (string script in new[] { "abaSync_abaMdeBelegerfassungCE35.sql", "abaMdeGeraetDaten.sql", "abaSync_Paletten.sql", "KHKArtikel.sql", "KHKChargen.sql", "Paletten.sql" })
+                    ServerProcedureTests.RunScript(cs, Path.Combine(bin, "SqlFiles", script));
+
+                using (var con = new SqlConnection(cs))
+                {
+                    con.Open();
+                    new SqlCommand("INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit) VALUES (1, 'A100', 'Schraube M8', 'Stk', 'Stk', 'Stk', 'Stk')", con).ExecuteNonQuery();
+                    new SqlCommand("INSERT INTO abaPaletten (Mandant, Versandeinheit, Belegjahr, PalID, LagerplatzID, IstInBestand, FreigabeStatus) VALUES (1, 340012340000000015, 2026, 1, 1, -1, 1)", con).ExecuteNonQuery();
+                    new SqlCommand("INSERT INTO abaPalettenPos (Mandant, Versandeinheit, Belegjahr, StID, Artikelnummer, Menge, MengeBasis, MengeBasisNKS, MengeVKNKS, MengeEKNKS, MengeLagerNKS, MengeVPNKS, MengeVKUmrechnung, MengeEKUmrechnung, MengeVPUmrechnung, MengeLagerUmrechnung, MengeHandelseinheiten, MengeHandelseinheitUmrechnung, MengeartHandelseinheit, ReferenzBelPosStID, ReferenzStID, StuecklistenTyp, StuecklistenAndruck)"
+                        + " VALUES (1, 340012340000000015, 2026, 1, 'A100', 20, 20, 0, 0, 0, 0, 0, 1, 1, 1, 1, 20, 1, 0, 0, 0, 0, 0)", con).ExecuteNonQuery();
+                }
+
+                Konfigurator konfigurator = new Konfigurator();
+                konfigurator.DataBasePath = folder.CreateDatabase("mde.sdf", "Local.sql");
+                konfigurator.Settings.Online = false;
+                DBManager db = new DBManager(konfigurator);
+                db.OpenConnectionCE();
+                using (var con = new SqlConnection(cs))
+                using (var cmd = new SqlCommand("EXEC abaMDEsp_getScriptCreateTables", con))
+                {
+                    con.Open();
+                    using (SqlDataReader r = cmd.ExecuteReader())
+                        while (r.Read())
+                            if (Convert.ToString(r[0]).StartsWith("CREATE TABLE [abaPaletten") || Convert.ToString(r[0]).StartsWith("CREATE TABLE [KHKArtikel]") || Convert.ToString(r[0]).StartsWith("CREATE TABLE [KHKChargen]"))
+                                db.ExecuteNonQueryCE(Convert.ToString(r[0]), false);
+                    // the rows as the device database's rebuild copies them
+                    foreach (string table in new[] { "KHKArtikel", "abaPaletten", "abaPalettenPos" })
+                        using (var inserts = new SqlCommand("EXEC abaGetInserts @tableName, ''", con))
+                        {
+                            inserts.Parameters.AddWithValue("@tableName", table);
+                            using (SqlDataReader r = inserts.ExecuteReader())
+                                while (r.Read())
+                                    db.ExecuteNonQueryCE(Convert.ToString(r[0]), false);
+                        }
+                }
+
+                Mandant mandant = new Mandant(1, 2026, db);
+                Palette palette = new Palette(mandant, db, new Tools(db, 1), new belnetor.MDE.Device.App.Session(db, mandant, null, null));
+                palette.ReadPaletteFromDB2(long.Parse(new NVEParser("00340012340000000015").sNVE), 0);
+
+                Assert.True(palette.IsInitialize);
+                Assert.Equal(Enumerations.FreigabeStatus.Freigegeben, palette.FreigabeStatus);
+                Assert.Equal("A100", palette.MasterPosition.Artikel.Artikelnummer);
+                db.CloseConnection();
+                SqlConnection.ClearAllPools();
+            }
+        }
+    }
+}
