@@ -43,13 +43,3 @@ INSERT INTO abaPaletten (Mandant, Versandeinheit, Belegjahr, PalID, Aktiv, IstGe
 INSERT INTO abaPalettenPos (Mandant, Versandeinheit, Belegjahr, StID, ReferenzStID, ReferenzBelPosStID, StuecklistenTyp, StuecklistenAndruck, Artikelnummer, AuspraegungID, Bezeichnung1, Bezeichnung2, Menge, MengeBasis, MengeBasisEinheit, MengeBasisNKS,
     MengeHandelseinheiten, MEHandelseinheit, MengeartHandelseinheit, MengeHandelseinheitUmrechnung, MengeVKNKS, MengeEKNKS, MengeLagerNKS, MengeVPNKS, MengeVKUmrechnung, MengeEKUmrechnung, MengeVPUmrechnung, MengeLagerUmrechnung)
     VALUES (1, 340012340000000015, 2026, 1, 0, 0, 0, 0, 'A100', 0, 'Schraube M8', '', 20, 20, 'Stk', 0, 20, 'Stk', 0, 1, 0, 0, 0, 0, 1, 1, 1, 1)
--- scale 1 of the company: the scale simulator (stubs/Waage) on port 4001
-INSERT INTO abaWaage (WaageId, Mandant, Waage, IPAdresse, Port) VALUES (1, 1, 'Waage 1', '127.0.0.1', 4001)
--- an article sold by weight (kg, three decimals): its quantity comes from the scale
-INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit, DezimalstellenBasis, DezimalstellenLager, DezimalstellenVK)
-    VALUES (1, 'W400', 'Granulat lose', 'kg', 'kg', 'kg', 'kg', 3, 3, 3)
--- goods receipt by weight (third entry): with packages (document-type property 4, MitColli) a weight code scanned into
--- the quantity field opens the weight form
-INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge)
-    VALUES ('GW', 'Wareneingang Gewicht', -1, 1, 3, 3, 0, -1, 0, 1, -1, 0, 99, 100000)
-INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 4, 'GW', 'MitColli', '1', 0, 0)
