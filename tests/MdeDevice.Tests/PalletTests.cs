@@ -20,8 +20,8 @@ namespace MdeDevice.Tests
                 string bin = Path.GetDirectoryName(typeof(PalletTests).Assembly.Location);
                 string cs = server.ConnectionString("MDE");
                 using (var con = new SqlConnection(server.ConnectionString("master"))) { con.Open(); new SqlCommand("CREATE DATABASE MDE", con).ExecuteNonQuery(); }
-                foreach (string script in new[] { "abaSync_abaMdeBelegerfassungCE35.sql", "abaMdeGeraetDaten.sql", "abaSync_Paletten.sql", "KHKArtikel.sql", "KHKChargen.sql", "Paletten.sql" })
-                    ServerProcedureTests.RunScript(cs, Path.Combine(bin, "SqlFiles", script));
+                foreach (string script in new[] { "SqlFiles/abaSync_abaMdeBelegerfassungCE35.sql", "SqlFiles/abaMdeGeraetDaten.sql", "SqlFiles/abaSync_Paletten.sql", "Tables/KHKArtikel.sql", "Tables/KHKChargen.sql", "SqlFiles/Paletten.sql" })
+                    ServerProcedureTests.RunScript(cs, Path.Combine(bin, script));
 
                 using (var con = new SqlConnection(cs))
                 {
