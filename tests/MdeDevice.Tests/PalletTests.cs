@@ -7,7 +7,7 @@ using Xunit;
 
 namespace MdeDevice.Tests
 {
-    /// <summary>Pallets: a scanned NVE is found offline in the device database the server builds (pallet tables synced from 082's definitions).</summary>
+    /// <summary>Pallets: a scanned NVE is found offline in the device database the server builds (pallet tables synced from 082's definitions), online on the server.</summary>
     [Collection("device folder")]
     public class PalletTests
     {
@@ -20,7 +20,7 @@ namespace MdeDevice.Tests
                 string bin = Path.GetDirectoryName(typeof(PalletTests).Assembly.Location);
                 string cs = server.ConnectionString("MDE");
                 using (var con = new SqlConnection(server.ConnectionString("master"))) { con.Open(); new SqlCommand("CREATE DATABASE MDE", con).ExecuteNonQuery(); }
-                foreach (string script in new[] { "SqlFiles/abaSync_abaMdeBelegerfassungCE35.sql", "SqlFiles/abaMdeGeraetDaten.sql", "SqlFiles/abaSync_Paletten.sql", "Tables/KHKArtikel.sql", "Tables/KHKChargen.sql", "SqlFiles/Paletten.sql" })
+                foreach (string script in new[] { "SqlFiles/abaSync_abaMdeBelegerfassungCE35.sql", "SqlFiles/abaMdeGeraetDaten.sql", "SqlFiles/abaSync_Paletten.sql", "Tables/KHKArtikel.sql", "Tables/KHKChargen.sql", "SqlFiles/Paletten.sql", "SqlFiles/abaMDEsp_getPalette.sql" })
                     ServerProcedureTests.RunScript(cs, Path.Combine(bin, script));
 
                 using (var con = new SqlConnection(cs))
@@ -62,6 +62,19 @@ namespace MdeDevice.Tests
 
                 Assert.True(palette.IsInitialize);
                 Assert.Equal(Enumerations.FreigabeStatus.Freigegeben, palette.FreigabeStatus);
+                Assert.Equal("A100", palette.MasterPosition.Artikel.Artikelnummer);
+                Assert.Equal(1, palette.LagerPlatzID);
+
+                // online the pallet is read live from the server (moved to bin 2 there after the device database was built)
+                using (var con = new SqlConnection(cs)) { con.Open(); new SqlCommand("UPDATE abaPaletten SET LagerplatzID = 2", con).ExecuteNonQuery(); }
+                konfigurator.Settings.Online = true;
+                konfigurator.Server = "127.0.0.1," + server.Port;
+                konfigurator.ServerDatabase = "MDE";
+                konfigurator.ServerLogin = "sa";
+                palette = new Palette(mandant, db, new Tools(db, 1), new belnetor.MDE.Device.App.Session(db, mandant, null, null));
+                palette.ReadPaletteFromDB2(340012340000000015, 0);
+                Assert.True(palette.IsInitialize);
+                Assert.Equal(2, palette.LagerPlatzID);
                 Assert.Equal("A100", palette.MasterPosition.Artikel.Artikelnummer);
                 db.CloseConnection();
                 SqlConnection.ClearAllPools();
