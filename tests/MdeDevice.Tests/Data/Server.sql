@@ -69,3 +69,7 @@ INSERT INTO abaPaletten (Mandant, Versandeinheit, Belegjahr, PalID, Aktiv, IstGe
 INSERT INTO abaPalettenPos (Mandant, Versandeinheit, Belegjahr, StID, ReferenzStID, ReferenzBelPosStID, StuecklistenTyp, StuecklistenAndruck, Artikelnummer, AuspraegungID, Bezeichnung1, Bezeichnung2, Menge, MengeBasis, MengeBasisEinheit, MengeBasisNKS,
     MengeHandelseinheiten, MEHandelseinheit, MengeartHandelseinheit, MengeHandelseinheitUmrechnung, MengeVKNKS, MengeEKNKS, MengeLagerNKS, MengeVPNKS, MengeVKUmrechnung, MengeEKUmrechnung, MengeVPUmrechnung, MengeLagerUmrechnung)
     VALUES (1, 340012340000000015, 2026, 1, 0, 0, 0, 0, 'A100', 0, 'Schraube M8', '', 20, 20, 'Stk', 0, 20, 'Stk', 0, 1, 0, 0, 0, 0, 1, 1, 1, 1)
+-- pallet receipt (special documents, first entry) that takes pallets not in the pallet tables (NichtVorhandenePalettenZulaessig):
+-- a scanned NVE of a foreign pallet becomes a pallet position with its NVE
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, NichtVorhandenePalettenZulaessig)
+    VALUES ('PE', 'Paletteneingang', -1, 6, 1, 3, 0, -1, 0, 1, -1, 0, 99, 100000, -1)
