@@ -73,3 +73,6 @@ INSERT INTO abaPalettenPos (Mandant, Versandeinheit, Belegjahr, StID, ReferenzSt
 -- a scanned NVE of a foreign pallet becomes a pallet position with its NVE
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, NichtVorhandenePalettenZulaessig)
     VALUES ('PE', 'Paletteneingang', -1, 6, 1, 3, 0, -1, 0, 1, -1, 0, 99, 100000, -1)
+-- GS1-128 serial number (AI 21) and the GTIN of S300: 010400000000002621SN-9 in the article field gives S300 with serial number SN-9
+INSERT INTO abaAiSchemaDetails (AiSchemaID, AI, Bezeichnung, Kurzbezeichnung, BezeichnerLaenge, Datenlaenge, VariableDatenlaenge) VALUES (1, '21', 'Seriennummer', 'SN', 2, 20, -1)
+INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNummer) VALUES (1, 'S300', 0, '04000000000026')
