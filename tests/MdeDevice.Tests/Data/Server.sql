@@ -88,3 +88,19 @@ UPDATE abaMDEBelegarten SET ToleranzPruefung = 1 WHERE Kennzeichen = 'WES'
 UPDATE abaMdeBelegePositionen SET MengeBasisMax = MengeBasis WHERE MachineID = 'ERP' AND MdeBelID = 9001
 -- a target document chosen live that has a live document in progress: continue it (Yes), start a new one (No) or cancel
 INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5329, 'Deutsch', 'Zu ''{0}'' gibt es einen Beleg in Bearbeitung. Fortsetzen?', 3, 32, 0)
+-- an article with serial-number duty (Nachweispflicht 1): its scan opens the serial-number form
+INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit, Nachweispflicht)
+    VALUES (1, 'S300', 'Akkuschrauber', 'Stk', 'Stk', 'Stk', 'Stk', 1)
+-- a pallet in stock on bin 1 (NVE 340012340000000015, scanned as 00340012340000000015) with 20 pieces of A100
+INSERT INTO abaPaletten (Mandant, Versandeinheit, Belegjahr, PalID, Aktiv, IstGeloescht, LagerplatzID, IstInBestand, FreigabeStatus, IstFreigegeben, Nettogewicht, Bruttogewicht, IstAnbruchPalette, IstScanVerarbeitet, AktuelleInventurBelegID, ProdAuftragNr)
+    VALUES (1, 340012340000000015, 2026, 1, -1, 0, 1, -1, 1, -1, 20, 25, 0, 0, 0, 0)
+INSERT INTO abaPalettenPos (Mandant, Versandeinheit, Belegjahr, StID, ReferenzStID, ReferenzBelPosStID, StuecklistenTyp, StuecklistenAndruck, Artikelnummer, AuspraegungID, Bezeichnung1, Bezeichnung2, Menge, MengeBasis, MengeBasisEinheit, MengeBasisNKS,
+    MengeHandelseinheiten, MEHandelseinheit, MengeartHandelseinheit, MengeHandelseinheitUmrechnung, MengeVKNKS, MengeEKNKS, MengeLagerNKS, MengeVPNKS, MengeVKUmrechnung, MengeEKUmrechnung, MengeVPUmrechnung, MengeLagerUmrechnung)
+    VALUES (1, 340012340000000015, 2026, 1, 0, 0, 0, 0, 'A100', 0, 'Schraube M8', '', 20, 20, 'Stk', 0, 20, 'Stk', 0, 1, 0, 0, 0, 0, 1, 1, 1, 1)
+-- pallet receipt (special documents, first entry) that takes pallets not in the pallet tables (NichtVorhandenePalettenZulaessig):
+-- a scanned NVE of a foreign pallet becomes a pallet position with its NVE
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, NichtVorhandenePalettenZulaessig)
+    VALUES ('PE', 'Paletteneingang', -1, 6, 1, 3, 0, -1, 0, 1, -1, 0, 99, 100000, -1)
+-- GS1-128 serial number (AI 21) and the GTIN of S300: 010400000000002621SN-9 in the article field gives S300 with serial number SN-9
+INSERT INTO abaAiSchemaDetails (AiSchemaID, AI, Bezeichnung, Kurzbezeichnung, BezeichnerLaenge, Datenlaenge, VariableDatenlaenge) VALUES (1, '21', 'Seriennummer', 'SN', 2, 20, -1)
+INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNummer) VALUES (1, 'S300', 0, '04000000000026')
