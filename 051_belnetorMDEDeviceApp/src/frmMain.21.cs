@@ -173,8 +173,9 @@ namespace belnetor.MDE.Device.App
 
 			// Validation is skipped unless the focus moved to the article, quantity or
 			// new-position control or to the form itself, so switching to other controls does not
-			// trigger location lookups.
-			if (txtPosArtikel.Focused == false & txtPosMenge.Focused == false & btnPosNeu.Focused == false & this.Focused == false)
+			// trigger location lookups. Mono raises Validating while the bin field still holds the
+			// focus (before the target control gets it), so that state counts as a move as well.
+			if (txtPosArtikel.Focused == false & txtPosMenge.Focused == false & btnPosNeu.Focused == false & this.Focused == false & txtPosLagerplatz.Focused == false)
 				return;
 			_aktuelleLagerplatzId = 0;
 

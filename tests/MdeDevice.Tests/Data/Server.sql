@@ -60,3 +60,18 @@ INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, An
 INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit)
     VALUES (1, 'T120', 'Tisch 120', 'Stk', 'Stk', 'Stk', 'Stk')
 INSERT INTO KHKArtikelStueckliste (Mandant, Stueckliste, Element, AuspraegungID, Menge, Sortierung) VALUES (1, 'T120', 'A100', 0, 4, 1)
+-- stock lookup and bin checks: a removal document type (Lager area) counting in sales units (MengeArt 1 VK) whose stock lookup
+-- lists the article's stock per bin (IstLagerBestandAnzeigeDialog 6), bins of store L09 forbidden (property 38);
+-- C300 is kept in pieces and sold in packs of 100 with stock on bins 1 and 2 and an order number at its supplier;
+-- bin 3 is blocked, bin 4 blocked for stocktaking, bin 9 lies in the forbidden store
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge)
+    VALUES ('EN', 'Entnahme', -1, 3, 1, 1, 1, -1, 0, 1, -1, 6, 99, 100000)
+INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 38, 'EN', 'VerboteneLagerorte', 'L09', 0, 0)
+INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit, UmrechnungsfaktorVK)
+    VALUES (1, 'C300', 'Kabelbinder', 'Stk', 'Stk', 'Pak', 'Pak', 100)
+INSERT INTO KHKArtikelLieferant (Mandant, Artikelnummer, AuspraegungID, Lieferant, Bestellnummer) VALUES (1, 'C300', 0, 'K100', 'KB-4711')
+INSERT INTO KHKLagerplatzbestaende (Mandant, Artikelnummer, AuspraegungID, PlatzID, Bestand) VALUES (1, 'C300', 0, 1, 500), (1, 'C300', 0, 2, 300)
+INSERT INTO KHKLagerorte (Mandant, Lagerkennung, Bezeichnung) VALUES (1, 'L09', 'Quarantaene')
+INSERT INTO KHKLagerplaetze (Mandant, PlatzID, Lagerkennung, Kurzbezeichnung, IstGesperrt) VALUES (1, 3, 'L01', 'Regal 3', -1)
+INSERT INTO KHKLagerplaetze (Mandant, PlatzID, Lagerkennung, Kurzbezeichnung, IstGesperrtInventur) VALUES (1, 4, 'L01', 'Regal 4', -1)
+INSERT INTO KHKLagerplaetze (Mandant, PlatzID, Lagerkennung, Kurzbezeichnung) VALUES (1, 9, 'L09', 'Q 1')
