@@ -106,7 +106,7 @@ namespace MdeDevice.Tests
         }
 
         /// <summary>Database MDE on the server, made from scripts of the test output.</summary>
-        static string Database(Server server, params string[] scripts)
+        internal static string Database(Server server, params string[] scripts)
         {
             string bin = Path.GetDirectoryName(typeof(PpsTimeCaptureTests).Assembly.Location);
             using (var con = new SqlConnection(server.ConnectionString("master"))) { con.Open(); new SqlCommand("CREATE DATABASE MDE", con).ExecuteNonQuery(); }
