@@ -34,8 +34,8 @@ namespace belnetor.MDE.Device.App
 
         public static class ArtikelZuLagerplatzMode
         {
-            public const int MitArtikelLagerplatz = 0;
-            public const int MitPalettenLagerplatz = 1;
+            public const int MitArtikelLagerplatz = 1;
+            public const int MitPalettenLagerplatz = 2;
         }
 
         public static class BelegArt_AenderbarModus
@@ -45,8 +45,8 @@ namespace belnetor.MDE.Device.App
 
         public static class BelegArt_ArtikelZuLagerplatzModus
         {
-            public const int Artikel = 0;
-            public const int PalettenZuArtikel = 1;
+            public const int Artikel = 1;
+            public const int PalettenZuArtikel = 2;
         }
 
         public static class BelegArt_Chargenpflicht

@@ -168,6 +168,19 @@ namespace SqlServerStandIn
             }
         }
 
+        // (SELECT ...) UNION (SELECT ...) ORDER BY ...: SQLite takes the members of a compound SELECT without parentheses.
+        static List<Tok> Unparen(List<Tok> t)
+        {
+            var r = new List<Tok>(); var drop = new Stack<bool>();
+            for (int k = 0; k < t.Count; k++)
+            {
+                if (t[k].Is("(")) { bool member = drop.Count == 0 && k + 1 < t.Count && t[k + 1].Is("select"); drop.Push(member); if (member) continue; }
+                else if (t[k].Is(")") && drop.Count > 0 && drop.Pop()) continue;
+                r.Add(t[k]);
+            }
+            return r;
+        }
+
         bool Cond(List<Tok> cond) => Convert.ToInt64(Scalar("SELECT CASE WHEN " + Translate(cond) + " THEN 1 ELSE 0 END") ?? 0L) != 0;
 
         void ExecSimple(List<Tok> t, IOutput o)
@@ -176,6 +189,7 @@ namespace SqlServerStandIn
             switch (w0)
             {
                 case "select": case "with": Select(t, o); return;
+                case "(": Select(Unparen(t), o); return;
                 case "insert": case "update": case "delete": case "merge": Dml(t, o); return;
                 case "declare": Declare(t); return;
                 case "set": Set(t); return;

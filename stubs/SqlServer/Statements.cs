@@ -182,6 +182,9 @@ namespace SqlServerStandIn
             var probe = new List<Node>(seq);
             probe.RemoveRange(start, Join(items).Count);
             probe.InsertRange(start, Join(items.Select((i, k) => k < agg.Count && agg[k] ? i[1].Kids : i).ToList()));
+            // a compound SELECT declares no column types: its first member is probed
+            int member = probe.FindIndex(start, n => n.Is("union") || n.Is("except") || n.Is("intersect"));
+            if (member > 0) probe.RemoveRange(member, probe.Count - member);
             try
             {
                 using (var cmd = Command("SELECT * FROM (" + Text(Rewrite(probe)) + ") LIMIT 0"))

@@ -172,7 +172,7 @@ namespace SqlServerStandIn
         List<Tok> Until(bool cond, Tok first = null)
         {
             var r = new List<Tok>();
-            int depth = 0;
+            int depth = first != null && first.Is("(") ? 1 : 0; // (SELECT ...) UNION (SELECT ...): the first member's parenthesis is open
             string kind = first?.Text.ToLowerInvariant();
             bool sawValues = false, sawSet = false, sawSelect = false;
             for (; i < t.Count; i++)

@@ -75,3 +75,9 @@ INSERT INTO KHKLagerorte (Mandant, Lagerkennung, Bezeichnung) VALUES (1, 'L09', 
 INSERT INTO KHKLagerplaetze (Mandant, PlatzID, Lagerkennung, Kurzbezeichnung, IstGesperrt) VALUES (1, 3, 'L01', 'Regal 3', -1)
 INSERT INTO KHKLagerplaetze (Mandant, PlatzID, Lagerkennung, Kurzbezeichnung, IstGesperrtInventur) VALUES (1, 4, 'L01', 'Regal 4', -1)
 INSERT INTO KHKLagerplaetze (Mandant, PlatzID, Lagerkennung, Kurzbezeichnung) VALUES (1, 9, 'L09', 'Q 1')
+-- online, a bin entered in the removal lists the articles stocked there (property 53 MitLagerplatzauskunft 1: show);
+-- a second removal type makes the position from the bin's article (ArtikelZuLagerplatzModus 1); C300's variant row
+INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 53, 'EN', 'MitLagerplatzauskunft', '1', 0, 0)
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ArtikelZuLagerplatzModus)
+    VALUES ('EP', 'Entnahme je Lagerplatz', -1, 3, 2, 1, 0, -1, 0, 1, -1, 6, 99, 100000, 1)
+INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID) VALUES (1, 'C300', 0)

@@ -6,5 +6,6 @@ CREATE TABLE KHKArtikelVarianten (
     EANNummer varchar(20) NULL,
     Hauptlieferant varchar(20) NULL,
     LetzterLieferant varchar(20) NULL,
+    Verfuegbarkeit smallint NULL,
     PRIMARY KEY (Mandant, Artikelnummer, AuspraegungID)
 )

@@ -5,5 +5,6 @@ CREATE TABLE KHKLagerplatzbestaende (
     AuspraegungID int NOT NULL DEFAULT 0,
     PlatzID int NOT NULL,
     Bestand decimal(21,6) NOT NULL DEFAULT 0,
+    IDSchwebendeBuchung int NULL,
     PRIMARY KEY (Mandant, Artikelnummer, AuspraegungID, PlatzID)
 )
