@@ -81,3 +81,7 @@ INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, W
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ArtikelZuLagerplatzModus)
     VALUES ('EP', 'Entnahme je Lagerplatz', -1, 3, 2, 1, 0, -1, 0, 1, -1, 6, 99, 100000, 1)
 INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID) VALUES (1, 'C300', 0)
+-- quantity not changeable (MengeAenderbarModus 0): entering a bin makes the position of its article (ArtikelZuLagerplatzModus 1)
+-- with the bin's whole stock as the fixed quantity (IstLagerBestandAnzeigeInMengeFeld)
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, IstLagerBestandAnzeigeInMengeFeld, MaxAnzahlPositionen, MaxMenge, ArtikelZuLagerplatzModus)
+    VALUES ('EF', 'Entnahme Platz leeren', -1, 3, 3, 1, 0, -1, 0, 0, -1, 6, -1, 99, 100000, 1)
