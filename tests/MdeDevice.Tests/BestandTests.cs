@@ -2,6 +2,7 @@ using System;
 using System.Data;
 using System.Data.SqlClient;
 using System.IO;
+using System.Reflection;
 using System.Runtime.Serialization;
 using belnetor.MDE.Device.App;
 using SqlServerStandIn;
@@ -15,6 +16,9 @@ namespace MdeDevice.Tests
     public class BestandTests
     {
         const string Rows = "INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, UmrechnungsfaktorVK) VALUES (1, 'C300', 'Kabelbinder', 'Stk', 'Stk', 'Pak', 100)"
+            + " INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Chargenpflicht, PlatzID) VALUES (1, 'B200', 'Farbe weiss', 1, 1)"
+            + " INSERT INTO KHKChargen (Mandant, Artikel, AuspraegungID, Charge, Verfallsdatum, FreigabeStatus, Bestand) VALUES (1, 'B200', 0, 'CH-02', '2027-09-30', 1, 4), (1, 'B200', 0, 'CH-01', '2027-06-30', 1, 10)"
+            + " INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID) VALUES (1, 'C300', 0)"
             + " INSERT INTO KHKArtikelLieferant (Mandant, Artikelnummer, AuspraegungID, Lieferant, Bestellnummer) VALUES (1, 'C300', 0, 'K100', 'KB-4711')"
             + " INSERT INTO KHKLagerplatzbestaende (Mandant, Artikelnummer, AuspraegungID, PlatzID, Bestand) VALUES (1, 'C300', 0, 1, 500), (1, 'C300', 0, 2, 300), (1, 'C300', 0, 3, 0)"
             + " INSERT INTO KHKLagerorte (Mandant, Lagerkennung, Bezeichnung) VALUES (1, 'L01', 'Hauptlager')"
@@ -25,7 +29,8 @@ namespace MdeDevice.Tests
             using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
             {
                 string cs = PpsTimeCaptureTests.Database(server, "Tables/KHKArtikel.sql", "Tables/KHKArtikelLieferant.sql", "Tables/KHKArtikelVarianten.sql", "Tables/KHKVariantenAuspraegungen.sql",
-                    "Tables/KHKLagerplatzbestaende.sql", "Tables/KHKLagerorte.sql", "Tables/KHKLagerplaetze.sql", "SqlFiles/abaMDEsp_getArtikelBestand.sql", "SqlFiles/abaMDEsp_getArtikelLagerBestand.sql");
+                    "Tables/KHKLagerplatzbestaende.sql", "Tables/KHKLagerorte.sql", "Tables/KHKLagerplaetze.sql", "Tables/KHKChargen.sql", "SqlFiles/abaMDEsp_getArtikelBestand.sql", "SqlFiles/abaMDEsp_getArtikelLagerBestand.sql",
+                    "SqlFiles/abaMDEsp_getChargenBestand.sql", "SqlFiles/abaMDEsp_getChargenLagerBestand.sql");
                 using (var con = new SqlConnection(cs)) { con.Open(); new SqlCommand(Rows, con).ExecuteNonQuery(); }
                 Konfigurator konfigurator = new Konfigurator();
                 konfigurator.DataBasePath = folder.CreateDatabase("mde.sdf", "Local.sql");
@@ -42,7 +47,7 @@ namespace MdeDevice.Tests
         }
 
         [Fact]
-        public void TheStockLookupListsTheBinsWithStockAndTheOrderNumber_OrOneBin()
+        public void TheStockLookupListsTheBinsWithStockAndTheOrderNumber_OrOneBin_AndTheBatches()
         {
             using (DeviceFolder folder = new DeviceFolder())
                 Run(folder, (db, tools) =>
@@ -57,11 +62,15 @@ namespace MdeDevice.Tests
                     DataTable one = artikel.GetLagerBestand(2, 1, "C300", 0).Tables["KHKLagerplatzbestaende"];
                     Assert.Equal(2, (int)one.Rows[0]["PlatzID"]);
                     Assert.Equal(1, one.Rows.Count);
+
+                    DataTable batches = artikel.GetLagerBestandChargen(1, 1, "B200", 0).Tables["KHKLagerplatzbestaende"];
+                    Assert.Equal(new[] { "Regal 1:CH-01:10", "Regal 1:CH-02:4" }, Array.ConvertAll(batches.Select(), r => r["Kurzbezeichnung"] + ":" + r["Charge"] + ":" + ((decimal)r["Menge"]).ToString("G0")));
+                    Assert.Equal(0, artikel.GetLagerBestandChargen(2, 1, "B200", 0).Tables[0].Rows.Count);
                 });
         }
 
         [Fact]
-        public void ABinKnowsWhetherItIsBlockedOrBlockedForStocktaking()
+        public void ABinKnowsWhetherItIsBlockedOrBlockedForStocktaking_AndListsTheArticlesStockedThere()
         {
             using (DeviceFolder folder = new DeviceFolder())
                 Run(folder, (db, tools) =>
@@ -74,6 +83,12 @@ namespace MdeDevice.Tests
                         Assert.Equal(platz == 3, lager.IstGesperrt);
                         Assert.Equal(platz == 4, lager.IstGesperrtInventur);
                     }
+                    // bin information and article-to-bin mode read the bin's articles with their stock (GetLagerBestand's query; the method itself sets the cursor)
+                    string query = (string)typeof(ArtikelZuLagerplatz).GetMethod("getQuery2LagerBestand", BindingFlags.NonPublic | BindingFlags.Instance)
+                        .Invoke(new ArtikelZuLagerplatz(1, null, db, tools, 2), new object[] { (short)1, 2 });
+                    DataRow row = db.GetDataSetFromPublisher(query, "KHKLagerplatzbestaende").Tables[0].Rows[0];
+                    Assert.Equal("C300", row["Artikelnummer"]);
+                    Assert.Equal(300m, (decimal)row["Bestand"]);
                 });
         }
 
