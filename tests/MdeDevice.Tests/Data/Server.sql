@@ -60,12 +60,12 @@ INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, An
 INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit)
     VALUES (1, 'T120', 'Tisch 120', 'Stk', 'Stk', 'Stk', 'Stk')
 INSERT INTO KHKArtikelStueckliste (Mandant, Stueckliste, Element, AuspraegungID, Menge, Sortierung) VALUES (1, 'T120', 'A100', 0, 4, 1)
--- stock lookup and bin checks: a removal document type (Lager area) counting in sales units (MengeArt 1 VK) whose stock lookup
+-- stock lookup and bin checks: a removal document type (Lager area, Bestandswirkung -1 as the device compares it) counting in sales units (MengeArt 1 VK) whose stock lookup
 -- lists the article's stock per bin, of a batch article per batch (IstLagerBestandAnzeigeDialog 4), bins of store L09 forbidden (property 38);
 -- C300 is kept in pieces and sold in packs of 100 with stock on bins 1 and 2 and an order number at its supplier;
 -- bin 3 is blocked, bin 4 blocked for stocktaking, bin 9 lies in the forbidden store
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge)
-    VALUES ('EN', 'Entnahme', -1, 3, 1, 1, 1, -1, 0, 1, -1, 4, 99, 100000)
+    VALUES ('EN', 'Entnahme', -1, 3, 1, -1, 1, -1, 0, 1, -1, 4, 99, 100000)
 INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 38, 'EN', 'VerboteneLagerorte', 'L09', 0, 0)
 INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit, UmrechnungsfaktorVK)
     VALUES (1, 'C300', 'Kabelbinder', 'Stk', 'Stk', 'Pak', 'Pak', 100)
@@ -79,11 +79,11 @@ INSERT INTO KHKLagerplaetze (Mandant, PlatzID, Lagerkennung, Kurzbezeichnung) VA
 -- a second removal type makes the position from the bin's article (ArtikelZuLagerplatzModus 1); C300's variant row
 INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 53, 'EN', 'MitLagerplatzauskunft', '1', 0, 0)
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ArtikelZuLagerplatzModus)
-    VALUES ('EP', 'Entnahme je Lagerplatz', -1, 3, 2, 1, 0, -1, 0, 1, -1, 6, 99, 100000, 1)
+    VALUES ('EP', 'Entnahme je Lagerplatz', -1, 3, 2, -1, 0, -1, 0, 1, -1, 6, 99, 100000, 1)
 INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID) VALUES (1, 'C300', 0)
 -- B200's main bin, where the host stand-in lists its batch stock
 UPDATE KHKArtikel SET PlatzID = 1 WHERE Mandant = 1 AND Artikelnummer = 'B200'
 -- quantity not changeable (MengeAenderbarModus 0): entering a bin makes the position of its article (ArtikelZuLagerplatzModus 1)
 -- with the bin's whole stock as the fixed quantity (IstLagerBestandAnzeigeInMengeFeld)
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, IstLagerBestandAnzeigeInMengeFeld, MaxAnzahlPositionen, MaxMenge, ArtikelZuLagerplatzModus)
-    VALUES ('EF', 'Entnahme Platz leeren', -1, 3, 3, 1, 0, -1, 0, 0, -1, 6, -1, 99, 100000, 1)
+    VALUES ('EF', 'Entnahme Platz leeren', -1, 3, 3, -1, 0, -1, 0, 0, -1, 6, -1, 99, 100000, 1)
