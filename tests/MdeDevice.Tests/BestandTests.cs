@@ -21,6 +21,11 @@ namespace MdeDevice.Tests
             + " INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID) VALUES (1, 'C300', 0)"
             + " INSERT INTO KHKArtikelLieferant (Mandant, Artikelnummer, AuspraegungID, Lieferant, Bestellnummer) VALUES (1, 'C300', 0, 'K100', 'KB-4711')"
             + " INSERT INTO KHKLagerplatzbestaende (Mandant, Artikelnummer, AuspraegungID, PlatzID, Bestand) VALUES (1, 'C300', 0, 1, 500), (1, 'C300', 0, 2, 300), (1, 'C300', 0, 3, 0)"
+            // serial numbers SN-1 and SN-2 received on bin 2 by document 1 (WE), SN-1 taken out again by document 2 (EN)
+            + " INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Bestandswirkung) VALUES ('WE', 'Wareneingang', 3), ('EN', 'Entnahme', -1)"
+            + " INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen) VALUES (1, 'vm', 1, 1, 'WE'), (1, 'vm', 1, 2, 'EN')"
+            + " INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, Artikelnummer, AuspraegungID, LagerplatzID) VALUES (1, 'vm', 1, 1, 1, 'S300', 0, 2), (1, 'vm', 1, 2, 1, 'S300', 0, 2)"
+            + " INSERT INTO abaMdeBelegePositionenReferenzSN (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, MdeBelPosSnID, Seriennummer) VALUES (1, 'vm', 1, 1, 1, 1, 'SN-1'), (1, 'vm', 1, 1, 1, 2, 'SN-2'), (1, 'vm', 1, 2, 1, 1, 'SN-1')"
             + " INSERT INTO KHKLagerorte (Mandant, Lagerkennung, Bezeichnung) VALUES (1, 'L01', 'Hauptlager')"
             + " INSERT INTO KHKLagerplaetze (Mandant, PlatzID, Lagerkennung, Kurzbezeichnung, IstGesperrt, IstGesperrtInventur) VALUES (1, 1, 'L01', 'Regal 1', 0, 0), (1, 2, 'L01', 'Regal 2', 0, 0), (1, 3, 'L01', 'Regal 3', -1, 0), (1, 4, 'L01', 'Regal 4', 0, -1)";
 
@@ -30,7 +35,8 @@ namespace MdeDevice.Tests
             {
                 string cs = PpsTimeCaptureTests.Database(server, "Tables/KHKArtikel.sql", "Tables/KHKArtikelLieferant.sql", "Tables/KHKArtikelVarianten.sql", "Tables/KHKVariantenAuspraegungen.sql",
                     "Tables/KHKLagerplatzbestaende.sql", "Tables/KHKLagerorte.sql", "Tables/KHKLagerplaetze.sql", "Tables/KHKChargen.sql", "SqlFiles/abaMDEsp_getArtikelBestand.sql", "SqlFiles/abaMDEsp_getArtikelLagerBestand.sql",
-                    "SqlFiles/abaMDEsp_getChargenBestand.sql", "SqlFiles/abaMDEsp_getChargenLagerBestand.sql");
+                    "SqlFiles/abaMDEsp_getChargenBestand.sql", "SqlFiles/abaMDEsp_getChargenLagerBestand.sql", "SqlFiles/abaSync_abaMdeBelegerfassungCE35.sql", "SqlFiles/abaMdeBelege.sql", "SqlFiles/abaMdeGeraetDaten.sql",
+                    "SqlFiles/abaMDEsp_getSeriennummernBestand.sql", "SqlFiles/abaMDEsp_getSeriennummernLagerBestand.sql");
                 using (var con = new SqlConnection(cs)) { con.Open(); new SqlCommand(Rows, con).ExecuteNonQuery(); }
                 Konfigurator konfigurator = new Konfigurator();
                 konfigurator.DataBasePath = folder.CreateDatabase("mde.sdf", "Local.sql");
@@ -47,7 +53,7 @@ namespace MdeDevice.Tests
         }
 
         [Fact]
-        public void TheStockLookupListsTheBinsWithStockAndTheOrderNumber_OrOneBin_AndTheBatches()
+        public void TheStockLookupListsTheBinsWithStockAndTheOrderNumber_OrOneBin_AndTheBatchesAndSerialNumbers()
         {
             using (DeviceFolder folder = new DeviceFolder())
                 Run(folder, (db, tools) =>
@@ -66,6 +72,11 @@ namespace MdeDevice.Tests
                     DataTable batches = artikel.GetLagerBestandChargen(1, 1, "B200", 0).Tables["KHKLagerplatzbestaende"];
                     Assert.Equal(new[] { "Regal 1:CH-01:10", "Regal 1:CH-02:4" }, Array.ConvertAll(batches.Select(), r => r["Kurzbezeichnung"] + ":" + r["Charge"] + ":" + ((decimal)r["Menge"]).ToString("G0")));
                     Assert.Equal(0, artikel.GetLagerBestandChargen(2, 1, "B200", 0).Tables[0].Rows.Count);
+
+                    artikel.Artikelnummer = "S300";
+                    DataTable serials = artikel.GetLagerBestandSeriennummer(2).Tables[0];
+                    Assert.Equal("SN-2", serials.Rows[0]["Seriennummer"]);
+                    Assert.Equal(1, serials.Rows.Count);
                 });
         }
 
