@@ -104,3 +104,30 @@ INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, An
 -- GS1-128 serial number (AI 21) and the GTIN of S300: 010400000000002621SN-9 in the article field gives S300 with serial number SN-9
 INSERT INTO abaAiSchemaDetails (AiSchemaID, AI, Bezeichnung, Kurzbezeichnung, BezeichnerLaenge, Datenlaenge, VariableDatenlaenge) VALUES (1, '21', 'Seriennummer', 'SN', 2, 20, -1)
 INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNummer) VALUES (1, 'S300', 0, '04000000000026')
+-- stock lookup and bin checks: a removal document type (Lager area, Bestandswirkung -1 as the device compares it) counting in sales units (MengeArt 1 VK) whose stock lookup
+-- lists the article's stock per bin, of a batch article per batch (IstLagerBestandAnzeigeDialog 4), bins of store L09 forbidden (property 38);
+-- C300 is kept in pieces and sold in packs of 100 with stock on bins 1 and 2 and an order number at its supplier;
+-- bin 3 is blocked, bin 4 blocked for stocktaking, bin 9 lies in the forbidden store
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge)
+    VALUES ('EN', 'Entnahme', -1, 3, 1, -1, 1, -1, 0, 1, -1, 4, 99, 100000)
+INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 38, 'EN', 'VerboteneLagerorte', 'L09', 0, 0)
+INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit, UmrechnungsfaktorVK)
+    VALUES (1, 'C300', 'Kabelbinder', 'Stk', 'Stk', 'Pak', 'Pak', 100)
+INSERT INTO KHKArtikelLieferant (Mandant, Artikelnummer, AuspraegungID, Lieferant, Bestellnummer) VALUES (1, 'C300', 0, 'K100', 'KB-4711')
+INSERT INTO KHKLagerplatzbestaende (Mandant, Artikelnummer, AuspraegungID, PlatzID, Bestand) VALUES (1, 'C300', 0, 1, 500), (1, 'C300', 0, 2, 300)
+INSERT INTO KHKLagerorte (Mandant, Lagerkennung, Bezeichnung) VALUES (1, 'L09', 'Quarantaene')
+INSERT INTO KHKLagerplaetze (Mandant, PlatzID, Lagerkennung, Kurzbezeichnung, IstGesperrt) VALUES (1, 3, 'L01', 'Regal 3', -1)
+INSERT INTO KHKLagerplaetze (Mandant, PlatzID, Lagerkennung, Kurzbezeichnung, IstGesperrtInventur) VALUES (1, 4, 'L01', 'Regal 4', -1)
+INSERT INTO KHKLagerplaetze (Mandant, PlatzID, Lagerkennung, Kurzbezeichnung) VALUES (1, 9, 'L09', 'Q 1')
+-- online, a bin entered in the removal lists the articles stocked there (property 53 MitLagerplatzauskunft 1: show);
+-- a second removal type makes the position from the bin's article (ArtikelZuLagerplatzModus 1); C300's variant row
+INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 53, 'EN', 'MitLagerplatzauskunft', '1', 0, 0)
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ArtikelZuLagerplatzModus)
+    VALUES ('EP', 'Entnahme je Lagerplatz', -1, 3, 2, -1, 0, -1, 0, 1, -1, 6, 99, 100000, 1)
+INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID) VALUES (1, 'C300', 0)
+-- B200's main bin, where the host stand-in lists its batch stock
+UPDATE KHKArtikel SET PlatzID = 1 WHERE Mandant = 1 AND Artikelnummer = 'B200'
+-- quantity not changeable (MengeAenderbarModus 0): entering a bin makes the position of its article (ArtikelZuLagerplatzModus 1)
+-- with the bin's whole stock as the fixed quantity (IstLagerBestandAnzeigeInMengeFeld)
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, IstLagerBestandAnzeigeInMengeFeld, MaxAnzahlPositionen, MaxMenge, ArtikelZuLagerplatzModus)
+    VALUES ('EF', 'Entnahme Platz leeren', -1, 3, 3, -1, 0, -1, 0, 0, -1, 6, -1, 99, 100000, 1)

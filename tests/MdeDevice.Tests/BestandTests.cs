@@ -1,0 +1,125 @@
+using System;
+using System.Data;
+using System.Data.SqlClient;
+using System.IO;
+using System.Reflection;
+using System.Runtime.Serialization;
+using belnetor.MDE.Device.App;
+using SqlServerStandIn;
+using Xunit;
+
+namespace MdeDevice.Tests
+{
+    /// <summary>While scanning positions: the stock lookup from the server's procedures, the bin flags the bin checks refuse on,
+    /// and a quantity in sales units turned into base units (the device reads the server's tables online).</summary>
+    [Collection("device folder")]
+    public class BestandTests
+    {
+        const string Rows = "INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, UmrechnungsfaktorVK) VALUES (1, 'C300', 'Kabelbinder', 'Stk', 'Stk', 'Pak', 100)"
+            + " INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Chargenpflicht, PlatzID) VALUES (1, 'B200', 'Farbe weiss', 1, 1)"
+            + " INSERT INTO KHKChargen (Mandant, Artikel, AuspraegungID, Charge, Verfallsdatum, FreigabeStatus, Bestand) VALUES (1, 'B200', 0, 'CH-02', '2027-09-30', 1, 4), (1, 'B200', 0, 'CH-01', '2027-06-30', 1, 10)"
+            + " INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID) VALUES (1, 'C300', 0)"
+            + " INSERT INTO KHKArtikelLieferant (Mandant, Artikelnummer, AuspraegungID, Lieferant, Bestellnummer) VALUES (1, 'C300', 0, 'K100', 'KB-4711')"
+            + " INSERT INTO KHKLagerplatzbestaende (Mandant, Artikelnummer, AuspraegungID, PlatzID, Bestand) VALUES (1, 'C300', 0, 1, 500), (1, 'C300', 0, 2, 300), (1, 'C300', 0, 3, 0)"
+            // serial numbers SN-1 and SN-2 received on bin 2 by document 1 (WE), SN-1 taken out again by document 2 (EN)
+            + " INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Bestandswirkung) VALUES ('WE', 'Wareneingang', 3), ('EN', 'Entnahme', -1)"
+            + " INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen) VALUES (1, 'vm', 1, 1, 'WE'), (1, 'vm', 1, 2, 'EN')"
+            + " INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, Artikelnummer, AuspraegungID, LagerplatzID) VALUES (1, 'vm', 1, 1, 1, 'S300', 0, 2), (1, 'vm', 1, 2, 1, 'S300', 0, 2)"
+            + " INSERT INTO abaMdeBelegePositionenReferenzSN (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, MdeBelPosSnID, Seriennummer) VALUES (1, 'vm', 1, 1, 1, 1, 'SN-1'), (1, 'vm', 1, 1, 1, 2, 'SN-2'), (1, 'vm', 1, 2, 1, 1, 'SN-1')"
+            + " INSERT INTO KHKLagerorte (Mandant, Lagerkennung, Bezeichnung) VALUES (1, 'L01', 'Hauptlager')"
+            + " INSERT INTO KHKLagerplaetze (Mandant, PlatzID, Lagerkennung, Kurzbezeichnung, IstGesperrt, IstGesperrtInventur) VALUES (1, 1, 'L01', 'Regal 1', 0, 0), (1, 2, 'L01', 'Regal 2', 0, 0), (1, 3, 'L01', 'Regal 3', -1, 0), (1, 4, 'L01', 'Regal 4', 0, -1)";
+
+        static void Run(DeviceFolder folder, Action<DBManager, Tools> job)
+        {
+            using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
+            {
+                string cs = PpsTimeCaptureTests.Database(server, "Tables/KHKArtikel.sql", "Tables/KHKArtikelLieferant.sql", "Tables/KHKArtikelVarianten.sql", "Tables/KHKVariantenAuspraegungen.sql",
+                    "Tables/KHKLagerplatzbestaende.sql", "Tables/KHKLagerorte.sql", "Tables/KHKLagerplaetze.sql", "Tables/KHKChargen.sql", "SqlFiles/abaMDEsp_getArtikelBestand.sql", "SqlFiles/abaMDEsp_getArtikelLagerBestand.sql",
+                    "SqlFiles/abaMDEsp_getChargenBestand.sql", "SqlFiles/abaMDEsp_getChargenLagerBestand.sql", "SqlFiles/abaSync_abaMdeBelegerfassungCE35.sql", "SqlFiles/abaMdeBelege.sql", "SqlFiles/abaMdeGeraetDaten.sql",
+                    "SqlFiles/abaMDEsp_getSeriennummernBestand.sql", "SqlFiles/abaMDEsp_getSeriennummernLagerBestand.sql");
+                using (var con = new SqlConnection(cs)) { con.Open(); new SqlCommand(Rows, con).ExecuteNonQuery(); }
+                Konfigurator konfigurator = new Konfigurator();
+                konfigurator.DataBasePath = folder.CreateDatabase("mde.sdf", "Local.sql");
+                konfigurator.Server = "127.0.0.1," + server.Port;
+                konfigurator.ServerDatabase = "MDE";
+                konfigurator.ServerLogin = "sa";
+                konfigurator.Settings.Online = true;
+                DBManager db = new DBManager(konfigurator);
+                db.OpenConnectionCE();
+                job(db, new Tools(db, 1));
+                db.CloseConnection();
+                SqlConnection.ClearAllPools();
+            }
+        }
+
+        [Fact]
+        public void TheStockLookupListsTheBinsWithStockAndTheOrderNumber_OrOneBin_AndTheBatchesAndSerialNumbers()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+                Run(folder, (db, tools) =>
+                {
+                    Artikel artikel = new Artikel(db, tools, 1, false);
+                    DataSet all = artikel.GetLagerBestand(0, 1, "C300", 0);
+                    DataTable bins = all.Tables["KHKLagerplatzbestaende"];
+                    Assert.Equal(new[] { "Regal 1:500", "Regal 2:300" }, Array.ConvertAll(bins.Select(), r => r["Kurzbezeichnung"] + ":" + ((decimal)r["Bestand"]).ToString("G0")));
+                    Assert.Equal("KB-4711", all.Tables["KHKArtikelLieferant"].Rows[0]["Bestellnummer"]);
+                    Assert.Equal(0, all.Tables["KHKVariantenAuspraegungen"].Rows.Count);
+
+                    DataTable one = artikel.GetLagerBestand(2, 1, "C300", 0).Tables["KHKLagerplatzbestaende"];
+                    Assert.Equal(2, (int)one.Rows[0]["PlatzID"]);
+                    Assert.Equal(1, one.Rows.Count);
+
+                    DataTable batches = artikel.GetLagerBestandChargen(1, 1, "B200", 0).Tables["KHKLagerplatzbestaende"];
+                    Assert.Equal(new[] { "Regal 1:CH-01:10", "Regal 1:CH-02:4" }, Array.ConvertAll(batches.Select(), r => r["Kurzbezeichnung"] + ":" + r["Charge"] + ":" + ((decimal)r["Menge"]).ToString("G0")));
+                    Assert.Equal(0, artikel.GetLagerBestandChargen(2, 1, "B200", 0).Tables[0].Rows.Count);
+
+                    artikel.Artikelnummer = "S300";
+                    DataTable serials = artikel.GetLagerBestandSeriennummer(2).Tables[0];
+                    Assert.Equal("SN-2", serials.Rows[0]["Seriennummer"]);
+                    Assert.Equal(1, serials.Rows.Count);
+                });
+        }
+
+        [Fact]
+        public void ABinKnowsWhetherItIsBlockedOrBlockedForStocktaking_AndListsTheArticlesStockedThere()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+                Run(folder, (db, tools) =>
+                {
+                    foreach (int platz in new[] { 1, 3, 4 })
+                    {
+                        Lager lager = new Lager(db, tools, 1, string.Empty);
+                        lager.ReadLagerPlatzID(platz.ToString());
+                        Assert.True(lager.IsInitialize);
+                        Assert.Equal(platz == 3, lager.IstGesperrt);
+                        Assert.Equal(platz == 4, lager.IstGesperrtInventur);
+                    }
+                    // bin information and article-to-bin mode read the bin's articles with their stock (GetLagerBestand's query; the method itself sets the cursor)
+                    string query = (string)typeof(ArtikelZuLagerplatz).GetMethod("getQuery2LagerBestand", BindingFlags.NonPublic | BindingFlags.Instance)
+                        .Invoke(new ArtikelZuLagerplatz(1, null, db, tools, 2), new object[] { (short)1, 2 });
+                    DataRow row = db.GetDataSetFromPublisher(query, "KHKLagerplatzbestaende").Tables[0].Rows[0];
+                    Assert.Equal("C300", row["Artikelnummer"]);
+                    Assert.Equal(300m, (decimal)row["Bestand"]);
+                });
+        }
+
+        [Fact]
+        public void AQuantityInSalesUnitsCountsTheirBaseUnits()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+                Run(folder, (db, tools) =>
+                {
+                    Beleg beleg = (Beleg)FormatterServices.GetUninitializedObject(typeof(Beleg));
+                    beleg.Belegart = (Belegart)FormatterServices.GetUninitializedObject(typeof(Belegart));
+                    BelegPosition pos = new BelegPosition(beleg, db, new Mandant(1, 2026, db), tools);
+                    pos.Artikel = new Artikel(db, tools, 1, false);
+                    pos.Artikel.ReadArtikelKHKByArtikelNummer("C300");
+                    pos.MengeArt = (short)Enumerations.MDEMengeArten.MDEMengeArtVK;
+
+                    Assert.Equal(200m, pos.GetBasisMenge(2m));
+                    Assert.Equal(2m, pos.GetMenge(200m, Enumerations.MDEMengeArten.MDEMengeArtVK));
+                    Assert.Equal(200m, pos.GetMenge(200m, Enumerations.MDEMengeArten.MDEMengeArtBasis));
+                });
+        }
+    }
+}
