@@ -60,9 +60,11 @@ namespace belnetor.MDE.Device.App
             public const PositionTyp Abschreibung = PositionTyp.Abschreibung;
         }
 
+        // Values of abaMDEBelegarten.IstLagerBestandAnzeigeDialog: 0 is no stock dialog (frmMain.20); the form opens the
+        // pallet stock at 2 and the parent-pallet stock at 5 by their numbers (frmMain.10).
         public static class BestandAnzeigeDialog
         {
-            public const int Automatisch = 0;
+            public const int Automatisch = 8;
             public const int ArtikelBestand = 1;
         }
 
@@ -173,13 +175,13 @@ namespace belnetor.MDE.Device.App
 
         public static class LagerBestandAnzeigeKey
         {
-            public const int LagerpltazbestandPalette = 0;
-            public const int LagerpltazbestandPaletteMitFreigabestatus = 1;
-            public const int LagerpltazbestandVaterpalette = 2;
-            public const int LagerpltazbestandVaterpaletteMitFreigabestatus = 3;
+            public const int LagerpltazbestandPalette = 2;
+            public const int LagerpltazbestandPaletteMitFreigabestatus = 3;
+            public const int LagerpltazbestandVaterpalette = 5;
+            public const int LagerpltazbestandVaterpaletteMitFreigabestatus = 6;
             public const int LagerpltazbestandArtikelJestMitSeriennummer = 4;
-            public const int LagerpltazbestandArtikelJestMitFreigabestatus = 5;
-            public const int Lagerpltazbestand = 6;
+            public const int LagerpltazbestandArtikelJestMitFreigabestatus = 7;
+            public const int Lagerpltazbestand = 1;
         }
 
         public static class MDEInventurmethode

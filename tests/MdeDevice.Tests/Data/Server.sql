@@ -123,11 +123,11 @@ INSERT INTO KHKLagerplaetze (Mandant, PlatzID, Lagerkennung, Kurzbezeichnung) VA
 -- a second removal type makes the position from the bin's article (ArtikelZuLagerplatzModus 1); C300's variant row
 INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 53, 'EN', 'MitLagerplatzauskunft', '1', 0, 0)
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ArtikelZuLagerplatzModus)
-    VALUES ('EP', 'Entnahme je Lagerplatz', -1, 3, 2, -1, 0, -1, 0, 1, -1, 6, 99, 100000, 1)
+    VALUES ('EP', 'Entnahme je Lagerplatz', -1, 3, 2, -1, 0, -1, 0, 1, -1, 1, 99, 100000, 1)
 INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID) VALUES (1, 'C300', 0)
 -- B200's main bin, where the host stand-in lists its batch stock
 UPDATE KHKArtikel SET PlatzID = 1 WHERE Mandant = 1 AND Artikelnummer = 'B200'
 -- quantity not changeable (MengeAenderbarModus 0): entering a bin makes the position of its article (ArtikelZuLagerplatzModus 1)
 -- with the bin's whole stock as the fixed quantity (IstLagerBestandAnzeigeInMengeFeld)
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, IstLagerBestandAnzeigeInMengeFeld, MaxAnzahlPositionen, MaxMenge, ArtikelZuLagerplatzModus)
-    VALUES ('EF', 'Entnahme Platz leeren', -1, 3, 3, -1, 0, -1, 0, 0, -1, 6, -1, 99, 100000, 1)
+    VALUES ('EF', 'Entnahme Platz leeren', -1, 3, 3, -1, 0, -1, 0, 0, -1, 1, -1, 99, 100000, 1)
