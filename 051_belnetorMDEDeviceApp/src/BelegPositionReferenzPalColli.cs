@@ -48,6 +48,10 @@ namespace belnetor.MDE.Device.App
 
         internal void Save(SqlCeTransaction t)
         {
+            if (this.MdeBelPosPalColliID == 0)
+            {
+                this.MdeBelPosPalColliID = Session.MdeBelPosPalColliIDIndex = Session.MdeBelPosPalColliIDIndex + 1;
+            }
             StringBuilder sSQl = new StringBuilder("INSERT INTO abaMdeBelegePositionenReferenzPalCollis ");
             sSQl.Append(" (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, MdeBelPosPalID, MdeBelPosPalColliID,");
             sSQl.Append(" ReferenzBelPosID, Menge, GRAI, RowGuid) VALUES (");
