@@ -70,3 +70,6 @@ INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit
     VALUES (1, 'K500', 'Kaffee lose', 'kg', 'kg', 'kg', 'kg', 3, 3, 3)
 INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNummer) VALUES (1, 'K500', 0, '04000000000019')
 INSERT INTO abaWaage (WaageId, Mandant, Waage, IPAdresse, Port, Decimalstellen, Masseneinheit, MaxGewicht) VALUES (1, 1, 'Wareneingang', '127.0.0.1', 4001, 3, 'kg', 150)
+-- the scale's log number kept with the weighed position: user field USER_WaageProtokollID of the MDE document positions (Type 3 int)
+ALTER TABLE abaMdeBelegePositionen ADD USER_WaageProtokollID int NULL
+INSERT INTO USysClassFields (Class, Field, Description, Type, Size, ReadOnly, ComboBoxMode) VALUES ('MDE-Belegposition', 'USER_WaageProtokollID', 'Waage-Protokoll', 3, 4, -1, 0)
