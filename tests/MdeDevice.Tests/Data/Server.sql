@@ -73,3 +73,11 @@ INSERT INTO abaWaage (WaageId, Mandant, Waage, IPAdresse, Port, Decimalstellen, 
 -- the scale's log number kept with the weighed position: user field USER_WaageProtokollID of the MDE document positions (Type 3 int)
 ALTER TABLE abaMdeBelegePositionen ADD USER_WaageProtokollID int NULL
 INSERT INTO USysClassFields (Class, Field, Description, Type, Size, ReadOnly, ComboBoxMode) VALUES ('MDE-Belegposition', 'USER_WaageProtokollID', 'Waage-Protokoll', 3, 4, -1, 0)
+-- cases: article K510 packed in cases of about 6 kg (article user field USER_ColliUmrechnung), the number of cases kept
+-- with the position (user field USER_ColliAnzahl, Type 131 decimal): in WG its case-count field follows the package labels
+ALTER TABLE KHKArtikel ADD USER_ColliUmrechnung decimal(21,6) NULL
+ALTER TABLE abaMdeBelegePositionen ADD USER_ColliAnzahl decimal(21,6) NULL
+INSERT INTO USysClassFields (Class, Field, Description, Type, Size, ReadOnly, ComboBoxMode) VALUES ('MDE-Belegposition', 'USER_ColliAnzahl', 'Colli', 131, 9, 0, 0)
+INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit, DezimalstellenBasis, DezimalstellenLager, DezimalstellenVK, USER_ColliUmrechnung)
+    VALUES (1, 'K510', 'Kaffee Karton', 'kg', 'kg', 'kg', 'kg', 3, 3, 3, 6)
+INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNummer) VALUES (1, 'K510', 0, '04000000000026')
