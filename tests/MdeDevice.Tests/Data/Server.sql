@@ -60,11 +60,55 @@ INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, An
 INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit)
     VALUES (1, 'T120', 'Tisch 120', 'Stk', 'Stk', 'Stk', 'Stk')
 INSERT INTO KHKArtikelStueckliste (Mandant, Stueckliste, Element, AuspraegungID, Menge, Sortierung) VALUES (1, 'T120', 'A100', 0, 4, 1)
+-- target documents: a goods receipt against a target document chosen offline from the device database (ScanModus 3),
+-- the same chosen live on the server with the document locked (ScanModus 1, lock mode 1),
+-- and a goods receipt that asks for its supplier (purchase document with recipient)
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ScanModus, SollbelegSperrModus)
+    VALUES ('WES', 'Wareneingang Soll', -1, 1, 3, 3, 0, -1, -1, 1, -1, 0, 99, 100000, 3, 0)
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ScanModus, SollbelegSperrModus)
+    VALUES ('WESL', 'Wareneingang Soll live', -1, 1, 4, 3, 0, -1, -1, 1, -1, 0, 99, 100000, 1, 1)
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, IstEKBeleg)
+    VALUES ('WEE', 'Wareneingang Lieferant', -1, 1, 5, 3, 0, 0, 0, 1, -1, 0, 99, 100000, -1)
+INSERT INTO KHKKontokorrent (Mandant, Kto, KtoArt, Matchcode, IstGesperrt) VALUES (1, '70001', 'K', 'Farbwerk Nord', 0)
+INSERT INTO KHKKontokorrent (Mandant, Kto, KtoArt, Matchcode, IstGesperrt) VALUES (1, '70002', 'K', 'Schraubenhandel Sued', 0)
+INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, Empfaenger, Belegdatum, Referenznummer, ReferenzBelID, IstSollBeleg, Matchcode)
+    VALUES (1, 'ERP', 1, 9001, 'WES', '70001', '2026-12-14', 'BE-9001', 501, -1, 'Farbwerk Nord')
+INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, PosIndex, Artikelnummer, Bezeichnung1, MengeArt, Menge, MengeBasis, Mengeneinheit, MengeUmrechnung, Einzelpreis)
+    VALUES (1, 'ERP', 1, 9001, 1, 0, 'A100', 'Schraube M8', 0, 5, 5, 'Stk', 1, 0.5), (1, 'ERP', 1, 9001, 2, 1, 'B200', 'Farbe weiss', 0, 3, 3, 'Eimer', 1, 12)
+INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, Empfaenger, Belegdatum, Referenznummer, ReferenzBelID, IstSollBeleg, Matchcode)
+    VALUES (1, 'ERP', 1, 9002, 'WESL', '70002', '2026-12-14', 'BE-9002', 502, -1, 'Schraubenhandel Sued')
+INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, PosIndex, Artikelnummer, Bezeichnung1, MengeArt, Menge, MengeBasis, Mengeneinheit, MengeUmrechnung, Einzelpreis)
+    VALUES (1, 'ERP', 1, 9002, 1, 0, 'A100', 'Schraube M8', 0, 10, 10, 'Stk', 1, 0.5)
+-- the columns of the target-document lists
+UPDATE abaMDEBelegarten SET SollBelegBrowserID = 1 WHERE Kennzeichen IN ('WES', 'WESL')
+INSERT INTO abaMdeBrowser (ID, [Table]) VALUES (1, 'abaMdeBelege')
+INSERT INTO abaMdeBrowserFields (ID, [INDEX], FieldName, Caption, ColumnWidth) VALUES (1, 1, 'Referenznummer', 'Bestellung', 90), (1, 2, 'Matchcode', 'Lieferant', 140)
+-- the offline target type refuses more than a target position's maximum (tolerance check 1)
+UPDATE abaMDEBelegarten SET ToleranzPruefung = 1 WHERE Kennzeichen = 'WES'
+UPDATE abaMdeBelegePositionen SET MengeBasisMax = MengeBasis WHERE MachineID = 'ERP' AND MdeBelID = 9001
+-- a target document chosen live that has a live document in progress: continue it (Yes), start a new one (No) or cancel
+INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5329, 'Deutsch', 'Zu ''{0}'' gibt es einen Beleg in Bearbeitung. Fortsetzen?', 3, 32, 0)
+-- an article with serial-number duty (Nachweispflicht 1): its scan opens the serial-number form
+INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit, Nachweispflicht)
+    VALUES (1, 'S300', 'Akkuschrauber', 'Stk', 'Stk', 'Stk', 'Stk', 1)
+-- a pallet in stock on bin 1 (NVE 340012340000000015, scanned as 00340012340000000015) with 20 pieces of A100
+INSERT INTO abaPaletten (Mandant, Versandeinheit, Belegjahr, PalID, Aktiv, IstGeloescht, LagerplatzID, IstInBestand, FreigabeStatus, IstFreigegeben, Nettogewicht, Bruttogewicht, IstAnbruchPalette, IstScanVerarbeitet, AktuelleInventurBelegID, ProdAuftragNr)
+    VALUES (1, 340012340000000015, 2026, 1, -1, 0, 1, -1, 1, -1, 20, 25, 0, 0, 0, 0)
+INSERT INTO abaPalettenPos (Mandant, Versandeinheit, Belegjahr, StID, ReferenzStID, ReferenzBelPosStID, StuecklistenTyp, StuecklistenAndruck, Artikelnummer, AuspraegungID, Bezeichnung1, Bezeichnung2, Menge, MengeBasis, MengeBasisEinheit, MengeBasisNKS,
+    MengeHandelseinheiten, MEHandelseinheit, MengeartHandelseinheit, MengeHandelseinheitUmrechnung, MengeVKNKS, MengeEKNKS, MengeLagerNKS, MengeVPNKS, MengeVKUmrechnung, MengeEKUmrechnung, MengeVPUmrechnung, MengeLagerUmrechnung)
+    VALUES (1, 340012340000000015, 2026, 1, 0, 0, 0, 0, 'A100', 0, 'Schraube M8', '', 20, 20, 'Stk', 0, 20, 'Stk', 0, 1, 0, 0, 0, 0, 1, 1, 1, 1)
+-- pallet receipt (special documents, first entry) that takes pallets not in the pallet tables (NichtVorhandenePalettenZulaessig):
+-- a scanned NVE of a foreign pallet becomes a pallet position with its NVE
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, NichtVorhandenePalettenZulaessig)
+    VALUES ('PE', 'Paletteneingang', -1, 6, 1, 3, 0, -1, 0, 1, -1, 0, 99, 100000, -1)
+-- GS1-128 serial number (AI 21) and the GTIN of S300: 010400000000002621SN-9 in the article field gives S300 with serial number SN-9
+INSERT INTO abaAiSchemaDetails (AiSchemaID, AI, Bezeichnung, Kurzbezeichnung, BezeichnerLaenge, Datenlaenge, VariableDatenlaenge) VALUES (1, '21', 'Seriennummer', 'SN', 2, 20, -1)
+INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNummer) VALUES (1, 'S300', 0, '04000000000026')
 -- weight: a goods receipt with packages (property 4 MitColli 1: a GS1 weight code 310x in the quantity field opens the
 -- package-weight form), the loose article K500 kept in kg with three decimals and its GTIN, and scale 1 of client 1 (the simulator's
 -- default port 4001) that a scale code 8006<scale><function><control><slot> in the quantity field reads
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge)
-    VALUES ('WG', 'Wareneingang Gewicht', -1, 1, 3, 3, 0, -1, 0, 1, -1, 0, 99, 100000)
+    VALUES ('WG', 'Wareneingang Gewicht', -1, 1, 6, 3, 0, -1, 0, 1, -1, 0, 99, 100000)
 INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 4, 'WG', 'MitColli', '1', 0, 0)
 INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit, DezimalstellenBasis, DezimalstellenLager, DezimalstellenVK)
     VALUES (1, 'K500', 'Kaffee lose', 'kg', 'kg', 'kg', 'kg', 3, 3, 3)
@@ -85,5 +129,5 @@ INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNumme
 INSERT INTO abaAiSchemaDetails (AiSchemaID, AI, Bezeichnung, Kurzbezeichnung, BezeichnerLaenge, Datenlaenge, VariableDatenlaenge) VALUES (1, '28', 'Gewichts-EAN', 'GEWICHT', 2, 11, 0)
 -- goods receipt case by case (property 4 MitColli 2): for a case article the package-weight form opens right after the article
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge)
-    VALUES ('WK', 'Wareneingang Colli', -1, 1, 4, 3, 0, -1, 0, 1, -1, 0, 99, 100000)
+    VALUES ('WK', 'Wareneingang Colli', -1, 1, 7, 3, 0, -1, 0, 1, -1, 0, 99, 100000)
 INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 4, 'WK', 'MitColli', '2', 0, 0)
