@@ -124,7 +124,7 @@ ALTER TABLE abaMdeBelegePositionen ADD USER_ColliAnzahl decimal(21,6) NULL
 INSERT INTO USysClassFields (Class, Field, Description, Type, Size, ReadOnly, ComboBoxMode) VALUES ('MDE-Belegposition', 'USER_ColliAnzahl', 'Colli', 131, 9, 0, 0)
 INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit, DezimalstellenBasis, DezimalstellenLager, DezimalstellenVK, USER_ColliUmrechnung)
     VALUES (1, 'K510', 'Kaffee Karton', 'kg', 'kg', 'kg', 'kg', 3, 3, 3, 6)
-INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNummer) VALUES (1, 'K510', 0, '04000000000026')
+INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNummer) VALUES (1, 'K510', 0, '04000000000033')
 -- in-store weight labels: EAN-13 with prefix 28 (article digits, then the weight in grams in places 6-10 of the content)
 INSERT INTO abaAiSchemaDetails (AiSchemaID, AI, Bezeichnung, Kurzbezeichnung, BezeichnerLaenge, Datenlaenge, VariableDatenlaenge) VALUES (1, '28', 'Gewichts-EAN', 'GEWICHT', 2, 11, 0)
 -- goods receipt case by case (property 4 MitColli 2): for a case article the package-weight form opens right after the article
