@@ -131,3 +131,30 @@ UPDATE KHKArtikel SET PlatzID = 1 WHERE Mandant = 1 AND Artikelnummer = 'B200'
 -- with the bin's whole stock as the fixed quantity (IstLagerBestandAnzeigeInMengeFeld)
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, IstLagerBestandAnzeigeInMengeFeld, MaxAnzahlPositionen, MaxMenge, ArtikelZuLagerplatzModus)
     VALUES ('EF', 'Entnahme Platz leeren', -1, 3, 3, -1, 0, -1, 0, 0, -1, 1, -1, 99, 100000, 1)
+-- weight: a goods receipt with packages (property 4 MitColli 1: a GS1 weight code 310x in the quantity field opens the
+-- package-weight form), the loose article K500 kept in kg with three decimals and its GTIN, and scale 1 of client 1 (the simulator's
+-- default port 4001) that a scale code 8006<scale><function><control><slot> in the quantity field reads
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge)
+    VALUES ('WG', 'Wareneingang Gewicht', -1, 1, 6, 3, 0, -1, 0, 1, -1, 0, 99, 100000)
+INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 4, 'WG', 'MitColli', '1', 0, 0)
+INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit, DezimalstellenBasis, DezimalstellenLager, DezimalstellenVK)
+    VALUES (1, 'K500', 'Kaffee lose', 'kg', 'kg', 'kg', 'kg', 3, 3, 3)
+INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNummer) VALUES (1, 'K500', 0, '04000000000019')
+INSERT INTO abaWaage (WaageId, Mandant, Waage, IPAdresse, Port, Decimalstellen, Masseneinheit, MaxGewicht) VALUES (1, 1, 'Wareneingang', '127.0.0.1', 4001, 3, 'kg', 150)
+-- the scale's log number kept with the weighed position: user field USER_WaageProtokollID of the MDE document positions (Type 3 int)
+ALTER TABLE abaMdeBelegePositionen ADD USER_WaageProtokollID int NULL
+INSERT INTO USysClassFields (Class, Field, Description, Type, Size, ReadOnly, ComboBoxMode) VALUES ('MDE-Belegposition', 'USER_WaageProtokollID', 'Waage-Protokoll', 3, 4, -1, 0)
+-- cases: article K510 packed in cases of about 6 kg (article user field USER_ColliUmrechnung), the number of cases kept
+-- with the position (user field USER_ColliAnzahl, Type 131 decimal): in WG its case-count field follows the package labels
+ALTER TABLE KHKArtikel ADD USER_ColliUmrechnung decimal(21,6) NULL
+ALTER TABLE abaMdeBelegePositionen ADD USER_ColliAnzahl decimal(21,6) NULL
+INSERT INTO USysClassFields (Class, Field, Description, Type, Size, ReadOnly, ComboBoxMode) VALUES ('MDE-Belegposition', 'USER_ColliAnzahl', 'Colli', 131, 9, 0, 0)
+INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit, DezimalstellenBasis, DezimalstellenLager, DezimalstellenVK, USER_ColliUmrechnung)
+    VALUES (1, 'K510', 'Kaffee Karton', 'kg', 'kg', 'kg', 'kg', 3, 3, 3, 6)
+INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNummer) VALUES (1, 'K510', 0, '04000000000033')
+-- in-store weight labels: EAN-13 with prefix 28 (article digits, then the weight in grams in places 6-10 of the content)
+INSERT INTO abaAiSchemaDetails (AiSchemaID, AI, Bezeichnung, Kurzbezeichnung, BezeichnerLaenge, Datenlaenge, VariableDatenlaenge) VALUES (1, '28', 'Gewichts-EAN', 'GEWICHT', 2, 11, 0)
+-- goods receipt case by case (property 4 MitColli 2): for a case article the package-weight form opens right after the article
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge)
+    VALUES ('WK', 'Wareneingang Colli', -1, 1, 7, 3, 0, -1, 0, 1, -1, 0, 99, 100000)
+INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 4, 'WK', 'MitColli', '2', 0, 0)
