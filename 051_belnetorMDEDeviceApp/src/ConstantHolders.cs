@@ -15,7 +15,7 @@ namespace belnetor.MDE.Device.App
         public enum EnumVorschlagSollPosition { Keine = 0, ErstePosition = 1 }
         public enum EnumMitColliModus { Keine = 0 }
         public enum EnumMitDialogBelegMemo { Nein = 0, IntelligentBeiSollPositionAuswahl_zwingend = 1, IntelligentBeiSollPositionAuswahl_zwingendWennVorbelegt = 2 }
-        public enum EnumSollbelegOnlineProduktionModus { Keine = 0, FortschrittbestätigunDirektproduktion = 1 }
+        public enum EnumSollbelegOnlineProduktionModus { Keine = 0, FortschrittbestätigunDirektproduktion = 2 }
     }
 
     /// <summary>Defaults of a work place (Arbeitsplatz).</summary>

@@ -293,7 +293,7 @@ namespace belnetor.MDE.Device.App
 
         public static class OnlineProduktionMode
         {
-            public const int ProduktionAusDirektproduktion = 0;
+            public const int ProduktionAusDirektproduktion = 2;
             public const int AuflistenVirtuelleProdAusReplica = 1;
             public const int AuflistenVirtuelleProdAusMasterDB = 2;
             public const int MitFertigmeldungEinerRessource = 3;

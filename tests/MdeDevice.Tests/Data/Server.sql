@@ -61,6 +61,7 @@ INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit
     VALUES (1, 'T120', 'Tisch 120', 'Stk', 'Stk', 'Stk', 'Stk')
 INSERT INTO KHKArtikelStueckliste (Mandant, Stueckliste, Element, AuspraegungID, Menge, Sortierung) VALUES (1, 'T120', 'A100', 0, 4, 1)
 INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5302, 'Deutsch', 'Die Ressourcen sind noch nicht vollständig erfasst. Trotzdem buchen?', 4, 32, 0)
+INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5049, 'Deutsch', 'Artikel ''{0}'': Menge {1} ist größer als {2}. Trotzdem übernehmen?', 4, 32, 0)
 -- target documents: a goods receipt against a target document chosen offline from the device database (ScanModus 3),
 -- the same chosen live on the server with the document locked (ScanModus 1, lock mode 1),
 -- and a goods receipt that asks for its supplier (purchase document with recipient)
