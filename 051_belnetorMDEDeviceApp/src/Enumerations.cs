@@ -392,7 +392,7 @@ namespace belnetor.MDE.Device.App
 
         public enum ScanModus
         {
-            Scan2Go = 0
+            Scan2Go = 1
         }
 
         public static class SeriennummernWareneinsatzModus
