@@ -416,7 +416,7 @@ namespace belnetor.MDE.Device.App
 
         public static class SollbelegSperrArt
         {
-            public const int PositionImmerSperren = 0;
+            public const int PositionImmerSperren = 1;
         }
 
         public static class StammTyp
