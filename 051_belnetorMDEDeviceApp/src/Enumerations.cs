@@ -100,7 +100,7 @@ namespace belnetor.MDE.Device.App
 
         public static class ChargeStockTaking_Values
         {
-            public const int UserCharge = 0;
+            public const int UserCharge = 3;
         }
 
         public static class ChargenPflicht
