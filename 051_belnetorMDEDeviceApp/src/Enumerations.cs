@@ -51,7 +51,7 @@ namespace belnetor.MDE.Device.App
 
         public static class BelegArt_Chargenpflicht
         {
-            public const int FremdeChargeMitVorschlag = 0;
+            public const int FremdeChargeMitVorschlag = 3;
             public const int ChargeEigener = 1;
         }
 
