@@ -71,9 +71,9 @@ namespace belnetor.MDE.Device.App
         public enum Bestandswirkung
         {
             Ausfassung = 0,
-            Entnahme = 1,
-            Keine = 2,
-            Zugang = 3,
+            Entnahme = -1,
+            Keine = 0,
+            Zugang = 1,
             Bestandsrelevant = 4
         }
 
