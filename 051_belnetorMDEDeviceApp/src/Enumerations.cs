@@ -323,7 +323,7 @@ namespace belnetor.MDE.Device.App
 
         public static class PalInPalWirkung
         {
-            public const int AufZiel = 0;
+            public const int AufZiel = 1;
         }
 
         public static class PaletteApplikatorMDE
