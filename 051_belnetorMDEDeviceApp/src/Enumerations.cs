@@ -379,10 +379,10 @@ namespace belnetor.MDE.Device.App
 
         public static class ReservierungPruefen
         {
-            public const int MitFrage = 0;
-            public const int MitWarnung = 1;
-            public const int AnzeigeNurVerursacherBeiFrage = 2;
-            public const int AnzeigeNurVerursacherBeiWarning = 3;
+            public const int MitFrage = 1;
+            public const int MitWarnung = 2;
+            public const int AnzeigeNurVerursacherBeiFrage = 5;
+            public const int AnzeigeNurVerursacherBeiWarning = 6;
         }
 
         public static class RestLaufzeitPruefen
