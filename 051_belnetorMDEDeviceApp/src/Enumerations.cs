@@ -306,7 +306,7 @@ namespace belnetor.MDE.Device.App
 
         public static class POSType
         {
-            public const int Kommisionierungbeginn = 0;
+            public const int Kommisionierungbeginn = 1001;
         }
 
         public enum PPS_RUECK_TYPEN
