@@ -397,8 +397,8 @@ namespace belnetor.MDE.Device.App
 
         public static class SeriennummernWareneinsatzModus
         {
-            public const int BelegKopfAnzeigen = 0;
-            public const int BelegPosAnzeigen = 1;
+            public const int BelegKopfAnzeigen = 1;
+            public const int BelegPosAnzeigen = 2;
         }
 
         public enum ShowControllOnlineKommissionierung
