@@ -369,7 +369,7 @@ namespace belnetor.MDE.Device.App
 
         public static class Pruefungen
         {
-            public const int LagerplatzBelegt = 0;
+            public const int LagerplatzBelegt = 1041;
         }
 
         public static class ReservationCheck
