@@ -22,7 +22,7 @@ namespace MdeDevice.Tests
             + " INSERT INTO KHKArtikelLieferant (Mandant, Artikelnummer, AuspraegungID, Lieferant, Bestellnummer) VALUES (1, 'C300', 0, 'K100', 'KB-4711')"
             + " INSERT INTO KHKLagerplatzbestaende (Mandant, Artikelnummer, AuspraegungID, PlatzID, Bestand) VALUES (1, 'C300', 0, 1, 500), (1, 'C300', 0, 2, 300), (1, 'C300', 0, 3, 0)"
             // serial numbers SN-1 and SN-2 received on bin 2 by document 1 (WE), SN-1 taken out again by document 2 (EN)
-            + " INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Bestandswirkung) VALUES ('WE', 'Wareneingang', 3), ('EN', 'Entnahme', -1)"
+            + " INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Bestandswirkung) VALUES ('WE', 'Wareneingang', 1), ('EN', 'Entnahme', -1)"
             + " INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen) VALUES (1, 'vm', 1, 1, 'WE'), (1, 'vm', 1, 2, 'EN')"
             + " INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, Artikelnummer, AuspraegungID, LagerplatzID) VALUES (1, 'vm', 1, 1, 1, 'S300', 0, 2), (1, 'vm', 1, 2, 1, 'S300', 0, 2)"
             + " INSERT INTO abaMdeBelegePositionenReferenzSN (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, MdeBelPosSnID, Seriennummer) VALUES (1, 'vm', 1, 1, 1, 1, 'SN-1'), (1, 'vm', 1, 1, 1, 2, 'SN-2'), (1, 'vm', 1, 2, 1, 1, 'SN-1')"

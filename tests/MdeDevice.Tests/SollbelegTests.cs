@@ -38,7 +38,7 @@ namespace MdeDevice.Tests
                 ServerProcedureTests.RunScript(cs, Path.Combine(bin, "Tables", table));
             Exec(cs, "INSERT INTO KHKKontokorrent (Mandant, Kto, KtoArt, Matchcode, IstGesperrt) VALUES (1, '70001', 'K', 'Farbwerk Nord', 0)");
             Exec(cs, "INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ScanModus, SollbelegSperrModus)"
-                + " VALUES ('WES', 'Wareneingang Soll', -1, 1, 3, 3, 0, -1, -1, 1, -1, 0, 99, 100000, 3, 1)");
+                + " VALUES ('WES', 'Wareneingang Soll', -1, 1, 3, 1, 0, -1, -1, 1, -1, 0, 99, 100000, 3, 1)");
             Exec(cs, "INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, Empfaenger, Referenznummer, ReferenzBelID, IstSollBeleg) VALUES (1, 'ERP', 1, 9001, 'WES', '70001', 'BE-9001', 501, -1), (1, 'ERP', 1, 9002, 'WES', '70001', 'BE-9002', 502, -1), (1, 'DEV', 1, 7, 'WES', '70001', 'LS-1', 0, 0)");
             Exec(cs, "INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, PosIndex, Artikelnummer, MengeArt, Menge, MengeBasis, Mengeneinheit, MengeUmrechnung, Einzelpreis)"
                 + " VALUES (1, 'ERP', 1, 9001, 1, 0, 'A100', 0, 5, 5, 'Stk', 1, 0.5), (1, 'ERP', 1, 9001, 2, 1, 'B200', 0, 3, 3, 'Eimer', 1, 12), (1, 'DEV', 1, 7, 1, 0, 'A100', 0, 1, 1, 'Stk', 1, 0.5)");

@@ -6,14 +6,14 @@ INSERT INTO KHKMandanten (Mandant, Eigenschaft, Jahr, Bezeichnung, Wert, Typ, Ca
 INSERT INTO abaMdeUser (UserName, Password, Description) VALUES ('Lager1', 'pw1', 'Lager vorne')
 INSERT INTO abaMdeUser (UserName, Password, Description) VALUES ('Lager2', 'pw2', 'Lager hinten')
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge)
-    VALUES ('WE', 'Wareneingang', -1, 1, 1, 3, 0, -1, 0, 1, -1, 0, 99, 100000)
+    VALUES ('WE', 'Wareneingang', -1, 1, 1, 1, 0, -1, 0, 1, -1, 0, 99, 100000)
 -- the same goods receipt captured live (ScanModus 1: header and each position go straight to the server)
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ScanModus)
-    VALUES ('WEL', 'Wareneingang live', -1, 1, 2, 3, 0, -1, 0, 1, -1, 0, 99, 100000, 1)
+    VALUES ('WEL', 'Wareneingang live', -1, 1, 2, 1, 0, -1, 0, 1, -1, 0, 99, 100000, 1)
 -- both goods receipts ask for batch and best-before date of batch articles (proof duty, stock movement group)
 UPDATE abaMDEBelegarten SET IstLagerbewegung = -1, MitNachweispflicht = -1 WHERE Kennzeichen IN ('WE', 'WEL')
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg)
-    VALUES ('WA', 'Warenausgang (inaktiv)', 0, 2, 1, 1, 0, -1, 0)
+    VALUES ('WA', 'Warenausgang (inaktiv)', 0, 2, 1, -1, 0, -1, 0)
 INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit)
     VALUES (1, 'A100', 'Schraube M8', 'Stk', 'Stk', 'Stk', 'Stk')
 INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit)
@@ -66,11 +66,11 @@ INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES
 -- the same chosen live on the server with the document locked (ScanModus 1, lock mode 1),
 -- and a goods receipt that asks for its supplier (purchase document with recipient)
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ScanModus, SollbelegSperrModus)
-    VALUES ('WES', 'Wareneingang Soll', -1, 1, 3, 3, 0, -1, -1, 1, -1, 0, 99, 100000, 3, 0)
+    VALUES ('WES', 'Wareneingang Soll', -1, 1, 3, 1, 0, -1, -1, 1, -1, 0, 99, 100000, 3, 0)
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ScanModus, SollbelegSperrModus)
-    VALUES ('WESL', 'Wareneingang Soll live', -1, 1, 4, 3, 0, -1, -1, 1, -1, 0, 99, 100000, 1, 1)
+    VALUES ('WESL', 'Wareneingang Soll live', -1, 1, 4, 1, 0, -1, -1, 1, -1, 0, 99, 100000, 1, 1)
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, IstEKBeleg)
-    VALUES ('WEE', 'Wareneingang Lieferant', -1, 1, 5, 3, 0, 0, 0, 1, -1, 0, 99, 100000, -1)
+    VALUES ('WEE', 'Wareneingang Lieferant', -1, 1, 5, 1, 0, 0, 0, 1, -1, 0, 99, 100000, -1)
 INSERT INTO KHKKontokorrent (Mandant, Kto, KtoArt, Matchcode, IstGesperrt) VALUES (1, '70001', 'K', 'Farbwerk Nord', 0)
 INSERT INTO KHKKontokorrent (Mandant, Kto, KtoArt, Matchcode, IstGesperrt) VALUES (1, '70002', 'K', 'Schraubenhandel Sued', 0)
 INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, Empfaenger, Belegdatum, Referenznummer, ReferenzBelID, IstSollBeleg, Matchcode)
@@ -102,7 +102,7 @@ INSERT INTO abaPalettenPos (Mandant, Versandeinheit, Belegjahr, StID, ReferenzSt
 -- pallet receipt (special documents, first entry) that takes pallets not in the pallet tables (NichtVorhandenePalettenZulaessig):
 -- a scanned NVE of a foreign pallet becomes a pallet position with its NVE
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, NichtVorhandenePalettenZulaessig)
-    VALUES ('PE', 'Paletteneingang', -1, 6, 1, 3, 0, -1, 0, 1, -1, 0, 99, 100000, -1)
+    VALUES ('PE', 'Paletteneingang', -1, 6, 1, 1, 0, -1, 0, 1, -1, 0, 99, 100000, -1)
 -- GS1-128 serial number (AI 21) and the GTIN of S300: 010400000000002621SN-9 in the article field gives S300 with serial number SN-9
 INSERT INTO abaAiSchemaDetails (AiSchemaID, AI, Bezeichnung, Kurzbezeichnung, BezeichnerLaenge, Datenlaenge, VariableDatenlaenge) VALUES (1, '21', 'Seriennummer', 'SN', 2, 20, -1)
 INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNummer) VALUES (1, 'S300', 0, '04000000000026')
@@ -137,7 +137,7 @@ INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, An
 -- package-weight form), the loose article K500 kept in kg with three decimals and its GTIN, and scale 1 of client 1 (the simulator's
 -- default port 4001) that a scale code 8006<scale><function><control><slot> in the quantity field reads
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge)
-    VALUES ('WG', 'Wareneingang Gewicht', -1, 1, 6, 3, 0, -1, 0, 1, -1, 0, 99, 100000)
+    VALUES ('WG', 'Wareneingang Gewicht', -1, 1, 6, 1, 0, -1, 0, 1, -1, 0, 99, 100000)
 INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 4, 'WG', 'MitColli', '1', 0, 0)
 INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit, DezimalstellenBasis, DezimalstellenLager, DezimalstellenVK)
     VALUES (1, 'K500', 'Kaffee lose', 'kg', 'kg', 'kg', 'kg', 3, 3, 3)
@@ -158,5 +158,5 @@ INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNumme
 INSERT INTO abaAiSchemaDetails (AiSchemaID, AI, Bezeichnung, Kurzbezeichnung, BezeichnerLaenge, Datenlaenge, VariableDatenlaenge) VALUES (1, '28', 'Gewichts-EAN', 'GEWICHT', 2, 11, 0)
 -- goods receipt case by case (property 4 MitColli 2): for a case article the package-weight form opens right after the article
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge)
-    VALUES ('WK', 'Wareneingang Colli', -1, 1, 7, 3, 0, -1, 0, 1, -1, 0, 99, 100000)
+    VALUES ('WK', 'Wareneingang Colli', -1, 1, 7, 1, 0, -1, 0, 1, -1, 0, 99, 100000)
 INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 4, 'WK', 'MitColli', '2', 0, 0)
