@@ -287,8 +287,8 @@ namespace belnetor.MDE.Device.App
 
         public static class OnlineModus
         {
-            public const int ArbeitsauftragsPositionAufloesen = 0;
-            public const int Keine = 1;
+            public const int ArbeitsauftragsPositionAufloesen = 1;
+            public const int Keine = 0;
         }
 
         public static class OnlineProduktionMode

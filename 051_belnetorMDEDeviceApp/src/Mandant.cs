@@ -36,10 +36,10 @@ namespace belnetor.MDE.Device.App
                 Convert.ToInt16(Value(r, "Typ", (short)0)), Convert.ToInt16(Value(r, "Cache", (short)0)), Convert.ToInt32(Value(r, "Attribs", 0)), true);
         }
 
-        /// <summary>First value of <paramref name="field"/> in <paramref name="table"/> where <paramref name="where"/> holds; else <paramref name="defaultValue"/>.</summary>
+        /// <summary>First value of <paramref name="field"/> in <paramref name="table"/> under <paramref name="where"/> (the callers' clause, WHERE included); else <paramref name="defaultValue"/>.</summary>
         public object vntLookup(string field, string table, string where, object defaultValue)
         {
-            string sql = "SELECT " + field + " FROM " + table + (string.IsNullOrEmpty(where) ? string.Empty : " WHERE " + where);
+            string sql = "SELECT " + field + " FROM " + table + " " + where;
             DataTable dt = _dbManager.GetDataTable(sql, table);
             if (dt == null || dt.Rows.Count == 0 || dt.Rows[0].IsNull(0)) return defaultValue;
             return dt.Rows[0][0];

@@ -15,3 +15,6 @@ GO
 IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'abaPalettenLadungstraeger')
     INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'abaPalettenLadungstraeger', 1)
 GO
+IF NOT EXISTS (SELECT * FROM abaSysSyncTables WHERE app = 'mde' AND article = 'jallaRex')
+    INSERT INTO abaSysSyncTables (app, article, is_optional_article) VALUES ('mde', 'jallaRex', 1)
+GO

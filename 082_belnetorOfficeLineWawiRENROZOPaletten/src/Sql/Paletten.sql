@@ -277,6 +277,24 @@ CREATE TABLE abaPalettenLadungstraeger (
     Lademeter decimal(21,6) NULL,
     GewichtsFaktor decimal(21,6) NULL,
     Artikelnummer varchar(50) NULL,
+    Typ smallint NOT NULL DEFAULT 0,
     PRIMARY KEY (Mandant, Versandeinheit, BelegJahr)
+)
+GO
+-- Load carriers (master data; Typ 0 as the handheld app 051 lists and looks them up).
+CREATE TABLE jallaRex (
+    Mandant smallint NOT NULL,
+    Ladungstraeger varchar(20) NOT NULL,
+    Typ smallint NOT NULL DEFAULT 0,
+    Bezeichnung varchar(50) NULL,
+    Matchcode varchar(50) NULL,
+    Aktiv smallint NOT NULL DEFAULT -1,
+    Laenge decimal(21,6) NULL,
+    Breite decimal(21,6) NULL,
+    Hoehe decimal(21,6) NULL,
+    Gewicht decimal(21,6) NULL,
+    Lademeter decimal(21,6) NULL,
+    Artikelnummer varchar(50) NULL,
+    PRIMARY KEY (Mandant, Ladungstraeger, Typ)
 )
 GO

@@ -131,3 +131,11 @@ UPDATE KHKArtikel SET PlatzID = 1 WHERE Mandant = 1 AND Artikelnummer = 'B200'
 -- with the bin's whole stock as the fixed quantity (IstLagerBestandAnzeigeInMengeFeld)
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, IstLagerBestandAnzeigeInMengeFeld, MaxAnzahlPositionen, MaxMenge, ArtikelZuLagerplatzModus)
     VALUES ('EF', 'Entnahme Platz leeren', -1, 3, 3, -1, 0, -1, 0, 0, -1, 1, -1, 99, 100000, 1)
+-- online picking against a live target document (OnlineKommissionierungModus 1: first article, pallet start/end buttons):
+-- VE Start opens a pallet, the scanned positions go onto it, VE Ende asks for the target pallet's NVE (340012340000000015)
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ScanModus, SollbelegSperrModus, SollBelegBrowserID, OnlineKommissionierungModus)
+    VALUES ('WESK', 'Wareneingang Soll VE', -1, 1, 6, 3, 0, -1, -1, 1, -1, 0, 99, 100000, 1, 1, 1, 1)
+INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, Empfaenger, Belegdatum, Referenznummer, ReferenzBelID, IstSollBeleg, Matchcode)
+    VALUES (1, 'ERP', 1, 9003, 'WESK', '70002', '2026-12-14', 'BE-9003', 503, -1, 'Schraubenhandel Sued')
+INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, PosIndex, Artikelnummer, Bezeichnung1, MengeArt, Menge, MengeBasis, Mengeneinheit, MengeUmrechnung, Einzelpreis)
+    VALUES (1, 'ERP', 1, 9003, 1, 0, 'A100', 'Schraube M8', 0, 10, 10, 'Stk', 1, 0.5), (1, 'ERP', 1, 9003, 2, 1, 'B200', 'Farbe weiss', 0, 3, 3, 'Eimer', 1, 12)
