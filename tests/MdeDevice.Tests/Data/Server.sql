@@ -138,4 +138,6 @@ INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, An
 INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, Empfaenger, Belegdatum, Referenznummer, ReferenzBelID, IstSollBeleg, Matchcode)
     VALUES (1, 'ERP', 1, 9003, 'WESK', '70002', '2026-12-14', 'BE-9003', 503, -1, 'Schraubenhandel Sued')
 INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, PosIndex, Artikelnummer, Bezeichnung1, MengeArt, Menge, MengeBasis, Mengeneinheit, MengeUmrechnung, Einzelpreis)
-    VALUES (1, 'ERP', 1, 9003, 1, 0, 'A100', 'Schraube M8', 0, 10, 10, 'Stk', 1, 0.5), (1, 'ERP', 1, 9003, 2, 1, 'B200', 'Farbe weiss', 0, 3, 3, 'Eimer', 1, 12)
+    VALUES (1, 'ERP', 1, 9003, 1, 0, 'A100', 'Schraube M8', 0, 10, 10, 'Stk', 1, 0.5)
+-- the picking start and end positions carry no quantity: the type allows positions with quantity 0 (property 25)
+INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 25, 'WESK', 'IstNullMengenErlaubt', '-1', 0, 0)
