@@ -1,0 +1,71 @@
+using System.Data.SqlClient;
+using System.IO;
+using System.Reflection;
+using System.Runtime.Serialization;
+using belnetor.MDE.Device.App;
+using SqlServerStandIn;
+using Xunit;
+
+namespace MdeDevice.Tests
+{
+    /// <summary>Online picking with pallet start/end (picking mode 1): "VE Start" opens the pallet with a start position of the document.</summary>
+    [Collection("device folder")]
+    public class PalletStartTests
+    {
+        [Fact]
+        public void PalletStartAddsThePickingStartPositionThatIsNotKept()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+            using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
+            {
+                string bin = Path.GetDirectoryName(typeof(PalletStartTests).Assembly.Location);
+                string cs = server.ConnectionString("MDE");
+                using (var con = new SqlConnection(server.ConnectionString("master"))) { con.Open(); new SqlCommand("CREATE DATABASE MDE", con).ExecuteNonQuery(); }
+                foreach (string script in new[] { "abaSync_abaMdeBelegerfassungCE35.sql", "abaMdeBelege.sql", "abaMdeGeraetDaten.sql", "abaEigenschaften.sql" })
+                    ServerProcedureTests.RunScript(cs, Path.Combine(bin, "SqlFiles", script));
+                ServerProcedureTests.RunScript(cs, Path.Combine(bin, "Tables", "USysClassFields.sql"));
+                using (var con = new SqlConnection(cs))
+                {
+                    con.Open();
+                    new SqlCommand("INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MaxAnzahlPositionen, MaxMenge, OnlineKommissionierungModus)"
+                        + " VALUES ('WK', 'Kommissionierung', -1, 2, 1, -1, 0, -1, 0, 99, 100000, 1), ('WA', 'Warenausgang', -1, 2, 2, -1, 0, -1, 0, 99, 100000, 0)", con).ExecuteNonQuery();
+                }
+                new belnetor.MDE.SqlCeTools.DbManager().GenerateSqlCeDB(folder.Path, "DEV", cs, false);
+                folder.CreateDatabase("Resources35.sdf", "Resources35.sql");
+                Konfigurator konfigurator = new Konfigurator();
+                konfigurator.DataBasePath = Path.Combine(folder.Path, "DEV.sdf");
+                konfigurator.Settings.Online = false;
+                DBManager db = new DBManager(konfigurator);
+                db.OpenConnectionCE();
+                Mandant mandant = new Mandant(1, 2026, db);
+                Tools tools = new Tools(db, 1);
+                Belegarten belegarten = new Belegarten(db, tools, 1);
+
+                foreach (string kennzeichen in new[] { "WK", "WA" })
+                {
+                    belnetor.MDE.Device.App.Session session = new belnetor.MDE.Device.App.Session(db, mandant, belegarten, tools);
+                    session.InitSession(1, belegarten.GetBelegart(kennzeichen), "Lager1", "DEV");
+                    Assert.True(session.NeuerBeleg(0, string.Empty, (MDEGeraet)FormatterServices.GetUninitializedObject(typeof(MDEGeraet))));
+                    frmMain form = (frmMain)FormatterServices.GetUninitializedObject(typeof(frmMain));
+                    foreach (var field in new object[][] { new object[] { "_session", session }, new object[] { "_dbManager", db }, new object[] { "_tools", tools }, new object[] { "_mandant", mandant } })
+                        typeof(frmMain).GetField((string)field[0], BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, field[1]);
+
+                    typeof(frmMain).GetMethod("initPositionKommissionierungStart", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, null);
+
+                    if (kennzeichen == "WA")
+                    {
+                        // a type without online picking gets no start position
+                        Assert.Empty(session.aktuellerBeleg.BelPosList);
+                        continue;
+                    }
+                    BelegPosition start = Assert.Single(session.aktuellerBeleg.BelPosList);
+                    Assert.Equal(Enumerations.POSType.Kommisionierungbeginn, (int)start.PosType);
+                    Assert.True(start.IstPositionNichtBeibehalten);
+                    Assert.Single(start.BelPosReferenzListe);
+                }
+                db.CloseConnection();
+                SqlConnection.ClearAllPools();
+            }
+        }
+    }
+}
