@@ -51,7 +51,7 @@ namespace belnetor.MDE.Device.App
 
         public static class BelegArt_Chargenpflicht
         {
-            public const int FremdeChargeMitVorschlag = 0;
+            public const int FremdeChargeMitVorschlag = 3;
             public const int ChargeEigener = 1;
         }
 
@@ -71,9 +71,9 @@ namespace belnetor.MDE.Device.App
         public enum Bestandswirkung
         {
             Ausfassung = 0,
-            Entnahme = 1,
-            Keine = 2,
-            Zugang = 3,
+            Entnahme = -1,
+            Keine = 0,
+            Zugang = 1,
             Bestandsrelevant = 4
         }
 
@@ -100,7 +100,7 @@ namespace belnetor.MDE.Device.App
 
         public static class ChargeStockTaking_Values
         {
-            public const int UserCharge = 0;
+            public const int UserCharge = 3;
         }
 
         public static class ChargenPflicht
@@ -293,7 +293,7 @@ namespace belnetor.MDE.Device.App
 
         public static class OnlineProduktionMode
         {
-            public const int ProduktionAusDirektproduktion = 0;
+            public const int ProduktionAusDirektproduktion = 2;
             public const int AuflistenVirtuelleProdAusReplica = 1;
             public const int AuflistenVirtuelleProdAusMasterDB = 2;
             public const int MitFertigmeldungEinerRessource = 3;
@@ -306,7 +306,7 @@ namespace belnetor.MDE.Device.App
 
         public static class POSType
         {
-            public const int Kommisionierungbeginn = 0;
+            public const int Kommisionierungbeginn = 1001;
         }
 
         public enum PPS_RUECK_TYPEN
@@ -323,7 +323,7 @@ namespace belnetor.MDE.Device.App
 
         public static class PalInPalWirkung
         {
-            public const int AufZiel = 0;
+            public const int AufZiel = 1;
         }
 
         public static class PaletteApplikatorMDE
@@ -369,7 +369,7 @@ namespace belnetor.MDE.Device.App
 
         public static class Pruefungen
         {
-            public const int LagerplatzBelegt = 0;
+            public const int LagerplatzBelegt = 1041;
         }
 
         public static class ReservationCheck
@@ -379,10 +379,10 @@ namespace belnetor.MDE.Device.App
 
         public static class ReservierungPruefen
         {
-            public const int MitFrage = 0;
-            public const int MitWarnung = 1;
-            public const int AnzeigeNurVerursacherBeiFrage = 2;
-            public const int AnzeigeNurVerursacherBeiWarning = 3;
+            public const int MitFrage = 1;
+            public const int MitWarnung = 2;
+            public const int AnzeigeNurVerursacherBeiFrage = 5;
+            public const int AnzeigeNurVerursacherBeiWarning = 6;
         }
 
         public static class RestLaufzeitPruefen
@@ -392,13 +392,13 @@ namespace belnetor.MDE.Device.App
 
         public enum ScanModus
         {
-            Scan2Go = 0
+            Scan2Go = 1
         }
 
         public static class SeriennummernWareneinsatzModus
         {
-            public const int BelegKopfAnzeigen = 0;
-            public const int BelegPosAnzeigen = 1;
+            public const int BelegKopfAnzeigen = 1;
+            public const int BelegPosAnzeigen = 2;
         }
 
         public enum ShowControllOnlineKommissionierung
@@ -416,7 +416,7 @@ namespace belnetor.MDE.Device.App
 
         public static class SollbelegSperrArt
         {
-            public const int PositionImmerSperren = 0;
+            public const int PositionImmerSperren = 1;
         }
 
         public static class StammTyp

@@ -60,6 +60,8 @@ INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, An
 INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit)
     VALUES (1, 'T120', 'Tisch 120', 'Stk', 'Stk', 'Stk', 'Stk')
 INSERT INTO KHKArtikelStueckliste (Mandant, Stueckliste, Element, AuspraegungID, Menge, Sortierung) VALUES (1, 'T120', 'A100', 0, 4, 1)
+INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5302, 'Deutsch', 'Die Ressourcen sind noch nicht vollständig erfasst. Trotzdem buchen?', 4, 32, 0)
+INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5049, 'Deutsch', 'Artikel ''{0}'': Menge {1} ist größer als {2}. Trotzdem übernehmen?', 4, 32, 0)
 -- target documents: a goods receipt against a target document chosen offline from the device database (ScanModus 3),
 -- the same chosen live on the server with the document locked (ScanModus 1, lock mode 1),
 -- and a goods receipt that asks for its supplier (purchase document with recipient)
@@ -134,10 +136,37 @@ INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, An
 -- online picking against a live target document (OnlineKommissionierungModus 1: first article, pallet start/end buttons):
 -- VE Start opens a pallet, the scanned positions go onto it, VE Ende asks for the target pallet's NVE (340012340000000015)
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ScanModus, SollbelegSperrModus, SollBelegBrowserID, OnlineKommissionierungModus)
-    VALUES ('WESK', 'Wareneingang Soll VE', -1, 1, 6, 3, 0, -1, -1, 1, -1, 0, 99, 100000, 1, 1, 1, 1)
+    VALUES ('WESK', 'Kommissionierung Soll VE', -1, 2, 1, 3, 0, -1, -1, 1, -1, 0, 99, 100000, 1, 1, 1, 1)
 INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, Empfaenger, Belegdatum, Referenznummer, ReferenzBelID, IstSollBeleg, Matchcode)
     VALUES (1, 'ERP', 1, 9003, 'WESK', '70002', '2026-12-14', 'BE-9003', 503, -1, 'Schraubenhandel Sued')
 INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, PosIndex, Artikelnummer, Bezeichnung1, MengeArt, Menge, MengeBasis, Mengeneinheit, MengeUmrechnung, Einzelpreis)
     VALUES (1, 'ERP', 1, 9003, 1, 0, 'A100', 'Schraube M8', 0, 10, 10, 'Stk', 1, 0.5)
 -- the picking start and end positions carry no quantity: the type allows positions with quantity 0 (property 25)
 INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 25, 'WESK', 'IstNullMengenErlaubt', '-1', 0, 0)
+-- weight: a goods receipt with packages (property 4 MitColli 1: a GS1 weight code 310x in the quantity field opens the
+-- package-weight form), the loose article K500 kept in kg with three decimals and its GTIN, and scale 1 of client 1 (the simulator's
+-- default port 4001) that a scale code 8006<scale><function><control><slot> in the quantity field reads
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge)
+    VALUES ('WG', 'Wareneingang Gewicht', -1, 1, 6, 3, 0, -1, 0, 1, -1, 0, 99, 100000)
+INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 4, 'WG', 'MitColli', '1', 0, 0)
+INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit, DezimalstellenBasis, DezimalstellenLager, DezimalstellenVK)
+    VALUES (1, 'K500', 'Kaffee lose', 'kg', 'kg', 'kg', 'kg', 3, 3, 3)
+INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNummer) VALUES (1, 'K500', 0, '04000000000019')
+INSERT INTO abaWaage (WaageId, Mandant, Waage, IPAdresse, Port, Decimalstellen, Masseneinheit, MaxGewicht) VALUES (1, 1, 'Wareneingang', '127.0.0.1', 4001, 3, 'kg', 150)
+-- the scale's log number kept with the weighed position: user field USER_WaageProtokollID of the MDE document positions (Type 3 int)
+ALTER TABLE abaMdeBelegePositionen ADD USER_WaageProtokollID int NULL
+INSERT INTO USysClassFields (Class, Field, Description, Type, Size, ReadOnly, ComboBoxMode) VALUES ('MDE-Belegposition', 'USER_WaageProtokollID', 'Waage-Protokoll', 3, 4, -1, 0)
+-- cases: article K510 packed in cases of about 6 kg (article user field USER_ColliUmrechnung), the number of cases kept
+-- with the position (user field USER_ColliAnzahl, Type 131 decimal): in WG its case-count field follows the package labels
+ALTER TABLE KHKArtikel ADD USER_ColliUmrechnung decimal(21,6) NULL
+ALTER TABLE abaMdeBelegePositionen ADD USER_ColliAnzahl decimal(21,6) NULL
+INSERT INTO USysClassFields (Class, Field, Description, Type, Size, ReadOnly, ComboBoxMode) VALUES ('MDE-Belegposition', 'USER_ColliAnzahl', 'Colli', 131, 9, 0, 0)
+INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit, DezimalstellenBasis, DezimalstellenLager, DezimalstellenVK, USER_ColliUmrechnung)
+    VALUES (1, 'K510', 'Kaffee Karton', 'kg', 'kg', 'kg', 'kg', 3, 3, 3, 6)
+INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNummer) VALUES (1, 'K510', 0, '04000000000033')
+-- in-store weight labels: EAN-13 with prefix 28 (article digits, then the weight in grams in places 6-10 of the content)
+INSERT INTO abaAiSchemaDetails (AiSchemaID, AI, Bezeichnung, Kurzbezeichnung, BezeichnerLaenge, Datenlaenge, VariableDatenlaenge) VALUES (1, '28', 'Gewichts-EAN', 'GEWICHT', 2, 11, 0)
+-- goods receipt case by case (property 4 MitColli 2): for a case article the package-weight form opens right after the article
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge)
+    VALUES ('WK', 'Wareneingang Colli', -1, 1, 7, 3, 0, -1, 0, 1, -1, 0, 99, 100000)
+INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 4, 'WK', 'MitColli', '2', 0, 0)
