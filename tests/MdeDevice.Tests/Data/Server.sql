@@ -136,7 +136,7 @@ INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, An
 -- online picking against a live target document (OnlineKommissionierungModus 1: first article, pallet start/end buttons):
 -- VE Start opens a pallet, the scanned positions go onto it, VE Ende asks for the target pallet's NVE (340012340000000015)
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ScanModus, SollbelegSperrModus, SollBelegBrowserID, OnlineKommissionierungModus)
-    VALUES ('WESK', 'Kommissionierung Soll VE', -1, 2, 1, 3, 0, -1, -1, 1, -1, 0, 99, 100000, 1, 1, 1, 1)
+    VALUES ('WESK', 'Kommissionierung Soll VE', -1, 2, 1, -1, 0, -1, -1, 1, -1, 0, 99, 100000, 1, 1, 1, 1)
 INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, Empfaenger, Belegdatum, Referenznummer, ReferenzBelID, IstSollBeleg, Matchcode)
     VALUES (1, 'ERP', 1, 9003, 'WESK', '70002', '2026-12-14', 'BE-9003', 503, -1, 'Schraubenhandel Sued')
 INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, PosIndex, Artikelnummer, Bezeichnung1, MengeArt, Menge, MengeBasis, Mengeneinheit, MengeUmrechnung, Einzelpreis)
