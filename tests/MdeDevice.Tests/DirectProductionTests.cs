@@ -73,5 +73,32 @@ namespace MdeDevice.Tests
                 SqlConnection.ClearAllPools();
             }
         }
+
+        [Fact]
+        public void AWorkOrderPositionCarriesItsResourcesForAuflösen()
+        {
+            // production against a work order (OnlineProduktionModus 1) resolves a target position only when it holds sub positions
+            using (DeviceFolder folder = new DeviceFolder())
+            using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
+            {
+                string cs = SollbelegTests.ServerDatabase(server);
+                SollbelegTests.Exec(cs, "INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, Referenznummer, ReferenzBelID, IstSollBeleg) VALUES (1, 'ERP', 1, 9004, 'WES', 'AA-9004', 504, -1)");
+                SollbelegTests.Exec(cs, "INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, PosIndex, Artikelnummer, MengeArt, Menge, MengeBasis, Mengeneinheit, MengeUmrechnung, StuecklistenTyp, MdeBelPosStID)"
+                    + " VALUES (1, 'ERP', 1, 9004, 1, 0, 'T120', 0, 2, 2, 'Stk', 1, 1, NULL), (1, 'ERP', 1, 9004, 2, 1, 'A100', 0, 8, 8, 'Stk', 1, 0, 1)");
+                DBManager db = SollbelegTests.Device(folder, server, cs);
+                SollBeleg soll = SollbelegTests.NewSollBeleg(db);
+
+                Assert.True(soll.ReadBeleg("ERP", 1, 9004));
+                BelegPosition t120 = soll.GetBelegPosition(0);
+                Assert.Equal("T120", t120.Artikelnummer);
+                Assert.Equal(1, t120.StuecklistenTyp);
+                BelegPosition a100 = Assert.Single(t120.BelPosSubPosListe);
+                Assert.Equal("A100", a100.Artikelnummer);
+                Assert.Equal(8m, a100.Menge);
+                Assert.Same(t120, a100.ParentPosition);
+                db.CloseConnection();
+                SqlConnection.ClearAllPools();
+            }
+        }
     }
 }

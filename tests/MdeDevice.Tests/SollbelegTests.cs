@@ -13,7 +13,7 @@ namespace MdeDevice.Tests
     [Collection("device folder")]
     public class SollbelegTests
     {
-        static void Exec(string cs, string sql)
+        internal static void Exec(string cs, string sql)
         {
             using (var con = new SqlConnection(cs))
             using (var cmd = new SqlCommand(sql, con)) { con.Open(); cmd.ExecuteNonQuery(); }
@@ -26,7 +26,7 @@ namespace MdeDevice.Tests
         }
 
         /// <summary>The MDE database from 053's scripts with a goods receipt type against target documents, two target documents, an own document and a supplier.</summary>
-        static string ServerDatabase(Server server)
+        internal static string ServerDatabase(Server server)
         {
             string bin = Path.GetDirectoryName(typeof(SollbelegTests).Assembly.Location);
             Exec(server.ConnectionString("master"), "CREATE DATABASE MDE");
@@ -46,7 +46,7 @@ namespace MdeDevice.Tests
         }
 
         /// <summary>The device database as the sync service builds it, and the device on it offline (operator Lager1).</summary>
-        static DBManager Device(DeviceFolder folder, Server server, string cs)
+        internal static DBManager Device(DeviceFolder folder, Server server, string cs)
         {
             new belnetor.MDE.SqlCeTools.DbManager().GenerateSqlCeDB(folder.Path, "DEV", cs, false);
             folder.CreateDatabase("Resources35.sdf", "Resources35.sql");
@@ -62,7 +62,7 @@ namespace MdeDevice.Tests
             return db;
         }
 
-        static SollBeleg NewSollBeleg(DBManager db)
+        internal static SollBeleg NewSollBeleg(DBManager db)
         {
             Mandant mandant = new Mandant(1, 2026, db);
             mandant.Erfasser = db.Konfiguration.Settings.Erfasser;

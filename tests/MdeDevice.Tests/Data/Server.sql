@@ -170,3 +170,13 @@ INSERT INTO abaAiSchemaDetails (AiSchemaID, AI, Bezeichnung, Kurzbezeichnung, Be
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge)
     VALUES ('WK', 'Wareneingang Colli', -1, 1, 7, 1, 0, -1, 0, 1, -1, 0, 99, 100000)
 INSERT INTO abaEigenschaften (Mandant, Typ, Eigenschaft, Bereich, Bezeichnung, Wert, Datentyp, Cache) VALUES (1, 0, 4, 'WK', 'MitColli', '2', 0, 0)
+-- production against a work order (OnlineProduktionModus 1): the live target document AA-9004 orders 2 T120 (bill of materials,
+-- StuecklistenTyp 1) with its resource 8 A100 as sub position (MdeBelPosStID); "Auflösen" on T120 resolves it
+INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, IstPPS, OnlineProduktionModus, MengeAenderbarModus, IstLagerplatzAenderbar, MaxAnzahlPositionen, MaxMenge, ScanModus, SollbelegSperrModus, SollBelegBrowserID)
+    VALUES ('PS', 'PPS Arbeitsauftrag', -1, 4, 6, 0, 0, -1, -1, -1, 1, 1, -1, 99, 100000, 1, 1, 1)
+INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, Empfaenger, Belegdatum, Referenznummer, ReferenzBelID, IstSollBeleg, Matchcode)
+    VALUES (1, 'ERP', 1, 9004, 'PS', '', '2026-12-15', 'AA-9004', 504, -1, 'Arbeitsauftrag Tisch')
+INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, PosIndex, Artikelnummer, Bezeichnung1, MengeArt, Menge, MengeBasis, Mengeneinheit, MengeUmrechnung, Einzelpreis, StuecklistenTyp)
+    VALUES (1, 'ERP', 1, 9004, 1, 0, 'T120', 'Tisch 120', 0, 2, 2, 'Stk', 1, 0, 1)
+INSERT INTO abaMdeBelegePositionen (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, PosIndex, Artikelnummer, Bezeichnung1, MengeArt, Menge, MengeBasis, Mengeneinheit, MengeUmrechnung, Einzelpreis, MdeBelPosStID)
+    VALUES (1, 'ERP', 1, 9004, 2, 1, 'A100', 'Schraube M8', 0, 8, 8, 'Stk', 1, 0.5, 1)
