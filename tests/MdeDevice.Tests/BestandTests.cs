@@ -33,7 +33,7 @@ namespace MdeDevice.Tests
         {
             using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
             {
-                string cs = PpsTimeCaptureTests.Database(server, "Tables/KHKArtikel.sql", "Tables/KHKArtikelLieferant.sql", "Tables/KHKArtikelVarianten.sql", "Tables/KHKVariantenAuspraegungen.sql",
+                string cs = ServerProcedureTests.Database(server, "Tables/KHKArtikel.sql", "Tables/KHKArtikelLieferant.sql", "Tables/KHKArtikelVarianten.sql", "Tables/KHKVariantenAuspraegungen.sql",
                     "Tables/KHKLagerplatzbestaende.sql", "Tables/KHKLagerorte.sql", "Tables/KHKLagerplaetze.sql", "Tables/KHKChargen.sql", "SqlFiles/abaMDEsp_getArtikelBestand.sql", "SqlFiles/abaMDEsp_getArtikelLagerBestand.sql",
                     "SqlFiles/abaMDEsp_getChargenBestand.sql", "SqlFiles/abaMDEsp_getChargenLagerBestand.sql", "SqlFiles/abaSync_abaMdeBelegerfassungCE35.sql", "SqlFiles/abaMdeBelege.sql", "SqlFiles/abaMdeGeraetDaten.sql",
                     "SqlFiles/abaMDEsp_getSeriennummernBestand.sql", "SqlFiles/abaMDEsp_getSeriennummernLagerBestand.sql");

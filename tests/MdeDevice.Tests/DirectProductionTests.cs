@@ -18,7 +18,7 @@ namespace MdeDevice.Tests
             using (DeviceFolder folder = new DeviceFolder())
             using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
             {
-                string cs = PpsTimeCaptureTests.Database(server, "Tables/KHKArtikel.sql", "Tables/KHKArtikelMengeneinheiten.sql", "Tables/KHKArtikelStueckliste.sql", "SqlFiles/abaMdeGetRessourcenliste.sql");
+                string cs = ServerProcedureTests.Database(server, "Tables/KHKArtikel.sql", "Tables/KHKArtikelMengeneinheiten.sql", "Tables/KHKArtikelStueckliste.sql", "SqlFiles/abaMdeGetRessourcenliste.sql");
                 using (var con = new SqlConnection(cs))
                 {
                     con.Open();

@@ -18,12 +18,8 @@ namespace MdeDevice.Tests
             using (DeviceFolder folder = new DeviceFolder())
             using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
             {
-                string bin = Path.GetDirectoryName(typeof(PalletStartTests).Assembly.Location);
-                string cs = server.ConnectionString("MDE");
-                using (var con = new SqlConnection(server.ConnectionString("master"))) { con.Open(); new SqlCommand("CREATE DATABASE MDE", con).ExecuteNonQuery(); }
-                foreach (string script in new[] { "abaSync_abaMdeBelegerfassungCE35.sql", "abaMdeBelege.sql", "abaMdeGeraetDaten.sql", "abaEigenschaften.sql" })
-                    ServerProcedureTests.RunScript(cs, Path.Combine(bin, "SqlFiles", script));
-                ServerProcedureTests.RunScript(cs, Path.Combine(bin, "Tables", "USysClassFields.sql"));
+                string cs = ServerProcedureTests.Database(server, "SqlFiles/abaSync_abaMdeBelegerfassungCE35.sql", "SqlFiles/abaMdeBelege.sql", "SqlFiles/abaMdeGeraetDaten.sql",
+                    "SqlFiles/abaEigenschaften.sql", "Tables/USysClassFields.sql");
                 using (var con = new SqlConnection(cs))
                 {
                     con.Open();

@@ -17,11 +17,7 @@ namespace MdeDevice.Tests
             using (DeviceFolder folder = new DeviceFolder())
             using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
             {
-                string bin = Path.GetDirectoryName(typeof(PalletTests).Assembly.Location);
-                string cs = server.ConnectionString("MDE");
-                using (var con = new SqlConnection(server.ConnectionString("master"))) { con.Open(); new SqlCommand("CREATE DATABASE MDE", con).ExecuteNonQuery(); }
-                foreach (string script in new[] { "SqlFiles/abaSync_abaMdeBelegerfassungCE35.sql", "SqlFiles/abaMdeGeraetDaten.sql", "SqlFiles/abaSync_Paletten.sql", "Tables/KHKArtikel.sql", "Tables/KHKChargen.sql", "SqlFiles/Paletten.sql", "SqlFiles/abaMDEsp_getPalette.sql" })
-                    ServerProcedureTests.RunScript(cs, Path.Combine(bin, script));
+                string cs = ServerProcedureTests.Database(server, "SqlFiles/abaSync_abaMdeBelegerfassungCE35.sql", "SqlFiles/abaMdeGeraetDaten.sql", "SqlFiles/abaSync_Paletten.sql", "Tables/KHKArtikel.sql", "Tables/KHKChargen.sql", "SqlFiles/Paletten.sql", "SqlFiles/abaMDEsp_getPalette.sql");
 
                 using (var con = new SqlConnection(cs))
                 {

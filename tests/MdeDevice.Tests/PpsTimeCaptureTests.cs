@@ -19,7 +19,7 @@ namespace MdeDevice.Tests
             using (DeviceFolder folder = new DeviceFolder())
             using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
             {
-                string cs = Database(server, "SqlFiles/abaSync_abaMdeBelegerfassungCE35.sql", "SqlFiles/abaMdeGeraetDaten.sql", "SqlFiles/abaMdeRueckMeldungen.sql");
+                string cs = ServerProcedureTests.Database(server, "SqlFiles/abaSync_abaMdeBelegerfassungCE35.sql", "SqlFiles/abaMdeGeraetDaten.sql", "SqlFiles/abaMdeRueckMeldungen.sql");
 
                 Konfigurator konfigurator = new Konfigurator();
                 konfigurator.DataBasePath = folder.CreateDatabase("mde.sdf", "Local.sql");
@@ -61,7 +61,7 @@ namespace MdeDevice.Tests
             using (DeviceFolder folder = new DeviceFolder())
             using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
             {
-                string cs = Database(server, "Tables/KHKArtikel.sql", "Tables/KHKArtikelMengeneinheiten.sql", "Tables/KHKArtikelStueckliste.sql", "Tables/KHKPpsFaBelege.sql", "SqlFiles/abaMdeGetRessourcenliste.sql");
+                string cs = ServerProcedureTests.Database(server, "Tables/KHKArtikel.sql", "Tables/KHKArtikelMengeneinheiten.sql", "Tables/KHKArtikelStueckliste.sql", "Tables/KHKPpsFaBelege.sql", "SqlFiles/abaMdeGetRessourcenliste.sql");
                 using (var con = new SqlConnection(cs))
                 {
                     con.Open();
@@ -105,14 +105,5 @@ namespace MdeDevice.Tests
             }
         }
 
-        /// <summary>Database MDE on the server, made from scripts of the test output.</summary>
-        internal static string Database(Server server, params string[] scripts)
-        {
-            string bin = Path.GetDirectoryName(typeof(PpsTimeCaptureTests).Assembly.Location);
-            using (var con = new SqlConnection(server.ConnectionString("master"))) { con.Open(); new SqlCommand("CREATE DATABASE MDE", con).ExecuteNonQuery(); }
-            foreach (string script in scripts)
-                ServerProcedureTests.RunScript(server.ConnectionString("MDE"), Path.Combine(bin, script));
-            return server.ConnectionString("MDE");
-        }
     }
 }

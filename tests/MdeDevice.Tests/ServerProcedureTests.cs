@@ -24,6 +24,16 @@ namespace MdeDevice.Tests
             }
         }
 
+        /// <summary>Database MDE on the server, made from scripts of the test output.</summary>
+        internal static string Database(Server server, params string[] scripts)
+        {
+            string bin = Path.GetDirectoryName(typeof(ServerProcedureTests).Assembly.Location);
+            using (var con = new SqlConnection(server.ConnectionString("master"))) { con.Open(); new SqlCommand("CREATE DATABASE MDE", con).ExecuteNonQuery(); }
+            foreach (string script in scripts)
+                RunScript(server.ConnectionString("MDE"), Path.Combine(bin, script));
+            return server.ConnectionString("MDE");
+        }
+
         static object Scalar(string connectionString, string sql)
         {
             using (var con = new SqlConnection(connectionString))

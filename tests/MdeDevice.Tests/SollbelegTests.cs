@@ -28,14 +28,9 @@ namespace MdeDevice.Tests
         /// <summary>The MDE database from 053's scripts with a goods receipt type against target documents, two target documents, an own document and a supplier.</summary>
         internal static string ServerDatabase(Server server)
         {
-            string bin = Path.GetDirectoryName(typeof(SollbelegTests).Assembly.Location);
-            Exec(server.ConnectionString("master"), "CREATE DATABASE MDE");
-            string cs = server.ConnectionString("MDE");
-            foreach (string script in new[] { "abaSync_abaMdeBelegerfassungCE35.sql", "abaMdeBelege.sql", "abaMdeGeraetDaten.sql", "abaEigenschaften.sql", "abaSync_Sollbelege.sql",
-                                              "abaMDEsp_GetSollBeleg.sql", "abaMDEsp_entschperrenSollBelege.sql" })
-                ServerProcedureTests.RunScript(cs, Path.Combine(bin, "SqlFiles", script));
-            foreach (string table in new[] { "USysClassFields.sql", "KHKKontokorrent.sql", "KHKAdressen.sql" })
-                ServerProcedureTests.RunScript(cs, Path.Combine(bin, "Tables", table));
+            string cs = ServerProcedureTests.Database(server, "SqlFiles/abaSync_abaMdeBelegerfassungCE35.sql", "SqlFiles/abaMdeBelege.sql", "SqlFiles/abaMdeGeraetDaten.sql",
+                "SqlFiles/abaEigenschaften.sql", "SqlFiles/abaSync_Sollbelege.sql", "SqlFiles/abaMDEsp_GetSollBeleg.sql", "SqlFiles/abaMDEsp_entschperrenSollBelege.sql",
+                "Tables/USysClassFields.sql", "Tables/KHKKontokorrent.sql", "Tables/KHKAdressen.sql");
             Exec(cs, "INSERT INTO KHKKontokorrent (Mandant, Kto, KtoArt, Matchcode, IstGesperrt) VALUES (1, '70001', 'K', 'Farbwerk Nord', 0)");
             Exec(cs, "INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MengeAenderbarModus, IstLagerplatzAenderbar, IstLagerBestandAnzeigeDialog, MaxAnzahlPositionen, MaxMenge, ScanModus, SollbelegSperrModus)"
                 + " VALUES ('WES', 'Wareneingang Soll', -1, 1, 3, 1, 0, -1, -1, 1, -1, 0, 99, 100000, 3, 1)");

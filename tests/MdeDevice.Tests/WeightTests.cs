@@ -69,9 +69,7 @@ namespace MdeDevice.Tests
             using (Simulator waage = Simulator.Start(0))
             {
                 string bin = Path.GetDirectoryName(typeof(WeightTests).Assembly.Location);
-                using (var con = new SqlConnection(server.ConnectionString("master"))) { con.Open(); new SqlCommand("CREATE DATABASE MDE", con).ExecuteNonQuery(); }
-                foreach (string script in Directory.GetFiles(Path.Combine(bin, "WaageSql"), "*.sql"))
-                    ServerProcedureTests.RunScript(server.ConnectionString("MDE"), script);
+                ServerProcedureTests.Database(server, Directory.GetFiles(Path.Combine(bin, "WaageSql"), "*.sql"));
                 using (var con = new SqlConnection(server.ConnectionString("MDE")))
                 {
                     con.Open();
