@@ -75,7 +75,7 @@ namespace belnetor.Waage.Host {
                 message = reply.Message
             };
 
-            if (reply.MessageType != Core.MessageType.Error) {
+            if (reply.MessageType != Core.MessageType.ERROR) {
                 dto.error = false;
                 dto.readweightReply = new WeightReplyDto {
                     bruttoWeight = reply.GewichtLesenReply.Bruttogewicht,

@@ -12,7 +12,8 @@ namespace belnetor.Waage.Core
     public enum MessageType
     {
         OK = 0,
-        Error = 1
+        Error = 1,
+        ERROR = Error
     }
 
     /// <summary>Weights of one reading.</summary>
