@@ -95,11 +95,12 @@ namespace belnetor.GeplanteAufgaben
                             writeExecutionOutcome(task, duration, ExecutionStatusEnum.OK);
                         }                        
                     }
-                    catch (ThreadAbortException ex)
+                    catch (Exception ex) when (ex is ThreadAbortException || _tokenSourceTimeOut.IsCancellationRequested)
                     {
                         logger.Error(ex.Message);
                         // Ends the abort here so the task completes (Mono leaves a task whose thread
-                        // stays aborted running forever, and the watchdog loop would never end).
+                        // stays aborted running forever, and the watchdog loop would never end), also
+                        // when the handler's own code caught the abort and threw its own exception.
                         Thread.ResetAbort();
                         // Abort comes only from the inactivity timeout, so the memo reports the
                         // time since the last progress report.

@@ -106,6 +106,19 @@ namespace GeplanteAufgaben.Tests
         }
 
         [Fact]
+        public void A_task_over_its_time_limit_whose_handler_catches_the_abort_is_still_ended_as_a_timeout()
+        {
+            AddTask(new { name = "Faengt", bezeichnung = "Faengt", handler = "GeplanteAufgaben.Tests, " + typeof(AbortCatchingJob).FullName,
+                triggerType = (int)TriggerTypeEnum.Minutely, triggerMinute = 60, istAktiv = true, deaktivierungAbwaertszaehler = 5,
+                verarbeitungszeitueberschreitung = 1000 });
+
+            var report = WaitForReport("Faengt", status(ExecutionStatusEnum.Error));
+            Assert.StartsWith("Ausführung wurde vom Timeout-Ueberwacher als abgebrochen gemeldet.", (string)report["message"]);
+            Assert.Equal(1, (int)GetTask("Faengt")["failureCounter"]);
+            Client.DeleteAsync("api/tasks/" + Conn + "/Faengt").Wait();
+        }
+
+        [Fact]
         public void The_handler_catalogue_is_searched_by_name_and_id()
         {
             var all = JArray.Parse(Client.GetStringAsync("api/taskhandlers/name/*").Result);
@@ -135,6 +148,26 @@ namespace GeplanteAufgaben.Tests
         {
             Thread.Sleep(30000);
             Finished = true;
+        }
+    }
+
+    /// <summary>A handler whose own code turns the abort into its own exception, as SmtpClient does.</summary>
+    public class AbortCatchingJob : ITaskHandler
+    {
+        public void Initialize(belnetor.GeplanteAufgaben.Task task, IDisposable mandant, System.Data.IDbConnection conn)
+        {
+        }
+
+        public void Execute(CancellationToken token, IProgress<TaskExecutionProgressReport> progress)
+        {
+            try
+            {
+                Thread.Sleep(30000);
+            }
+            catch (ThreadAbortException ex)
+            {
+                throw new InvalidOperationException("Message could not be sent.", ex);
+            }
         }
     }
 }
