@@ -3,5 +3,6 @@ CREATE TABLE KHKEKVorgaenge (
     Mandant smallint NOT NULL,
     VorID int NOT NULL,
     GGErfuellt smallint NULL,
+    A0Empfaenger varchar(20) NULL,
     PRIMARY KEY (Mandant, VorID)
 )

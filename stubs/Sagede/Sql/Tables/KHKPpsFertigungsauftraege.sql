@@ -15,5 +15,7 @@ CREATE TABLE KHKPpsFertigungsauftraege (
     VaterFaBelID int NOT NULL DEFAULT 0,
     StuecklistenMenge decimal(21,6) NOT NULL DEFAULT 0,
     Beendetdatum datetime NULL,
+    VerursacherTyp varchar(10) NULL,
+    VerursacherID int NOT NULL DEFAULT 0,
     PRIMARY KEY (Mandant, FaBelID)
 )
