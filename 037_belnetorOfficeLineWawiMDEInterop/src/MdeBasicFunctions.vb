@@ -448,7 +448,9 @@ Public Class MdeBasicFunctions
 
         HandleString(sBelegkennzeichen)
         HandleString(sFormularvariante)
-        Return MDE.MdeBasicFunctions.DruckprozessOL(CType(oMan, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, sBelegkennzeichen, sFormularvariante, lErfassungsart, bAutoverarbeiten)
+        ' The engine takes the host's Erfassungsart, whose purchase kinds start at Einkauf (100), not the COM enum's 1.
+        Return MDE.MdeBasicFunctions.DruckprozessOL(CType(oMan, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, sBelegkennzeichen, sFormularvariante,
+                                                    If(lErfassungsart = OLAbfITool90.AbfErfassungsart.olEinkauf, Erfassungsart.Einkauf, Erfassungsart.Verkauf), bAutoverarbeiten)
 
     End Function
 
