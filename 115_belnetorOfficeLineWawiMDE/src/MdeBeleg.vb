@@ -70,16 +70,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
                 UserProperties(name).Value = value
             End Set
         End Property
-        Public Function SeriennummernInPalettenEinfuegen(modeProgressbar As Short) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function SetEmpfaenger(empfaenger As String) As Boolean
-            Throw New NotImplementedException()
-        End Function
         Public Property MdeSollbeleg As Object
-        Public Function SetKonto(empfaenger As String) As Boolean
-            Throw New NotImplementedException()
-        End Function
         Public Property DcmProperties As Sagede.OfficeLine.Shared.ParameterBag
         Public Property Eigenschaften As MdeObjektEigenschaften
 
