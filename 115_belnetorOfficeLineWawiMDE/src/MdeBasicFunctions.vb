@@ -1,4 +1,4 @@
-' Engine of the MDE documents (belnetor.OfficeLine.Wawi.MDE): MdeBasicFunctions.
+﻿' Engine of the MDE documents (belnetor.OfficeLine.Wawi.MDE): MdeBasicFunctions.
 Namespace belnetor.OfficeLine.Wawi.MDE
 
     Partial Public Class MdeBasicFunctions
@@ -69,8 +69,23 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             cmd.AppendInParameter("VorID", GetType(Integer), vorID)
             Return Sagede.Core.Tools.ConversionHelper.ToString(cmd.ExecuteScalar())
         End Function
+        ''' <summary>
+        ''' The expression with the company's names (properties 250203712, 250203713, 250203716 and 250203717 of KHKMandanten,
+        ''' year 0) put in for $Versandeinheit$, $Versandeinheiten$, $Mischpalette$ and $Mischpaletten$, as the handhelds do it:
+        ''' without a name for $Versandeinheit$ the expression stays as it is, the others fall back to their German words.
+        ''' </summary>
         Public Shared Function MdeReplaceBezVersandeinheit(man As Sagede.OfficeLine.Engine.Mandant, expression As String) As String
-            Throw New NotImplementedException()
+            Dim eigenschaft = Function(id As Integer, standard As String) As String
+                                  Dim cmd = man.MainDevice.GenericConnection.CreateSqlStringCommand("SELECT Wert FROM KHKMandanten WHERE Mandant = @Mandant AND Eigenschaft = @Eigenschaft AND Jahr = 0")
+                                  cmd.AppendInParameter("Mandant", GetType(Short), man.Id)
+                                  cmd.AppendInParameter("Eigenschaft", GetType(Integer), id)
+                                  Dim wert = Sagede.Core.Tools.ConversionHelper.ToString(cmd.ExecuteScalar())
+                                  Return If(wert = "", standard, wert)
+                              End Function
+            Dim versandeinheit = eigenschaft(250203712, "")
+            If versandeinheit = "" OrElse expression Is Nothing Then Return expression
+            Return expression.Replace("$Versandeinheit$", versandeinheit).Replace("$Versandeinheiten$", eigenschaft(250203713, "Versandeinheiten")) _
+                .Replace("$Mischpalette$", eigenschaft(250203716, "Mischpalette")).Replace("$Mischpaletten$", eigenschaft(250203717, "Mischpaletten"))
         End Function
         ''' <summary>The article's picking bin (user field USER_PickplatzID of KHKArtikel, as the handhelds read it); 0 when none.</summary>
         Public Shared Function GetArtikelPickPlatzID(oMan As Sagede.OfficeLine.Engine.Mandant, sArtikel As String) As Integer

@@ -28,6 +28,16 @@ Public Class EngineFunctionTests
     End Sub
 
     <Fact>
+    Public Sub ShippingUnitNamesOfTheCompanyReplaceThePlaceholdersOnlyWhenTheFirstIsSet()
+        Dim f As New MdeBasicFunctions()
+        Const text As String = "$Versandeinheit$ / $Versandeinheiten$ / $Mischpalette$ / $Mischpaletten$"
+
+        Assert.Equal(text, f.gsMdeReplaceBezVersandeinheit(Man, text))
+        Ausfuehren("INSERT INTO KHKMandanten (Mandant, Eigenschaft, Jahr, Wert) VALUES (1, 250203712, 0, 'Colli'), (1, 250203713, 0, 'Collis'), (1, 250203716, 0, '')")
+        Assert.Equal("Colli / Collis / Mischpalette / Mischpaletten", f.gsMdeReplaceBezVersandeinheit(Man, text))
+    End Sub
+
+    <Fact>
     Public Sub RecipientOfASalesAndOfAPurchaseTransaction()
         Ausfuehren("INSERT INTO KHKVKVorgaenge (Mandant, VorID, A0Empfaenger) VALUES (1, 500, 'D10000')")
         Ausfuehren("INSERT INTO KHKEKVorgaenge (Mandant, VorID, A0Empfaenger) VALUES (1, 500, 'K70001')")
