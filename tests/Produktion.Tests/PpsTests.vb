@@ -53,18 +53,20 @@ Public Class PpsTests
     End Sub
 
     <Fact>
-    Public Sub TotalCompletionReportsQuantityFinished()
+    Public Sub TotalCompletionWithFinishFlagReportsQuantityFinishesOrderAndRefusesASecondReport()
         f.Fertigungsauftrag(201, "SAFT", 40, "APFEL", 20)
         Dim manager = f.Erzeugen(Of brileVo.FaBelegManager)("brileVo.FaBelegManager")
-        Dim fm = manager.PrepareGesamtRueckmeldung(f.Man, 201, 40, False, True)
+        Dim fm = manager.PrepareGesamtRueckmeldung(f.Man, 201, 20, False, True)
         fm.Execute()
-        Dim basic = f.Erzeugen(Of brileVo.BasicFunctions)("brileVo.BasicFunctions")
-        basic.UpdateFaIstMengeGesamtFM(f.Man, 201, fm.cIstMenge)
+        Dim zweite = f.Erzeugen(Of brileVo.FaBelegManager)("brileVo.FaBelegManager").PrepareGesamtRueckmeldung(f.Man, 201, 20, False, True)
+        zweite.Execute()
 
         Assert.Equal(1, fm.lAnzahlRueckmeldungen)
-        Assert.Equal(40D, CDec(f.Wert("SELECT SUM(Menge) FROM KHKPpsRueckmeldungen WHERE FaBelID = 201 AND RueckmeldungTyp = 1")))
-        Assert.Equal(40D, CDec(f.Wert("SELECT Istmenge FROM KHKPpsFertigungsauftraege WHERE FaBelID = 201")))
-        Assert.Equal(1, CInt(f.Wert("SELECT COUNT(*) FROM abaPpsGesamtFm WHERE FaBelID = 201")))
+        Assert.Equal(0, fm.oErrors.Count)
+        Assert.Equal(1, zweite.oErrors.Count)
+        Assert.Equal(20D, CDec(f.Wert("SELECT SUM(Menge) FROM KHKPpsRueckmeldungen WHERE FaBelID = 201 AND RueckmeldungTyp = 1")))
+        Assert.Equal(20D, CDec(f.Wert("SELECT Istmenge FROM KHKPpsFertigungsauftraege WHERE FaBelID = 201")))
+        Assert.Equal(1, CInt(f.Wert("SELECT Status FROM KHKPpsFertigungsauftraege WHERE FaBelID = 201")))
     End Sub
 
     <Fact>

@@ -32,9 +32,22 @@ namespace belnetor.Sage100.Integration.Pps
             Rueckmeldungen.Add(rm);
         }
 
+        /// <summary>
+        /// Saves the reports and adds the reported quantity to the order document, which the finish flag finishes;
+        /// an order already finished takes no further report.
+        /// </summary>
         public void Execute()
         {
+            if (FaBeleg != null && FaBeleg.Status != 0)
+            {
+                Errors.AppendError(2, "Fertigungsauftrag " + FaBeleg.BelegHandle + " ist bereits beendet");
+                return;
+            }
             RueckmeldungProvider.SaveRueckmeldungen(Mandant, Rueckmeldungen);
+            if (FaBeleg == null) return;
+            FaBeleg.Istmenge += IstMenge;
+            if (MitFertigungsauftragBeenden) FaBeleg.Status = 1;
+            FaBeleg.Save();
         }
     }
 
