@@ -80,7 +80,7 @@ Public Class FertigungsauftragSplitter
         End If
         Dim mengeAlt = _fa.Menge
         For Each menge In _neueMengen
-            Dim neu As New Beleg(_mandant) With {.Artikelnummer = _fa.Artikelnummer, .AuspraegungID = _fa.AuspraegungID, .Menge = menge, .Lagerkennung = _fa.Lagerkennung}
+            Dim neu As New Beleg(_mandant) With {.Artikelnummer = _fa.Artikelnummer, .AuspraegungID = _fa.AuspraegungID, .Menge = menge, .Lagerkennung = _fa.Lagerkennung, .Arbeitsplatz = _fa.Arbeitsplatz, .Sollstarttermin = _fa.Sollstarttermin}
             For Each p In _fa.Positionen
                 neu.Positionen.Add(New BelegPosition(neu) With {.Position = p.Position, .Artikelnummer = p.Artikelnummer, .AuspraegungID = p.AuspraegungID, .PlatzID = p.PlatzID, .Menge = p.Menge * menge / mengeAlt})
             Next

@@ -77,6 +77,25 @@ Public Class GrobplanTests
     End Sub
 
     <Fact>
+    Public Sub SplitOffOrderKeepsWorkStationAndStartAndStaysInItsWeek()
+        f.Ausfuehren("INSERT INTO KHKPpsFertigungsauftraege (Mandant, FaBelID, Artikelnummer, Menge, Arbeitsplatz, Sollstarttermin) VALUES (1, 605, 'NEKTAR', 1200, 'ABF2', '2027-03-10')")
+        Dim splitter = f.Erzeugen(Of brileVo.FertigungsauftragSplitter)("brileVo.FertigungsauftragSplitter")
+        splitter.Initialize(f.Man, 605, False)
+        splitter.SplitPrepare(2, abaIRueckBasic90.FertigungsauftragSplitModus.abaSplitModusAnzahl)
+        splitter.Execute()
+        Dim neu = splitter.FaBelege(1).FaBelID
+        Dim m = f.Erzeugen(Of selveZo.GrobplManager)("selveZo.GrobplManager")
+        m.InitializeKalenderwochen(f.Man, 202710)
+        m.InitializeGrobplanCollection()
+
+        Assert.Equal("ABF2", CStr(f.Wert("SELECT Arbeitsplatz FROM KHKPpsFertigungsauftraege WHERE FaBelID = @p0", neu)))
+        Assert.Equal(New Date(2027, 3, 10), CDate(f.Wert("SELECT Sollstarttermin FROM KHKPpsFertigungsauftraege WHERE FaBelID = @p0", neu)))
+        Dim ap As Object = m.grobplanApCollection.ItemByKey("ABF2")
+        Assert.Equal(1200D, CDec(ap.FertigungsmengeGesamtKalenderwoche(New Date(2027, 3, 8))))
+        f.Ausfuehren("DELETE FROM KHKPpsFertigungsauftraege WHERE FaBelID IN (605, @p0)", neu)
+    End Sub
+
+    <Fact>
     Public Sub QuantityConversionBetweenUnitsWeightAndPallets()
         Dim ap As Object = Plan().grobplanApCollection(0)
         Dim u = ap.GrobplApArtikelCollection(0).MengenUmrechnung

@@ -1,6 +1,6 @@
 ' Stand-in for the ERP host SDK's production order document (Sagede.OfficeLine.Pps.Fertigungsauftrag.Beleg):
-' the order with its reported quantity, state and material lines (host tables KHKPpsFertigungsauftraege,
-' KHKPpsFaPositionen); Load reads them, Save writes a new order or updates a held one.
+' the order with its reported quantity, state, work station, planned start and material lines (host tables
+' KHKPpsFertigungsauftraege, KHKPpsFaPositionen); Load reads them, Save writes a new order or updates a held one.
 Namespace Sagede.OfficeLine.Pps.Fertigungsauftrag
 
     Partial Public Class Fertigungsauftrag
@@ -9,6 +9,9 @@ Namespace Sagede.OfficeLine.Pps.Fertigungsauftrag
         ''' <summary>0 open, 1 finished.</summary>
         Public Property Status As Short
         Public Property Lagerkennung As String = ""
+        ''' <summary>Work station; Nothing when the order has none.</summary>
+        Public Property Arbeitsplatz As String
+        Public Property Sollstarttermin As Date?
     End Class
 
     Public Class Beleg
@@ -22,7 +25,7 @@ Namespace Sagede.OfficeLine.Pps.Fertigungsauftrag
 
         Public Shadows Function Load(belegHandle As Integer) As Boolean
             If Not MyBase.Load(belegHandle) Then Return False
-            Dim cmd = Mandant.MainDevice.GenericConnection.CreateSqlStringCommand("SELECT Istmenge, Status, Lagerkennung FROM KHKPpsFertigungsauftraege WHERE Mandant = @Mandant AND FaBelID = @FaBelID")
+            Dim cmd = Mandant.MainDevice.GenericConnection.CreateSqlStringCommand("SELECT Istmenge, Status, Lagerkennung, Arbeitsplatz, Sollstarttermin FROM KHKPpsFertigungsauftraege WHERE Mandant = @Mandant AND FaBelID = @FaBelID")
             cmd.AppendInParameter("Mandant", GetType(Short), Mandant.Id)
             cmd.AppendInParameter("FaBelID", GetType(Integer), belegHandle)
             Using r = cmd.ExecuteReader()
@@ -30,6 +33,8 @@ Namespace Sagede.OfficeLine.Pps.Fertigungsauftrag
                 Istmenge = r.GetDecimal("Istmenge")
                 Status = r.GetInt16("Status")
                 Lagerkennung = r.GetString("Lagerkennung")
+                Arbeitsplatz = If(r.IsDBNull("Arbeitsplatz"), Nothing, r.GetString("Arbeitsplatz"))
+                Sollstarttermin = If(r.IsDBNull("Sollstarttermin"), New Date?, r.GetDateTime("Sollstarttermin"))
             End Using
             Positionen.Clear()
             cmd = Mandant.MainDevice.GenericConnection.CreateSqlStringCommand("SELECT * FROM KHKPpsFaPositionen WHERE Mandant = @Mandant AND FaBelID = @FaBelID ORDER BY Position")
@@ -47,11 +52,13 @@ Namespace Sagede.OfficeLine.Pps.Fertigungsauftrag
         Public Shadows Function Save() As Boolean
             Dim con = Mandant.MainDevice.GenericConnection
             If BelegHandle = 0 Then MyBase.Save()
-            Dim cmd = con.CreateSqlStringCommand("UPDATE KHKPpsFertigungsauftraege SET Menge = @Menge, Istmenge = @Ist, Status = @Status, Lagerkennung = @Lager WHERE Mandant = @Mandant AND FaBelID = @FaBelID")
+            Dim cmd = con.CreateSqlStringCommand("UPDATE KHKPpsFertigungsauftraege SET Menge = @Menge, Istmenge = @Ist, Status = @Status, Lagerkennung = @Lager, Arbeitsplatz = @Ap, Sollstarttermin = @Start WHERE Mandant = @Mandant AND FaBelID = @FaBelID")
             cmd.AppendInParameter("Menge", GetType(Decimal), Menge)
             cmd.AppendInParameter("Ist", GetType(Decimal), Istmenge)
             cmd.AppendInParameter("Status", GetType(Short), Status)
             cmd.AppendInParameter("Lager", GetType(String), Lagerkennung)
+            cmd.AppendInParameter("Ap", GetType(String), Arbeitsplatz)
+            cmd.AppendInParameter("Start", GetType(Date), Sollstarttermin)
             cmd.AppendInParameter("Mandant", GetType(Short), Mandant.Id)
             cmd.AppendInParameter("FaBelID", GetType(Integer), BelegHandle)
             cmd.ExecuteNonQuery()
