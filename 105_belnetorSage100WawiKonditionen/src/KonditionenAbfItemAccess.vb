@@ -3,7 +3,7 @@ Imports belnetor.Sage100.Wawi.Konditionen.Entities
 
 Namespace belnetor.Sage100.Wawi.Konditionen
 
-    ''' <summary>The conditions of a document line, kept with the line once found.</summary>
+    ''' <summary>The conditions of a document line, kept with the line for the group quantity they were found for.</summary>
     Public Class KonditionenAbfItemAccess
 
         Private Const Schluessel As String = "belnetor.Konditionen"
@@ -13,7 +13,11 @@ Namespace belnetor.Sage100.Wawi.Konditionen
         ''' per level and name the one of the highest MengeAb the group's quantity reaches. Nothing when none applies.
         ''' </summary>
         Public Shared Function Create(position As BelegPosition) As KonditionenAbfItem
-            If position.ParameterBag.ObjectValues.Contains(Schluessel) Then Return DirectCast(position.ParameterBag.ObjectValues(Schluessel), KonditionenAbfItem)
+            Dim menge = KonditionenManager.GruppenMenge(position)
+            If position.ParameterBag.ObjectValues.Contains(Schluessel) Then
+                Dim gehalten = DirectCast(position.ParameterBag.ObjectValues(Schluessel), KonditionenAbfItem)
+                If gehalten.GruppenMenge = menge Then Return gehalten
+            End If
             Dim man = position.Parent.Mandant
             Dim cmd = man.MainDevice.GenericConnection.CreateSqlStringCommand(
                 "SELECT Konto, Ebene, Bezeichnung, Prozentsatz, MengeAb FROM abaKonditionen WHERE Mandant = @Mandant" &
@@ -21,7 +25,7 @@ Namespace belnetor.Sage100.Wawi.Konditionen
             cmd.AppendInParameter("Mandant", GetType(Short), man.Id)
             cmd.AppendInParameter("Konto", GetType(String), position.Parent.A0Konto)
             cmd.AppendInParameter("Artikelnummer", GetType(String), position.Artikelnummer)
-            cmd.AppendInParameter("Menge", GetType(Decimal), KonditionenManager.GruppenMenge(position))
+            cmd.AppendInParameter("Menge", GetType(Decimal), menge)
             Dim zeilen As New List(Of Tuple(Of Boolean, Decimal, KonditionAbfItem))
             Using r = cmd.ExecuteReader()
                 While r.Read()
@@ -30,7 +34,7 @@ Namespace belnetor.Sage100.Wawi.Konditionen
                 End While
             End Using
             If zeilen.Count = 0 Then Return Nothing
-            Dim item As New KonditionenAbfItem(position)
+            Dim item As New KonditionenAbfItem(position) With {.GruppenMenge = menge}
             For Each g In zeilen.GroupBy(Function(z) z.Item3.Ebene & "|" & z.Item3.Bezeichnung.ToUpperInvariant())
                 item.Add(g.OrderBy(Function(z) z.Item2).ThenBy(Function(z) z.Item1).Last().Item3)
             Next

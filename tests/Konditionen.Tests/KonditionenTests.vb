@@ -83,6 +83,20 @@ Public Class KonditionenTests
     End Sub
 
     <Fact>
+    Public Sub ChangingALinesQuantityChoosesItsTierAgain()
+        _db.Execute("INSERT INTO abaKonditionen (Mandant, Konto, Artikelnummer, Ebene, Bezeichnung, Prozentsatz, MengeAb) VALUES (1, NULL, 'A8', 1, 'Staffel', 3, 0), (1, NULL, 'A8', 1, 'Staffel', 6, 5)")
+        Dim pos = Position(NeuerBeleg("D8"), "A8", 3D, 220D)
+        Dim oPos As New BelegI.AbfBelegPosition(pos)
+        Dim manager As New K.KonditionenManagerI()
+        Assert.Equal(3D, manager.goGetKonditionen(_man, oPos).Item(0).cProzentsatz)
+
+        pos.Menge = 6D
+        Dim kond = manager.goGetKonditionen(_man, oPos)
+        manager.Recalc(_man, kond, oPos)
+        Assert.Equal(206.8D, kond.cErgebnis)
+    End Sub
+
+    <Fact>
     Public Sub ManualPercentAndAmountsAreRecalculatedAndSavedBackToTheLineAndCondition()
         _db.Execute("INSERT INTO abaKonditionen (Mandant, Konto, Artikelnummer, Ebene, Bezeichnung, Prozentsatz) VALUES (1, 'D3', NULL, 1, 'Kundenrabatt', 10)")
         Dim pos = Position(NeuerBeleg("D3"), "A3", 1D, 50D)

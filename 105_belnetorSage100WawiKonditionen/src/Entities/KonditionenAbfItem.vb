@@ -20,6 +20,8 @@ Namespace belnetor.Sage100.Wawi.Konditionen.Entities
         End Sub
 
         Public ReadOnly Property BelegPosition As BelegPosition
+        ''' <summary>The quantity of the line's group the conditions were chosen for.</summary>
+        Public Property GruppenMenge As Decimal
         ''' <summary>The unit price after all conditions, set by Recalc.</summary>
         Public Property Ergebnis As Decimal
     End Class
