@@ -129,8 +129,9 @@ Namespace belnetor.OfficeLine.Wawi.MDE
 
         ''' <summary>
         ''' Builds the target of one MDE document by the build engine the factory picks for its type; Nothing when
-        ''' nothing was built. A sales/purchase document is built here step by step: the host's licence answer of
-        ''' this run is the one the converter's Initialize gave. The other engines run by Prepare/Execute.
+        ''' nothing was built. A sales/purchase document is built here step by step behind the engine's licence check:
+        ''' the host's licence answer of this run is the one the converter's Initialize gave. The other engines run by
+        ''' Prepare/Execute.
         ''' </summary>
         Friend Shared Function Bauen(man As Mandant, belegjahr As Short, beleg As MdeBeleg, fehler As ApplicationStateInfo, auto As Boolean, silent As Boolean) As MdeBuildEngine
             Dim engineFehler As New ApplicationStateInfo()
@@ -145,12 +146,12 @@ Namespace belnetor.OfficeLine.Wawi.MDE
                 Return If(engine.BelegResults.Count > 0, engine, Nothing)
             End If
             build.Errors = fehler
-            If Not build.MdeBelegVorbereiten() OrElse Not build.InitBeleg(Nothing) Then Return Nothing
+            If Not MdeBuildBase.Vorbereiten(beleg, fehler) OrElse Not build.BelegAnlegen() Then Return Nothing
             For Each pos In beleg.MdePositionen
-                build.AddPosition(pos, Nothing, Nothing, False)
+                build.PositionUebernehmen(pos, False)
             Next
-            If Not build.SaveBeleg(silent, True) Then Return Nothing
-            build.UpdateBelegStatus(True)
+            If Not build.BelegSpeichern() Then Return Nothing
+            build.BelegStatusSetzen(True)
             engine.BelegResults.Add(New MdeBelegResult With {.Key = CStr(build.Beleg.Handle), .Type = MdeEnum.MdeResultTyp.Beleg})
             Return engine
         End Function

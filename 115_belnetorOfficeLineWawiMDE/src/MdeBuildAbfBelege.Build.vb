@@ -17,16 +17,36 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Me.Errors = errors
             AutoVerarbeiten = bAutoVerarbeiten
             MdeProtokoll = New MdeProtokoll()
-            Return LicenseProvider.ValidateLicense(man, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, bAutoVerarbeiten, errors)
+            _Lizenz = LicenseProvider.ValidateLicense(man, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, bAutoVerarbeiten, errors)
+            Return Lizenz
         End Function
+
+        ''' <summary>The licence answer Initialize kept: without it each build step below refuses with the licence error.</summary>
+        Public ReadOnly Property Lizenz As Boolean
 
         ''' <summary>True when the MDE document has positions to build from and is not yet processed.</summary>
         Public Function MdeBelegVorbereiten() As Boolean
-            Return MdeBuildBase.Vorbereiten(MdeBeleg, Errors)
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso MdeBuildBase.Vorbereiten(MdeBeleg, Errors)
         End Function
 
-        ''' <summary>Purchase side when the MDE document type says so (abaMDEBelegarten.IstEKBeleg), else sales.</summary>
         Public Function InitBeleg(addIn As Object) As Boolean
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso BelegAnlegen()
+        End Function
+
+        Public Function AddPosition(mdePos As MdeBelegPosition, arg1 As Object, arg2 As Object, zusammenfassen As Boolean) As Boolean
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso PositionUebernehmen(mdePos, zusammenfassen)
+        End Function
+
+        Public Function SaveBeleg(silentValidation As Boolean, useOwnTransaction As Boolean) As Boolean
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso BelegSpeichern()
+        End Function
+
+        Public Sub UpdateBelegStatus(istVerarbeitet As Boolean)
+            If MdeBuildBase.Lizenziert(Lizenz, Errors) Then BelegStatusSetzen(istVerarbeitet)
+        End Sub
+
+        ''' <summary>Purchase side when the MDE document type says so (abaMDEBelegarten.IstEKBeleg), else sales.</summary>
+        Public Function BelegAnlegen() As Boolean
             Dim cmd = Mandant.MainDevice.GenericConnection.CreateSqlStringCommand("SELECT IstEKBeleg FROM abaMDEBelegarten WHERE Kennzeichen = @Kz")
             cmd.AppendInParameter("Kz", GetType(String), MdeBeleg.MdeBelegKennzeichen)
             Dim istEk = cmd.ExecuteScalar()
@@ -40,7 +60,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         End Function
 
         ''' <summary>One document line per MDE position; with zusammenfassen a line of the same article and variant takes the quantity.</summary>
-        Public Function AddPosition(mdePos As MdeBelegPosition, arg1 As Object, arg2 As Object, zusammenfassen As Boolean) As Boolean
+        Public Function PositionUebernehmen(mdePos As MdeBelegPosition, zusammenfassen As Boolean) As Boolean
             If zusammenfassen Then
                 Dim vorhanden = Beleg.Positionen.FirstOrDefault(Function(p) p.Artikelnummer = mdePos.Artikelnummer AndAlso p.AuspraegungId = mdePos.AuspraegungID AndAlso p.Mengeneinheit = mdePos.Mengeneinheit)
                 If vorhanden IsNot Nothing Then
@@ -59,7 +79,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Return True
         End Function
 
-        Public Function SaveBeleg(silentValidation As Boolean, useOwnTransaction As Boolean) As Boolean
+        Public Function BelegSpeichern() As Boolean
             If Beleg.Positionen.Count = 0 Then
                 Errors.AppendError(5, "Beleg ohne Positionen wird nicht gespeichert")
                 Return False
@@ -75,7 +95,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Return True
         End Function
 
-        Public Sub UpdateBelegStatus(istVerarbeitet As Boolean)
+        Public Sub BelegStatusSetzen(istVerarbeitet As Boolean)
             MdeBeleg.IstVerarbeitet = istVerarbeitet
             MdeBeleg.Save(MdeEnum.MDE_SAVE_MODE.MDE_SAVE_MODE_AENDERN, False)
         End Sub

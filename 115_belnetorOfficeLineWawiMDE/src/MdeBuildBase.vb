@@ -1,5 +1,5 @@
 ' Shared steps of the build engines (picking, stock, production feedback, stock-take, pallets): MDE
-' columns the loaded document does not carry, the checks before a build, the protocol entry and
+' columns the loaded document does not carry, the licence and the checks before a build, the protocol entry and
 ' marking the MDE document processed.
 Imports Sagede.OfficeLine.Engine
 Imports Sagede.OfficeLine.Shared
@@ -34,6 +34,12 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Shared Function PositionsWert(man As Mandant, pos As MdeBelegPosition, spalte As String) As Integer
             Dim v = Wert(man, "SELECT " & spalte & " FROM abaMdeBelegePositionen" & Schluessel & " AND MdeBelPosID = @MdeBelPosID", pos)
             Return If(v Is Nothing, 0, CInt(v))
+        End Function
+
+        ''' <summary>The licence answer an engine's Initialize kept; without it a build step refuses with the licence error.</summary>
+        Public Shared Function Lizenziert(lizenz As Boolean, errors As ApplicationStateInfo) As Boolean
+            If Not lizenz Then errors?.AppendError(1, LicenseProvider.GetSecurityAppName(MdeEnum.SECURITY_APPS.SECURITY_APP_MDE) & ": keine Lizenz")
+            Return lizenz
         End Function
 
         ''' <summary>True when the MDE document has positions and is not yet processed.</summary>

@@ -25,20 +25,32 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             AutoVerarbeiten = bAutoVerarbeiten
             MdeProtokoll = New MdeProtokoll()
             _gezaehlt.Clear()
-            Return LicenseProvider.ValidateLicense(man, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, bAutoVerarbeiten, Errors)
+            _Lizenz = LicenseProvider.ValidateLicense(man, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, bAutoVerarbeiten, Errors)
+            Return Lizenz
         End Function
+
+        ''' <summary>The licence answer Initialize kept: without it each build step refuses with the licence error.</summary>
+        Public ReadOnly Property Lizenz As Boolean
         Public Property Errors As Sagede.OfficeLine.Shared.ApplicationStateInfo
         Public Property AutoVerarbeiten As Boolean
         Public Property MdeProtokoll As MdeProtokoll
 
         Public Function MdeBelegVorbereiten() As Boolean
-            Return MdeBuildBase.Vorbereiten(MdeBeleg, Errors)
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso MdeBuildBase.Vorbereiten(MdeBeleg, Errors)
+        End Function
+
+        Public Function AddPosition(mdePos As MdeBelegPosition) As Boolean
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso PositionUebernehmen(mdePos)
+        End Function
+
+        Public Function SaveInventur() As Boolean
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso InventurSpeichern()
         End Function
 
         ' Counted base quantity per article, variant and bin; several counts of one bin add up.
         Private ReadOnly _gezaehlt As New Dictionary(Of Tuple(Of String, Integer, Integer), Decimal)
 
-        Public Function AddPosition(mdePos As MdeBelegPosition) As Boolean
+        Public Function PositionUebernehmen(mdePos As MdeBelegPosition) As Boolean
             If mdePos.LagerplatzID = 0 Then
                 Errors.AppendError(6, "MDE-Position " & mdePos.MdeBelPosId & " (" & mdePos.Artikelnummer & ") ohne Lagerplatz")
                 Return False
@@ -61,7 +73,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         End Function
 
         ''' <summary>Books count minus stock for each counted bin (none where they agree), writes the protocol and marks the MDE document processed.</summary>
-        Public Function SaveInventur() As Boolean
+        Public Function InventurSpeichern() As Boolean
             Dim jobId = Mandant.GetTan("KHKLagerJobs")
             Dim datum = If(MdeBeleg.Belegdatum = Date.MinValue, Date.Today, MdeBeleg.Belegdatum)
             For Each eintrag In _gezaehlt

@@ -32,14 +32,30 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Me.Errors = Errors
             AutoVerarbeiten = bAutoVerarbeiten
             MdeProtokoll = New MdeProtokoll()
-            Return LicenseProvider.ValidateLicense(man, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, bAutoVerarbeiten, Errors)
+            _Lizenz = LicenseProvider.ValidateLicense(man, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, bAutoVerarbeiten, Errors)
+            Return Lizenz
+        End Function
+
+        ''' <summary>The licence answer Initialize kept: without it each build step refuses with the licence error.</summary>
+        Public ReadOnly Property Lizenz As Boolean
+
+        Public Function InitBeleg(addIn As Object) As Boolean
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso BelegAnlegen()
+        End Function
+
+        Public Function KomAddPosition(mdePos As MdeBelegPosition) As Boolean
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso PositionUebernehmen(mdePos)
+        End Function
+
+        Public Function KomSaveBeleg(silentValidation As Boolean, useOwnTransaction As Boolean) As Boolean
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso BelegSpeichern()
         End Function
 
         ''' <summary>
         ''' The picking document of the ERP kind of the MDE document: made from the document being picked
         ''' (ReferenzBelID, its recipient taken over) when there is one, else for the MDE document's recipient.
         ''' </summary>
-        Public Function InitBeleg(addIn As Object) As Boolean
+        Public Function BelegAnlegen() As Boolean
             Dim art = If(MdeBelegarten.MdeBelegartIstEK(Mandant, MdeBeleg.MdeBelegKennzeichen), OLAbfITool90.AbfErfassungsart.olEinkauf, OLAbfITool90.AbfErfassungsart.olVerkauf)
             Dim datum = If(MdeBeleg.Belegdatum = Date.MinValue, Date.Today, MdeBeleg.Belegdatum)
             Beleg = New Sagede.OfficeLine.Wawi.BelegEngine.Beleg(Mandant, art)
@@ -62,7 +78,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         ''' The picked quantity of a position; positions picked for the same line of the document being
         ''' picked (SollbelegBelPosId, e.g. from several bins) make one line.
         ''' </summary>
-        Public Function KomAddPosition(mdePos As MdeBelegPosition) As Boolean
+        Public Function PositionUebernehmen(mdePos As MdeBelegPosition) As Boolean
             If mdePos.SollbelegBelPosId <> 0 AndAlso _sollZeilen.ContainsKey(mdePos.SollbelegBelPosId) Then
                 Dim zeile = _sollZeilen(mdePos.SollbelegBelPosId)
                 zeile.Menge += mdePos.Menge
@@ -79,7 +95,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Private ReadOnly _sollZeilen As New Dictionary(Of Integer, Sagede.OfficeLine.Wawi.BelegEngine.BelegPosition)
 
         ''' <summary>Saves the picking document, hands it out as KomBeleg of the pallet engine, writes the protocol and marks the MDE document processed.</summary>
-        Public Function KomSaveBeleg(silentValidation As Boolean, useOwnTransaction As Boolean) As Boolean
+        Public Function BelegSpeichern() As Boolean
             If Beleg.Positionen.Count = 0 Then
                 Errors.AppendError(5, "Beleg ohne Positionen wird nicht gespeichert")
                 Return False
@@ -94,7 +110,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         End Function
 
         Public Function MdeBelegVorbereiten() As Boolean
-            Return MdeBuildBase.Vorbereiten(MdeBeleg, Errors)
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso MdeBuildBase.Vorbereiten(MdeBeleg, Errors)
         End Function
 
         Public Sub SaveErrors()

@@ -34,30 +34,50 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             MdeProtokoll = New MdeProtokoll()
             Lagerbuchungen = New Sagede.OfficeLine.Wawi.LagerEngine.LagerplatzBuchungCollection()
             LagerFunctions = New Sagede.OfficeLine.Wawi.LagerEngine.LagerFunctions(man)
-            Return LicenseProvider.ValidateLicense(man, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, bAutoVerarbeiten, Errors)
+            _Lizenz = LicenseProvider.ValidateLicense(man, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, bAutoVerarbeiten, Errors)
+            Return Lizenz
         End Function
 
+        ''' <summary>The licence answer Initialize kept: without it each build step refuses with the licence error.</summary>
+        Public ReadOnly Property Lizenz As Boolean
+
         Public Function MdeBelegVorbereiten() As Boolean
-            Return MdeBuildBase.Vorbereiten(MdeBeleg, Errors)
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso MdeBuildBase.Vorbereiten(MdeBeleg, Errors)
+        End Function
+
+        Public Function InitBeleg(addIn As Object) As Boolean
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso JobAnlegen()
+        End Function
+
+        Public Function AddPosition(mdePos As MdeBelegPosition) As Boolean
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso PositionUebernehmen(mdePos)
+        End Function
+
+        Public Function AddLagerbuchung(mdePos As MdeBelegPosition, lagerbewegungsart As String, bewegungsdatum As Date, referenz As String) As Sagede.OfficeLine.Wawi.LagerEngine.LagerplatzBuchung
+            Return If(MdeBuildBase.Lizenziert(Lizenz, Errors), BuchungHinzufuegen(mdePos, lagerbewegungsart, bewegungsdatum, referenz), Nothing)
+        End Function
+
+        Public Function SaveLagerbuchungen() As Boolean
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso BuchungenSpeichern()
         End Function
 
         ''' <summary>The stock job that groups the bookings of this MDE document.</summary>
-        Public Function InitBeleg(addIn As Object) As Boolean
+        Public Function JobAnlegen() As Boolean
             If LagerJob Is Nothing Then LagerJob = New Sagede.OfficeLine.Wawi.LagerEngine.LagerJob(Mandant) With {.JobId = Mandant.GetTan("KHKLagerJobs")}
             Return True
         End Function
 
         ''' <summary>A booking of the position under the ERP document kind of the MDE document, dated with the document.</summary>
-        Public Function AddPosition(mdePos As MdeBelegPosition) As Boolean
+        Public Function PositionUebernehmen(mdePos As MdeBelegPosition) As Boolean
             Dim referenz = If(String.IsNullOrEmpty(MdeBeleg.Referenznummer), "MDE " & MdeBeleg.MdeBelID, MdeBeleg.Referenznummer)
-            Return AddLagerbuchung(mdePos, MdeBeleg.Belegkennzeichen, If(MdeBeleg.Belegdatum = Date.MinValue, Date.Today, MdeBeleg.Belegdatum), referenz) IsNot Nothing
+            Return BuchungHinzufuegen(mdePos, MdeBeleg.Belegkennzeichen, If(MdeBeleg.Belegdatum = Date.MinValue, Date.Today, MdeBeleg.Belegdatum), referenz) IsNot Nothing
         End Function
 
         ''' <summary>
         ''' Source bin (HerkunftsLPKennung) loses, target bin (ZielLPKennung) gains the base quantity; a
         ''' position with neither is booked on its bin (LagerplatzID) with the quantity as recorded.
         ''' </summary>
-        Public Function AddLagerbuchung(mdePos As MdeBelegPosition, lagerbewegungsart As String, bewegungsdatum As Date, referenz As String) As Sagede.OfficeLine.Wawi.LagerEngine.LagerplatzBuchung
+        Public Function BuchungHinzufuegen(mdePos As MdeBelegPosition, lagerbewegungsart As String, bewegungsdatum As Date, referenz As String) As Sagede.OfficeLine.Wawi.LagerEngine.LagerplatzBuchung
             Dim herkunft = MdeBuildBase.PositionsWert(Mandant, mdePos, "HerkunftsLPKennung")
             Dim ziel = MdeBuildBase.PositionsWert(Mandant, mdePos, "ZielLPKennung")
             Dim buchung As New Sagede.OfficeLine.Wawi.LagerEngine.LagerplatzBuchung(Mandant) With {.Bewegungsart = lagerbewegungsart,
@@ -76,12 +96,12 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         End Function
 
         ''' <summary>Saves the bookings under the stock job, writes the protocol and marks the MDE document processed.</summary>
-        Public Function SaveLagerbuchungen() As Boolean
+        Public Function BuchungenSpeichern() As Boolean
             If Lagerbuchungen.Count = 0 Then
                 Errors.AppendError(5, "Keine Lagerbuchungen zu speichern")
                 Return False
             End If
-            InitBeleg(Nothing)
+            JobAnlegen()
             For Each buchung In Lagerbuchungen
                 buchung.JobId = LagerJob.JobId
                 If Not buchung.Save() Then Return False

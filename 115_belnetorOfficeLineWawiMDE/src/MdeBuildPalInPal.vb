@@ -32,10 +32,22 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             AutoVerarbeiten = bAutoVerarbeiten
             MdeProtokoll = New MdeProtokoll()
             Paletten.Clear()
-            Return LicenseProvider.ValidateLicense(man, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, bAutoVerarbeiten, Errors)
+            _Lizenz = LicenseProvider.ValidateLicense(man, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, bAutoVerarbeiten, Errors)
+            Return Lizenz
         End Function
 
+        ''' <summary>The licence answer Initialize kept: without it each build step refuses with the licence error.</summary>
+        Public ReadOnly Property Lizenz As Boolean
+
         Public Function bInitBeleg(addIn As Object) As Object
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso ManagerAnlegen()
+        End Function
+
+        Public Function SavePaletten(useOwnTransaction As Boolean, silentValidation As Boolean) As Boolean
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso PalettenSpeichern()
+        End Function
+
+        Public Function ManagerAnlegen() As Boolean
             PalettenManager = belnetor.OfficeLine.Integration.ObjectFactory.Create("belnetor.OfficeLine.Wawi.RENROZO.Paletten, belnetor.OfficeLine.Wawi.RENROZO.Paletten.PalettenManager", Mandant, Nothing, AutoVerarbeiten)
             Return True
         End Function
@@ -45,8 +57,8 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         ''' GescanntMitVersandeinheit) is put into that pallet; the pallets are written, the protocol too,
         ''' and the MDE document is marked processed.
         ''' </summary>
-        Public Function SavePaletten(useOwnTransaction As Boolean, silentValidation As Boolean) As Boolean
-            If PalettenManager Is Nothing Then bInitBeleg(Nothing)
+        Public Function PalettenSpeichern() As Boolean
+            If PalettenManager Is Nothing Then ManagerAnlegen()
             Dim cmd = Mandant.MainDevice.GenericConnection.CreateSqlStringCommand("SELECT Versandeinheit, Belegjahr, GescanntMitVersandeinheit, GescanntMitBelegjahr FROM abaMdeBelegePositionenReferenzPal WHERE Mandant = @Mandant AND MachineID = @MachineID AND SessionID = @SessionID AND MdeBelID = @MdeBelID AND GescanntMitVersandeinheit <> 0 ORDER BY MdeBelPosID, MdeBelPosPalID")
             cmd.AppendInParameter("Mandant", GetType(Short), Mandant.Id)
             cmd.AppendInParameter("MachineID", GetType(String), MdeBeleg.MachineID)

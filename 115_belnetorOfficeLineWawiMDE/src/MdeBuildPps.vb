@@ -38,11 +38,27 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             AutoVerarbeiten = bAutoVerarbeiten
             MdeProtokoll = New MdeProtokoll()
             Rueckmeldungen.Clear()
-            Return LicenseProvider.ValidateLicense(man, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, bAutoVerarbeiten, Errors)
+            _Lizenz = LicenseProvider.ValidateLicense(man, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, bAutoVerarbeiten, Errors)
+            Return Lizenz
+        End Function
+
+        ''' <summary>The licence answer Initialize kept: without it each build step refuses with the licence error.</summary>
+        Public ReadOnly Property Lizenz As Boolean
+
+        Public Function InitBeleg(addIn As Object) As Boolean
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso AuftragLaden()
+        End Function
+
+        Public Function AddPosition(mdePos As MdeBelegPosition) As Boolean
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso PositionUebernehmen(mdePos)
+        End Function
+
+        Public Function SaveBeleg(silentValidation As Boolean, useOwnTransaction As Boolean) As Boolean
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso RueckmeldungenSpeichern()
         End Function
 
         ''' <summary>The production order of the MDE document (its FaBelID, else its ReferenzBelID).</summary>
-        Public Function InitBeleg(addIn As Object) As Boolean
+        Public Function AuftragLaden() As Boolean
             Dim faBelId = MdeBeleg.FaBelID
             If faBelId = 0 Then faBelId = MdeBuildBase.KopfWert(Mandant, MdeBeleg, "FaBelID")
             If faBelId = 0 Then faBelId = MdeBeleg.ReferenzBelId
@@ -59,7 +75,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         ''' One feedback per position: the order's own article is a finished quantity, any other article a
         ''' material issue; the base quantity on the position's bin.
         ''' </summary>
-        Public Function AddPosition(mdePos As MdeBelegPosition) As Boolean
+        Public Function PositionUebernehmen(mdePos As MdeBelegPosition) As Boolean
             Dim fertig = mdePos.Artikelnummer = Fertigungsauftrag.Artikelnummer AndAlso mdePos.AuspraegungID = Fertigungsauftrag.AuspraegungID
             Dim r As New Sagede.OfficeLine.Pps.RueckmeldungEngine.Rueckmeldung(Mandant) With {.FaBelID = Fertigungsauftrag.BelegHandle,
                 .RueckmeldungTyp = If(fertig, RueckmeldungFertigmeldung, RueckmeldungMaterialentnahme),
@@ -74,7 +90,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         End Sub
 
         ''' <summary>Saves the feedbacks, writes the protocol and marks the MDE document processed.</summary>
-        Public Function SaveBeleg(silentValidation As Boolean, useOwnTransaction As Boolean) As Boolean
+        Public Function RueckmeldungenSpeichern() As Boolean
             If Rueckmeldungen.Count = 0 Then
                 Errors.AppendError(5, "Keine Rückmeldungen zu speichern")
                 Return False
@@ -87,7 +103,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         End Function
 
         Public Function MdeBelegVorbereiten() As Boolean
-            Return MdeBuildBase.Vorbereiten(MdeBeleg, Errors)
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso MdeBuildBase.Vorbereiten(MdeBeleg, Errors)
         End Function
         Public Property DruckmodusPaletten As abaIShared90.DruckModusBerichte
         Public Property PalettenDruckJobId As Integer

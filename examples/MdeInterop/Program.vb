@@ -1,6 +1,7 @@
 ' Example of the host's part for 037: a company database in the SQL Server stand-in (SAGEDE_SQLSERVER)
 ' with the host's and the MDE tables, an MDE document seeded as the handheld saves it; the host creates
-' the belteBex objects by ProgId, loads the MDE document and builds a sales document from it.
+' the belteBex objects by ProgId, loads the MDE document and asks for a sales document from it: the build
+' keeps the host's licence answer, and the stand-in's refusal stops it before anything is built.
 Imports System.Data.SqlClient
 Imports System.IO
 Imports Sagede.OfficeLine.Data
@@ -18,6 +19,13 @@ Module Program
             End Using
         End Using
     End Sub
+
+    Function Wert(sql As String) As Object
+        Using c As New SqlConnection(HostDatabase.ConnectionString("MdeInterop", "sa", "")), cmd As New SqlCommand(sql, c)
+            c.Open()
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
 
     Sub Main()
         Dim folder = AppDomain.CurrentDomain.BaseDirectory
@@ -44,7 +52,13 @@ Module Program
 
                 Dim build = ComObjectFactory.CreateObject("belteBex.MdeBuildAbfBelege")
                 Console.WriteLine("Licence valid: " & build.bInitialize(oMan, CShort(2026), mdeBeleg, errors, True) & " (" & errors.GetRealObject().GetDescriptionSummary() & ")")
-                If build.bMdeBelegVorbereiten() AndAlso build.bInitBeleg(Nothing) Then
+                ' The build steps keep that answer: refused, they build nothing and say why.
+                If Not build.bMdeBelegVorbereiten() Then
+                    Console.WriteLine("Build refused: " & errors.GetRealObject()(errors.Count - 1).Description)
+                    Console.WriteLine("Sales documents: " & Wert("SELECT COUNT(*) FROM KHKVKBelege") & ", MDE document processed: " & Wert("SELECT IstVerarbeitet FROM abaMdeBelege"))
+                    Return
+                End If
+                If build.bInitBeleg(Nothing) Then
                     For Each pos In mdeBeleg.oMdePositionen
                         build.bAddPosition(pos, True)
                     Next

@@ -10,11 +10,11 @@ Public Class BuildInventurTests
         Dim facade As New belnetor.OfficeLine.Wawi.MDE.Interop.MdeBuildInventur()
         Assert.False(facade.bInitialize(Man, 2026S, Laden(), New Sagede.OfficeLine.Interop90.ErrorCollection(), True))
         Dim build = facade.GetRealObject()
-        Assert.True(build.MdeBelegVorbereiten())
+        Assert.True(belnetor.OfficeLine.Wawi.MDE.MdeBuildBase.Vorbereiten(build.MdeBeleg, build.Errors))
         For Each pos In build.MdeBeleg.MdePositionen
-            Assert.True(build.AddPosition(pos))
+            Assert.True(build.PositionUebernehmen(pos))
         Next
-        Assert.True(build.SaveInventur())
+        Assert.True(build.InventurSpeichern())
         Assert.Equal(1, CInt(Wert("SELECT COUNT(*) FROM KHKLagerplatzbuchungen")))
         Assert.Equal(-2D, CDec(Wert("SELECT Menge FROM KHKLagerplatzbuchungen WHERE Artikelnummer = 'A100' AND PlatzID = 10")))
         Assert.Equal(5D, CDec(Wert("SELECT Bestand FROM KHKLagerplatzbestaende WHERE Artikelnummer = 'A100'")))

@@ -6,7 +6,7 @@ Public Class BuildKommTests
         Dim mdeBeleg = Laden()
         Dim build As New belnetor.OfficeLine.Wawi.MDE.Interop.MdeBuildKomm()
         Assert.False(build.bInitialize(Man, 2026S, mdeBeleg, New Sagede.OfficeLine.Interop90.ErrorCollection(), True))
-        Assert.True(build.bMdeBelegVorbereiten())
+        Assert.True(belnetor.OfficeLine.Wawi.MDE.MdeBuildBase.Vorbereiten(build.GetRealObject().MdeBeleg, build.GetRealObject().Errors))
         Return build
     End Function
 
@@ -15,11 +15,12 @@ Public Class BuildKommTests
         Ausfuehren("INSERT INTO KHKVKBelege (Mandant, BelID, Belegjahr, Belegkennzeichen, Belegnummer, Belegdatum, A0Empfaenger) VALUES (1, 500, 2026, 'VVA', 17, '2026-12-01', 'D20000')")
         Seed("KO", "IstKommissionierung", "VVL", "ReferenzBelID=500", "A100 2 SollbelegBelPosId=501 LagerplatzID=10", "B200 1 SollbelegBelPosId=502", "A100 3 SollbelegBelPosId=501 LagerplatzID=11")
         Dim build = Bauen()
-        Assert.True(build.bInitBeleg(Nothing))
-        For Each pos In build.oMdeBeleg.oMdePositionen
-            Assert.True(build.bKomAddPosition(pos))
+        Dim engine = build.GetRealObject()
+        Assert.True(engine.BelegAnlegen())
+        For Each pos In engine.MdeBeleg.MdePositionen
+            Assert.True(engine.PositionUebernehmen(pos))
         Next
-        Assert.True(build.bKomSaveBeleg(True, True))
+        Assert.True(engine.BelegSpeichern())
         Assert.Equal(2, CInt(Wert("SELECT COUNT(*) FROM KHKVKBelegePositionen")))
         Assert.Equal(5D, CDec(Wert("SELECT Menge FROM KHKVKBelegePositionen WHERE Artikelnummer = 'A100'")))
         Assert.Equal("D20000", CStr(Wert("SELECT A0Empfaenger FROM KHKVKBelege WHERE Belegkennzeichen = 'VVL'")))
@@ -33,7 +34,7 @@ Public Class BuildKommTests
     Public Sub MissingOrderToPickIsAnError()
         Seed("KO", "IstKommissionierung", "VVL", "ReferenzBelID=999", "A100 2")
         Dim build = Bauen()
-        Assert.False(build.bInitBeleg(Nothing))
+        Assert.False(build.GetRealObject().BelegAnlegen())
         Dim errors = DirectCast(build.oErrors, Sagede.OfficeLine.Interop90.ErrorCollection).GetRealObject()
         Assert.Contains("999", errors(errors.Count - 1).Description)
     End Sub

@@ -6,8 +6,8 @@ Public Class BuildLagerTests
         Dim mdeBeleg = Laden()
         Dim build As New belnetor.OfficeLine.Wawi.MDE.Interop.MdeBuildLager()
         Assert.False(build.bInitialize(Man, 2026S, mdeBeleg, errors, True))
-        Assert.True(build.bMdeBelegVorbereiten())
-        Assert.True(build.bInitBeleg(Nothing))
+        Assert.True(belnetor.OfficeLine.Wawi.MDE.MdeBuildBase.Vorbereiten(build.GetRealObject().MdeBeleg, errors.GetRealObject()))
+        Assert.True(build.GetRealObject().JobAnlegen())
         Return build
     End Function
 
@@ -17,10 +17,10 @@ Public Class BuildLagerTests
         Seed("LU", "IstLagerUmbuchung", "LU", "", "A100 3 HerkunftsLPKennung=10 ZielLPKennung=20")
         Dim errors As New Sagede.OfficeLine.Interop90.ErrorCollection()
         Dim build = Bauen(errors)
-        For Each pos In build.oMdeBeleg.oMdePositionen
-            Assert.True(build.bAddPosition(pos))
+        For Each pos In build.GetRealObject().MdeBeleg.MdePositionen
+            Assert.True(build.GetRealObject().PositionUebernehmen(pos))
         Next
-        Assert.True(build.bSaveLagerbuchungen(True, True))
+        Assert.True(build.GetRealObject().BuchungenSpeichern())
         Assert.Equal(2D, CDec(Wert("SELECT Bestand FROM KHKLagerplatzbestaende WHERE PlatzID = 10")))
         Assert.Equal(3D, CDec(Wert("SELECT Bestand FROM KHKLagerplatzbestaende WHERE PlatzID = 20")))
         Assert.Equal(2, CInt(Wert("SELECT COUNT(*) FROM KHKLagerplatzbuchungen WHERE Bewegungsart = 'LU' AND Referenz = 'MDE 1001'")))
@@ -33,8 +33,8 @@ Public Class BuildLagerTests
         Seed("LZ", "IstLagerbewegung", "LZ", "", "A100 3")
         Dim errors As New Sagede.OfficeLine.Interop90.ErrorCollection()
         Dim build = Bauen(errors)
-        Assert.False(build.bAddPosition(build.oMdeBeleg.oMdePositionen.Item(0)))
-        Assert.False(build.bSaveLagerbuchungen(True, True))
+        Assert.False(build.GetRealObject().PositionUebernehmen(build.GetRealObject().MdeBeleg.MdePositionen(0)))
+        Assert.False(build.GetRealObject().BuchungenSpeichern())
         Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM KHKLagerplatzbuchungen")))
         Assert.False(Verarbeitet())
         build.SaveErrors()

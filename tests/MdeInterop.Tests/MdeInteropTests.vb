@@ -12,13 +12,14 @@ Public Class MdeInteropTests
         Dim build As New belnetor.OfficeLine.Wawi.MDE.Interop.MdeBuildAbfBelege()
         Dim errors As New Sagede.OfficeLine.Interop90.ErrorCollection()
         Assert.False(build.bInitialize(Man, 2026S, mdeBeleg, errors, True))
-        Assert.True(build.bMdeBelegVorbereiten())
-        Assert.True(build.bInitBeleg(Nothing))
-        For Each pos In mdeBeleg.oMdePositionen
-            build.bAddPosition(pos, zusammenfassen)
+        Dim engine = build.GetRealObject()
+        Assert.True(belnetor.OfficeLine.Wawi.MDE.MdeBuildBase.Vorbereiten(engine.MdeBeleg, engine.Errors))
+        Assert.True(engine.BelegAnlegen())
+        For Each pos In engine.MdeBeleg.MdePositionen
+            engine.PositionUebernehmen(pos, zusammenfassen)
         Next
-        Assert.True(build.bSaveBeleg(True, True))
-        build.UpdateBelegStatus(True)
+        Assert.True(engine.BelegSpeichern())
+        engine.BelegStatusSetzen(True)
         Return build
     End Function
 
@@ -50,7 +51,7 @@ Public Class MdeInteropTests
         mdeBeleg.bLoad("MDE01", 7, "1001", belteBex.MDE_SAVE_MODE.MDE_SAVE_MODE_AENDERN, 0)
         Dim build As New belnetor.OfficeLine.Wawi.MDE.Interop.MdeBuildAbfBelege()
         build.bInitialize(Man, 2026S, mdeBeleg, New Sagede.OfficeLine.Interop90.ErrorCollection(), True)
-        Assert.False(build.bMdeBelegVorbereiten())
+        Assert.False(belnetor.OfficeLine.Wawi.MDE.MdeBuildBase.Vorbereiten(build.GetRealObject().MdeBeleg, build.GetRealObject().Errors))
     End Sub
 
     <Fact>
