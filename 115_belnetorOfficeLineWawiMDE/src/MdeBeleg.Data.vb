@@ -66,6 +66,8 @@ Namespace belnetor.OfficeLine.Wawi.MDE
                 Kostenstelle = Text(r, "Kostenstelle")
                 Kostentraeger = Text(r, "Kostentraeger")
                 Matchcode = Text(r, "Matchcode")
+                If Not r.IsDBNull("BelIdKHK") Then BelIdKHK = r.GetInt32("BelIdKHK")
+                BelegnummerKHK = Text(r, "BelegnummerKHK")
                 InBearbeitung = Text(r, "InBearbeitung")
                 IstVerarbeitet = r.GetInt16("IstVerarbeitet") <> 0
                 IstBearbeitet = r.GetInt16("IstBearbeitet") <> 0
@@ -95,11 +97,11 @@ Namespace belnetor.OfficeLine.Wawi.MDE
 
         Public Function Save(lSaveMode As MdeEnum.MDE_SAVE_MODE, useOwnTrans As Boolean) As Boolean
             If lSaveMode = MdeEnum.MDE_SAVE_MODE.MDE_SAVE_MODE_NEU Then
-                Dim ins = Command("INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, MdeBelegart, BelegKennzeichen, Belegart, Empfaenger, Belegdatum, Belegjahr, MdeErfasser, Referenznummer, ReferenzBelID, Memo, IstVerarbeitet) VALUES (@Mandant, @MachineID, @SessionID, @MdeBelID, @Kz, @Art, @BelKz, @BelArt, @Empf, @Datum, @Jahr, @Erf, @RefNr, @RefBelID, @Memo, @Verarb)")
+                Dim ins = Command("INSERT INTO abaMdeBelege (Mandant, MachineID, SessionID, MdeBelID, MdeBelegKennzeichen, MdeBelegart, BelegKennzeichen, Belegart, Empfaenger, Belegdatum, Belegjahr, MdeErfasser, Referenznummer, ReferenzBelID, Memo, IstVerarbeitet, BelIdKHK, BelegnummerKHK) VALUES (@Mandant, @MachineID, @SessionID, @MdeBelID, @Kz, @Art, @BelKz, @BelArt, @Empf, @Datum, @Jahr, @Erf, @RefNr, @RefBelID, @Memo, @Verarb, @BelIdKHK, @BelNrKHK)")
                 AppendValues(ins)
                 ins.ExecuteNonQuery()
             Else
-                Dim upd = Command("UPDATE abaMdeBelege SET MdeBelegKennzeichen = @Kz, MdeBelegart = @Art, BelegKennzeichen = @BelKz, Belegart = @BelArt, Empfaenger = @Empf, Belegdatum = @Datum, Belegjahr = @Jahr, MdeErfasser = @Erf, Referenznummer = @RefNr, ReferenzBelID = @RefBelID, Memo = @Memo, IstVerarbeitet = @Verarb" & KeyClause)
+                Dim upd = Command("UPDATE abaMdeBelege SET MdeBelegKennzeichen = @Kz, MdeBelegart = @Art, BelegKennzeichen = @BelKz, Belegart = @BelArt, Empfaenger = @Empf, Belegdatum = @Datum, Belegjahr = @Jahr, MdeErfasser = @Erf, Referenznummer = @RefNr, ReferenzBelID = @RefBelID, Memo = @Memo, IstVerarbeitet = @Verarb, BelIdKHK = @BelIdKHK, BelegnummerKHK = @BelNrKHK" & KeyClause)
                 AppendValues(upd)
                 upd.ExecuteNonQuery()
             End If
@@ -119,6 +121,8 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             cmd.AppendInParameter("RefBelID", GetType(Long), CLng(ReferenzBelId))
             cmd.AppendInParameter("Memo", GetType(String), Memo)
             cmd.AppendInParameter("Verarb", GetType(Short), CShort(If(IstVerarbeitet, -1, 0)))
+            cmd.AppendInParameter("BelIdKHK", GetType(Integer), If(BelIdKHK = 0, Nothing, CObj(BelIdKHK)))
+            cmd.AppendInParameter("BelNrKHK", GetType(String), BelegnummerKHK)
         End Sub
 
         Public Function Delete(useOwnTrans As Boolean) As Boolean

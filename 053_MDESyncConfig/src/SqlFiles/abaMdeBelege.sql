@@ -1,7 +1,7 @@
 -- MDE tables of the company database shared by the handheld app 051 (writes them), the app-server
 -- plug-in 009 (reads them) and the sync service: devices, users, document types, MDE documents with
 -- positions and references, and the quantities scanned for target documents.
--- Columns are those the SQL of 051 and 009 uses (051's user fields are added per installation).
+-- Columns are those the SQL of 051, 009 and the MDE engine (115) uses (051's user fields are added per installation).
 -- Booleans are smallint in the ERP's way: -1 = true, 0 = false.
 IF NOT EXISTS (SELECT * FROM sys.tables WHERE name = 'abaMDEGeraete')
 BEGIN
@@ -171,6 +171,7 @@ BEGIN
         FarbeID int NULL,
         Matchcode nvarchar(50) NULL,
         BelIdKHK int NULL,
+        BelegnummerKHK nvarchar(50) NULL,
         DefaultZiellagerplatzID int NULL,
         UnterschriftFormat nvarchar(10) NULL,
         Belegjahr smallint NULL,
