@@ -51,8 +51,24 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             End Set
         End Property
         Public Property addMdePositionReferenz As Object
+        ''' <summary>
+        ''' Writes the errors of the position as an error entry of the MDE protocol for its document, led by the
+        ''' position ("MDE-Position 2 (A100): ..."); overwrite removes the position's earlier error entries first.
+        ''' Nothing is written without errors.
+        ''' </summary>
         Public Function SaveFehler(overwrite As Boolean) As Boolean
-            Throw New NotImplementedException()
+            Dim kopf = "MDE-Position " & MdeBelPosId & " (" & Artikelnummer & "): "
+            If overwrite Then
+                Dim del = MdeBeleg.Schluessel(Mandant, "DELETE FROM abaMdeProtokoll WHERE Mandant = @Mandant AND MdeMachineID = @MachineID AND MdeSessionID = @SessionID AND MdeBelID = @MdeBelID AND ProtokollTyp = @Typ AND FehlerText LIKE @Kopf", MachineID, SessionId, MdeBelID)
+                del.AppendInParameter("Typ", GetType(Short), CShort(MdeEnum.MDE_PROTOKOLL_TYPEN.MDE_PROTOKOLL_TYP_FEHLER))
+                del.AppendInParameter("Kopf", GetType(String), kopf & "%")
+                del.ExecuteNonQuery()
+            End If
+            Dim text = Fehler(vbCrLf)
+            If text = "" Then Return True
+            Dim b = If(Parent, New MdeBeleg())
+            Return MdeBasicFunctions.MdeProtokollAddRecord(Mandant, 0, MdeEnum.MDE_PROTOKOLL_TYPEN.MDE_PROTOKOLL_TYP_FEHLER, MachineID, SessionId, MdeBelID, b.MdeBelegKennzeichen, b.MdeBelegArt,
+                                                           b.Belegkennzeichen, b.Belegart, 0, "", b.Belegdatum, b.Belegjahr, b.Empfaenger, b.Matchcode, 0, 0, 0, 0, "", kopf & text)
         End Function
         Public Property Eigenschaften As MdeObjektEigenschaften
 

@@ -1,5 +1,7 @@
-' Errors of the batches, serial numbers and pallets of a position reference, and the in-memory members of
-' its batches and serial numbers (the MDE table scripts hold no table for their rows).
+' Errors of the batches, serial numbers and pallets of a position reference, the in-memory members of its
+' batches and serial numbers, and the key of their rows (abaMdeBelegePositionenReferenzCh/SN in 053's
+' abaMdeGeraetDaten.sql, as the handheld app 051 writes them).
+Imports Sagede.OfficeLine.Data
 Imports Sagede.OfficeLine.Engine
 Imports Sagede.OfficeLine.Shared
 
@@ -33,14 +35,19 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             MeldungenLeeren()
         End Sub
 
+        ''' <summary>The company given to Initialize; without it that of the reference (Parent) serves.</summary>
+        Private _mandant As Mandant
+
         Public Function Initialize(man As Mandant) As Boolean
+            _mandant = man
             Errors = New ApplicationStateInfo()
             Return True
         End Function
 
+        ''' <summary>All values back to empty; the company stays.</summary>
         Public Sub Clear()
             MdeBeleg.Leeren(Me)
-            Initialize(Nothing)
+            Initialize(_mandant)
         End Sub
 
         ''' <summary>The batch and its quantity; without onlyInfos also the keys.</summary>
@@ -92,14 +99,19 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             MeldungenLeeren()
         End Sub
 
+        ''' <summary>The company given to Initialize; without it that of the reference (Parent) serves.</summary>
+        Private _mandant As Mandant
+
         Public Function Initialize(man As Mandant) As Boolean
+            _mandant = man
             Errors = New ApplicationStateInfo()
             Return True
         End Function
 
+        ''' <summary>All values back to empty; the company stays.</summary>
         Public Sub Clear()
             MdeBeleg.Leeren(Me)
-            Initialize(Nothing)
+            Initialize(_mandant)
         End Sub
 
         ''' <summary>The serial number; without onlyInfos also the keys.</summary>
@@ -134,6 +146,35 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Sub Dispose()
             Parent = Nothing
         End Sub
+
+    End Class
+
+    ''' <summary>The rows of a reference's batches and serial numbers: keys of the MDE position and the row's number (@Nr).</summary>
+    Friend NotInheritable Class MdePositionRefDetail
+
+        Friend Shared Function KeyClause(nrSpalte As String) As String
+            Return " WHERE Mandant = @Mandant AND MachineID = @MachineID AND SessionID = @SessionID AND MdeBelID = @MdeBelID AND MdeBelPosID = @MdeBelPosID AND " & nrSpalte & " = @Nr"
+        End Function
+
+        ''' <summary>A command with the keys and, for a save, the line referred to (@RefPos, @RefPosSt); the company is man, else that of the reference.</summary>
+        Friend Shared Function Befehl(man As Mandant, parent As MdePositionReferenz, sql As String, machineID As String, sessionID As Integer, mdeBelID As Object, mdeBelPosID As Integer, nr As Integer,
+                                      Optional referenzBelPosID As Integer = 0, Optional referenzBelPosStID As Integer = 0) As IGenericCommand
+            Dim cmd = MdeBeleg.Schluessel(If(man, parent?.Mandant), sql, machineID, sessionID, CLng(mdeBelID))
+            cmd.AppendInParameter("MdeBelPosID", GetType(Integer), mdeBelPosID)
+            cmd.AppendInParameter("Nr", GetType(Integer), nr)
+            cmd.AppendInParameter("RefPos", GetType(Integer), referenzBelPosID)
+            cmd.AppendInParameter("RefPosSt", GetType(Integer), referenzBelPosStID)
+            Return cmd
+        End Function
+
+        ''' <summary>A reader on the row; Nothing (and an error) when there is none.</summary>
+        Friend Shared Function Lesen(man As Mandant, parent As MdePositionReferenz, tabelle As String, nrSpalte As String, machineID As String, sessionID As Integer, mdeBelID As Object, mdeBelPosID As Integer, nr As Integer, errors As ApplicationStateInfo) As IGenericReader
+            Dim r = Befehl(man, parent, "SELECT * FROM " & tabelle & KeyClause(nrSpalte), machineID, sessionID, mdeBelID, mdeBelPosID, nr).ExecuteReader()
+            If r.Read() Then Return r
+            r.Dispose()
+            errors.AppendError(1, tabelle & " " & machineID & "/" & sessionID & "/" & CStr(mdeBelID) & "/" & mdeBelPosID & "/" & nr & " nicht gefunden")
+            Return Nothing
+        End Function
 
     End Class
 

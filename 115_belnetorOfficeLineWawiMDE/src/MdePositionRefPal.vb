@@ -22,8 +22,23 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         Public Property GescanntMitBelegJahr As Short
         Public Property RowGuid As String
         Public Property Errors As Object
+        ''' <summary>
+        ''' Reports the pallet (Versandeinheit, Belegjahr) scanned: its row of the pallet engine's abaPaletten takes the
+        ''' scan date, and the transport unit and the new bin where given ("" and 0 keep the pallet's). An unknown
+        ''' pallet is an error of this reference.
+        ''' </summary>
         Public Sub RueckmeldungGescannt(gescanntDatum As Date, transportEinheit As String, lagerplatzIDNew As Integer)
-            Throw New NotImplementedException()
+            Dim cmd = Mandant.MainDevice.GenericConnection.CreateSqlStringCommand("UPDATE abaPaletten SET GescanntDatum = @Datum, Transporteinheit = CASE WHEN @Nte = '' THEN Transporteinheit ELSE @Nte END, LagerplatzID = CASE WHEN @Platz = 0 THEN LagerplatzID ELSE @Platz END WHERE Mandant = @Mandant AND Versandeinheit = @Nve AND Belegjahr = @Jahr")
+            cmd.AppendInParameter("Datum", GetType(Date), gescanntDatum)
+            cmd.AppendInParameter("Nte", GetType(String), If(transportEinheit, ""))
+            cmd.AppendInParameter("Platz", GetType(Integer), lagerplatzIDNew)
+            cmd.AppendInParameter("Mandant", GetType(Short), Mandant.Id)
+            cmd.AppendInParameter("Nve", GetType(Long), NveWert(Versandeinheit))
+            cmd.AppendInParameter("Jahr", GetType(Short), Belegjahr)
+            If cmd.ExecuteNonQuery() = 0 Then
+                If Errors Is Nothing Then Errors = New Sagede.OfficeLine.Shared.ApplicationStateInfo()
+                CType(Errors, Sagede.OfficeLine.Shared.ApplicationStateInfo).AppendError(2, "Palette " & Versandeinheit & "/" & Belegjahr & " nicht gefunden")
+            End If
         End Sub
         Public Property UserDefinedProperty(sName As String) As Object
             Get
