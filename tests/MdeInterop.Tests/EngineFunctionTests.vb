@@ -1,4 +1,3 @@
-Imports System.IO
 Imports belnetor.OfficeLine.Wawi.MDE.Interop
 
 ''' <summary>
@@ -111,10 +110,7 @@ Public Class EngineFunctionTests
 
     <Fact>
     Public Sub SerialNumbersGoOnceIntoThePalletOfTheirPositionButNotOntoSeveral()
-        Dim ordner = Path.Combine(Path.GetDirectoryName(GetType(EngineFunctionTests).Assembly.Location), "SqlFiles")
-        For Each script In {"abaSync_abaMdeBelegerfassungCE35.sql", "abaMdeGeraetDaten.sql"}
-            Ausfuehren(File.ReadAllText(Path.Combine(ordner, script)))
-        Next
+        GeraeteTabellen()
         Seed("WS", "IstVKBeleg", "VLI", "", "S100 2", "S200 1")
         Ausfuehren("INSERT INTO abaMdeBelegePositionenReferenzPal (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, MdeBelPosPalID, Versandeinheit, Belegjahr, StID) VALUES" &
                    " (1, 'MDE01', 7, 1001, 1, 1, 340012340000000015, 2026, 1), (1, 'MDE01', 7, 1001, 2, 1, 340012340000000022, 2026, 1), (1, 'MDE01', 7, 1001, 2, 2, 340012340000000039, 2026, 1)")
