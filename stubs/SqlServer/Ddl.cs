@@ -1,5 +1,5 @@
 // SQL Server stand-in: Microsoft SQL Server's DDL as the project sends it (CREATE/DROP DATABASE, TABLE with IDENTITY,
-// INDEX, VIEW, PROCEDURE, FUNCTION; ALTER TABLE ADD), turned into SQLite DDL or stored routines.
+// INDEX, VIEW, PROCEDURE, FUNCTION, TRIGGER; ALTER TABLE ADD), turned into SQLite DDL or stored routines.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -60,11 +60,32 @@ namespace SqlServerStandIn
                     }
                     CreateIndex(seq);
                     return;
-                case "trigger": case "schema": case "user": case "login": case "role": case "type": case "statistics": case "synonym":
+                case "trigger":
+                    foreach (var ev in new[] { "INSERT", "UPDATE", "DELETE" }) NonQuery($"DROP TRIGGER IF EXISTS \"{ObjName(name)}_{ev}\"");
+                    if (!drop) CreateTrigger(t, nameAt);
+                    return;
+                case "schema": case "user": case "login": case "role": case "type": case "statistics": case "synonym":
                     return; // not needed by the stand-in's callers
             }
             throw new SqlError($"Incorrect syntax near '{t[k].Text}'.", 102, 15);
         }
+
+        // CREATE TRIGGER name ON table AFTER|FOR events AS body: one SQLite trigger FOR EACH ROW per event (name_EVENT), in
+        // which the pseudo-tables deleted and inserted are the row's OLD and NEW values; the body's statements are DML.
+        void CreateTrigger(List<Tok> t, int nameAt)
+        {
+            string name = ObjName(NameAt(t, nameAt, out int on)), table = NameAt(t, on + 1, out int k);
+            int asAt = t.FindIndex(k, x => x.Is("as"));
+            var cols = Query($"SELECT name FROM pragma_table_info('{table.Replace("'", "''")}')", null).rows.Select(r => "[" + r[0] + "]").ToList();
+            List<Tok> Row(string which) => Lexer.Lex("(SELECT " + string.Join(", ", cols.Select(c => which + "." + c + " AS " + c)) + ")");
+            var body = Simples(Parser.Parse(t.Skip(asAt + 1).ToList())).Where(s => !s[0].Is("set"))
+                .Select(s => Translate(s.SelectMany(x => x.Is("deleted") ? Row("OLD") : x.Is("inserted") ? Row("NEW") : new List<Tok> { x }).ToList()));
+            foreach (var ev in t.GetRange(k, asAt - k).Where(x => x.Is("insert") || x.Is("update") || x.Is("delete")))
+                NonQuery($"CREATE TRIGGER \"{name}_{ev.Text.ToUpperInvariant()}\" AFTER {ev.Text.ToUpperInvariant()} ON \"{table}\" FOR EACH ROW BEGIN {string.Join("; ", body)}; END");
+        }
+
+        static IEnumerable<List<Tok>> Simples(IEnumerable<Stmt> statements) =>
+            statements.SelectMany(s => s is Block b ? Simples(b.Body) : new[] { ((Simple)s).T });
 
         static string NameAt(List<Tok> t, int k, out int after)
         {

@@ -198,7 +198,7 @@ namespace SqlServerStandIn
                             w == "with" && i + 1 < t.Count && t[i + 1].Is("(") ||
                             kind == "merge" && w != "end" ||
                             (kind == "grant" || kind == "deny" || kind == "revoke") && w != "end" && w != "else" && w != "if" ||
-                            (w == "delete" || w == "update") && prev.Is("on");
+                            (w == "delete" || w == "update") && prev.Is("on") && kind != "set"; // not SET NOCOUNT ON + DELETE
                         if (!cont) break;
                         if (w == "select") sawSelect = true;
                         if (w == "set") sawSet = true;
