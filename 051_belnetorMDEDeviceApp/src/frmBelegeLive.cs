@@ -297,7 +297,11 @@ namespace belnetor.MDE.Device.App
             try
             {
                 Cursor.Current = Cursors.WaitCursor;
+                // continued as a live document chosen with its target document (frmAuswahlSollbelegeLive): saving deletes
+                // the parked one and saves it with all its positions under new keys
+                _session.aktuellerBeleg.IstGeparkteBeleg = true;
                 _session.aktuellerBeleg.BelegPositionenLaden();
+                _session.aktuellerBeleg.SetSaveZullasig(_session.aktuellerBeleg.BelPosList);
                 Cursor.Current = Cursors.Default;
             }
             catch (System.Exception eError)

@@ -330,3 +330,132 @@ BEGIN
     )
 END
 GO
+IF NOT EXISTS (SELECT * FROM sys.tables WHERE name = 'abaMdeBelegePositionenReferenzCh')
+BEGIN
+    -- batches (with best-before date) of a document position reference
+    CREATE TABLE abaMdeBelegePositionenReferenzCh (
+        Mandant smallint NOT NULL,
+        MachineID nvarchar(50) NOT NULL,
+        SessionID int NOT NULL,
+        MdeBelID bigint NOT NULL,
+        MdeBelPosID int NOT NULL,
+        MdeBelPosChID int NOT NULL,
+        ReferenzBelPosID int NOT NULL DEFAULT 0,
+        Charge nvarchar(50) NULL,
+        Menge decimal(18, 4) NOT NULL DEFAULT 0,
+        Verfallsdatum datetime NULL,
+        ReferenzBelPosStID int NULL,
+        ChargeExtern nvarchar(50) NULL,
+        RowGuid uniqueidentifier NOT NULL DEFAULT (NEWID()),
+        CONSTRAINT PK_abaMdeBelegePositionenReferenzCh PRIMARY KEY (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, MdeBelPosChID)
+    )
+END
+GO
+IF NOT EXISTS (SELECT * FROM sys.tables WHERE name = 'abaMdeBelegePositionenReferenzSN')
+BEGIN
+    -- serial numbers of a document position reference
+    CREATE TABLE abaMdeBelegePositionenReferenzSN (
+        Mandant smallint NOT NULL,
+        MachineID nvarchar(50) NOT NULL,
+        SessionID int NOT NULL,
+        MdeBelID bigint NOT NULL,
+        MdeBelPosID int NOT NULL,
+        MdeBelPosSnID int NOT NULL,
+        ReferenzBelPosID int NOT NULL DEFAULT 0,
+        Seriennummer nvarchar(50) NULL,
+        Verfallsdatum datetime NULL,
+        Tag nvarchar(128) NULL,
+        ReferenzBelPosStID int NULL,
+        RowGuid uniqueidentifier NOT NULL DEFAULT (NEWID()),
+        CONSTRAINT PK_abaMdeBelegePositionenReferenzSN PRIMARY KEY (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, MdeBelPosSnID)
+    )
+END
+GO
+IF NOT EXISTS (SELECT * FROM sys.tables WHERE name = 'abaMdeBelegePositionenReferenzChAnalysen')
+BEGIN
+    -- analysis values measured for a batch of a position
+    CREATE TABLE abaMdeBelegePositionenReferenzChAnalysen (
+        Mandant smallint NOT NULL,
+        MachineID nvarchar(50) NOT NULL,
+        SessionID int NOT NULL,
+        MdeBelID bigint NOT NULL,
+        MdeBelPosID int NOT NULL,
+        MdeBelPosChID int NOT NULL,
+        ReferenzBelPosID int NOT NULL DEFAULT 0,
+        AnalyseID int NOT NULL,
+        MerkmalID int NOT NULL,
+        SollwertNum decimal(18, 4) NULL,
+        ToleranzAbsolutMinNum decimal(18, 4) NULL,
+        ToleranzAbsolutMaxNum decimal(18, 4) NULL,
+        IstwertNum decimal(18, 4) NULL,
+        Bemerkungen nvarchar(255) NULL,
+        Bearbeiter nvarchar(50) NULL,
+        Datum datetime NULL,
+        ReferenzBelPosStID int NULL,
+        RowGuid uniqueidentifier NOT NULL DEFAULT (NEWID()),
+        CONSTRAINT PK_abaMdeBelegePositionenReferenzChAnalysen PRIMARY KEY (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, MdeBelPosChID, AnalyseID, MerkmalID)
+    )
+END
+GO
+IF NOT EXISTS (SELECT * FROM sys.tables WHERE name = 'abaMdeBelegePositionenReferenzPalCollis')
+BEGIN
+    -- packages (collis, GRAI) of a pallet reference of a position
+    CREATE TABLE abaMdeBelegePositionenReferenzPalCollis (
+        Mandant smallint NOT NULL,
+        MachineID nvarchar(50) NOT NULL,
+        SessionID int NOT NULL,
+        MdeBelID bigint NOT NULL,
+        MdeBelPosID int NOT NULL,
+        MdeBelPosPalID int NOT NULL,
+        MdeBelPosPalColliID int NOT NULL,
+        ReferenzBelPosID int NOT NULL DEFAULT 0,
+        Menge decimal(18, 4) NOT NULL DEFAULT 0,
+        GRAI nvarchar(50) NULL,
+        RowGuid uniqueidentifier NOT NULL DEFAULT (NEWID()),
+        CONSTRAINT PK_abaMdeBelegePositionenReferenzPalCollis PRIMARY KEY (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, MdeBelPosPalID, MdeBelPosPalColliID)
+    )
+END
+GO
+IF NOT EXISTS (SELECT * FROM sys.tables WHERE name = 'abaMdeBelegeLadungstraeger')
+BEGIN
+    -- load carriers handed over with a document (Verursacher: who caused the exchange)
+    CREATE TABLE abaMdeBelegeLadungstraeger (
+        Mandant smallint NOT NULL,
+        MachineID nvarchar(50) NOT NULL,
+        SessionID int NOT NULL,
+        MdeBelID bigint NOT NULL,
+        Ladungstraeger nvarchar(50) NOT NULL,
+        Verursacher smallint NOT NULL DEFAULT 0,
+        Anzahl int NOT NULL DEFAULT 0,
+        RowGuid uniqueidentifier NOT NULL DEFAULT (NEWID()),
+        CONSTRAINT PK_abaMdeBelegeLadungstraeger PRIMARY KEY (Mandant, MachineID, SessionID, MdeBelID, Ladungstraeger, Verursacher)
+    )
+END
+GO
+-- A deleted document takes its positions, their references and its load carriers with it: 051 deletes a live document
+-- (parked, or cancelled) by its header only and saves it again under new keys.
+IF OBJECT_ID('abaMdeBelege_Loeschen') IS NOT NULL
+    DROP TRIGGER abaMdeBelege_Loeschen
+GO
+CREATE TRIGGER abaMdeBelege_Loeschen ON abaMdeBelege AFTER DELETE
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM abaMdeBelegePositionen WHERE EXISTS (SELECT * FROM deleted d
+        WHERE d.Mandant = abaMdeBelegePositionen.Mandant AND d.MachineID = abaMdeBelegePositionen.MachineID AND d.SessionID = abaMdeBelegePositionen.SessionID AND d.MdeBelID = abaMdeBelegePositionen.MdeBelID)
+    DELETE FROM abaMdeBelegePositionenReferenz WHERE EXISTS (SELECT * FROM deleted d
+        WHERE d.Mandant = abaMdeBelegePositionenReferenz.Mandant AND d.MachineID = abaMdeBelegePositionenReferenz.MachineID AND d.SessionID = abaMdeBelegePositionenReferenz.SessionID AND d.MdeBelID = abaMdeBelegePositionenReferenz.MdeBelID)
+    DELETE FROM abaMdeBelegePositionenReferenzCh WHERE EXISTS (SELECT * FROM deleted d
+        WHERE d.Mandant = abaMdeBelegePositionenReferenzCh.Mandant AND d.MachineID = abaMdeBelegePositionenReferenzCh.MachineID AND d.SessionID = abaMdeBelegePositionenReferenzCh.SessionID AND d.MdeBelID = abaMdeBelegePositionenReferenzCh.MdeBelID)
+    DELETE FROM abaMdeBelegePositionenReferenzChAnalysen WHERE EXISTS (SELECT * FROM deleted d
+        WHERE d.Mandant = abaMdeBelegePositionenReferenzChAnalysen.Mandant AND d.MachineID = abaMdeBelegePositionenReferenzChAnalysen.MachineID AND d.SessionID = abaMdeBelegePositionenReferenzChAnalysen.SessionID AND d.MdeBelID = abaMdeBelegePositionenReferenzChAnalysen.MdeBelID)
+    DELETE FROM abaMdeBelegePositionenReferenzSN WHERE EXISTS (SELECT * FROM deleted d
+        WHERE d.Mandant = abaMdeBelegePositionenReferenzSN.Mandant AND d.MachineID = abaMdeBelegePositionenReferenzSN.MachineID AND d.SessionID = abaMdeBelegePositionenReferenzSN.SessionID AND d.MdeBelID = abaMdeBelegePositionenReferenzSN.MdeBelID)
+    DELETE FROM abaMdeBelegePositionenReferenzPal WHERE EXISTS (SELECT * FROM deleted d
+        WHERE d.Mandant = abaMdeBelegePositionenReferenzPal.Mandant AND d.MachineID = abaMdeBelegePositionenReferenzPal.MachineID AND d.SessionID = abaMdeBelegePositionenReferenzPal.SessionID AND d.MdeBelID = abaMdeBelegePositionenReferenzPal.MdeBelID)
+    DELETE FROM abaMdeBelegePositionenReferenzPalCollis WHERE EXISTS (SELECT * FROM deleted d
+        WHERE d.Mandant = abaMdeBelegePositionenReferenzPalCollis.Mandant AND d.MachineID = abaMdeBelegePositionenReferenzPalCollis.MachineID AND d.SessionID = abaMdeBelegePositionenReferenzPalCollis.SessionID AND d.MdeBelID = abaMdeBelegePositionenReferenzPalCollis.MdeBelID)
+    DELETE FROM abaMdeBelegeLadungstraeger WHERE EXISTS (SELECT * FROM deleted d
+        WHERE d.Mandant = abaMdeBelegeLadungstraeger.Mandant AND d.MachineID = abaMdeBelegeLadungstraeger.MachineID AND d.SessionID = abaMdeBelegeLadungstraeger.SessionID AND d.MdeBelID = abaMdeBelegeLadungstraeger.MdeBelID)
+END
+GO
