@@ -118,6 +118,28 @@ namespace MdeDevice.Tests
         }
 
         [Fact]
+        public void InPalletModeTheRecipientCarriesTheIlnOfItsAddress()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+            using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
+            {
+                string cs = ServerDatabase(server);
+                Exec(cs, "UPDATE KHKKontokorrent SET Adresse = 12 WHERE Kto = '70001'");
+                Exec(cs, "INSERT INTO KHKAdressen (Mandant, Adresse, Matchcode, USER_ILN) VALUES (1, 12, 'Farbwerk Nord', '4012345000009')");
+                DBManager db = Device(folder, server, cs);
+                db.Konfiguration.Settings.PalettenMode = true;
+                Empfaenger empfaenger = new Empfaenger(db, 1);
+
+                empfaenger.Read("70001");
+
+                Assert.True(empfaenger.IsInitialize);
+                Assert.Equal("4012345000009", empfaenger.EmpfaengerILN);
+                db.CloseConnection();
+                SqlConnection.ClearAllPools();
+            }
+        }
+
+        [Fact]
         public void TheRecipientDialogFindsTheSupplierByMatchcodeInTheDeviceDatabase()
         {
             using (DeviceFolder folder = new DeviceFolder())

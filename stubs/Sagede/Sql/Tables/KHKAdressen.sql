@@ -10,5 +10,6 @@ CREATE TABLE KHKAdressen (
     PostfachPLZ varchar(10) NULL,
     Ort varchar(50) NULL,
     EMail varchar(255) NULL,
+    USER_ILN varchar(13) NULL,
     PRIMARY KEY (Mandant, Adresse)
 )
