@@ -574,7 +574,7 @@ namespace belnetor.MDE.Device.App
         return;
 
       _engine._dbManager.LoadConfigFromDB();
-      datenSenden();
+      _engine.DatenSenden(Convert.ToInt16(cboAnmeldungMandant.SelectedItem));
       loadErfasserAndMandanten();
     }
 

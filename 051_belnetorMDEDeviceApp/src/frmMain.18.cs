@@ -13,89 +13,14 @@ namespace belnetor.MDE.Device.App
         //---------------------------------------------------------------------------------------------------------
         private void sendUnterschriften()
         {
-            // Errors while sending signatures do not abort datenSenden, so the database rebuild
-            // that follows still runs.
-            try
-            {
-                this._dbManager.SendUnterschriften();
-            }
-            catch (Exception ex)
-            {
-                string errorText = ex.Message.ToString();
-                errorText = errorText + "\nHashCode-" + ex.GetHashCode().ToString() + "\n";
-                errorText = Tools.ChangeKHKSeparotorSymbol(errorText);
-                errorText = errorText.Replace("{0}", "");
-            }
+            _engine.SendUnterschriften();
         }
 
         //---------------------------------------------------------------------------------------------------------
         //---------------------------------------------------------------------------------------------------------
         private void datenSenden()
         {
-            // With automatic connections, any connection that is already open is closed first, so
-            // the upload always starts on a freshly opened one.
-            if (_konfigurator.NetworkConnection.AutoNetworkConnection == true)
-            {
-                if (_engine.IsNetworkConnectionOpen())
-                {
-                    _engine.CloseNetworkConnection();
-                }
-            }
-
-            if (_engine.OpenNetworkConnection() == false)
-            {
-                return;
-            }
-
-            try
-            {
-                if (this._dbManager != null)
-                {
-                    // Nothing is uploaded when the local sync version does not match. The
-                    // connection is still closed at the end because the return goes through no
-                    // finally block. It only skips the code after the try.
-                    bool ok2Upload = this._dbManager.ValidateSyncVersion();
-                    if (! ok2Upload)
-                    {
-                        return;
-                    }
-                    
-                    // The order matters: SQL data first, then signatures, then the rebuild of the
-                    // local SQL CE database from the WCF service. This way the rebuild sees the
-                    // data that was just sent.
-                    this._dbManager.SendSql();
-                    sendUnterschriften();
-                    // This keeps the UI responsive between the upload and the database rebuild,
-                    // which can take a long time.
-                    Application.DoEvents();
-                    this._dbManager.SyncWcfGenerateSqlCEDB();
-                }
-
-                if (_konfigurator.ReplRequest.Data.DateZeit == true)
-                {
-                    if (_tools == null)
-                    {
-                        _tools = new Tools(_dbManager, _mandantId);
-                    }
-
-                    // The publisher date and time are taken over only when the replication request
-                    // asks for it. _tools is created lazily because it may not exist yet at this
-                    // point.
-                    _tools.SetPublischerDateTime();
-                }
-            }
-            catch (Exception ex)
-            {
-                string errorText = ex.Message.ToString();
-                // Any failure in the upload sequence is only shown to the user. The steps after
-                // the failing one are skipped.
-                MessageBox.Show(errorText);
-            }
-
-            // Verbindung wird beim Download geöffnet, daher hier jetzt schliessen
-            // WICHTIG!!! Timing beachten. Erneutes Öffnens der Verindung erzeugt Problme mit dem Web-Server.
-
-            _engine.CloseNetworkConnection();
+            _engine.DatenSenden(_mandantId);
         }
 
         //---------------------------------------------------------------------------------------------------------
