@@ -1,5 +1,6 @@
 using System;
 using System.Data;
+using System.Data.SqlServerCe;
 using System.Globalization;
 
 namespace belnetor.MDE.Device.App
@@ -27,9 +28,17 @@ namespace belnetor.MDE.Device.App
         /// <summary>Property <paramref name="eigenschaft"/> of the client for year <paramref name="jahr"/> (0 = all years).</summary>
         public Structurs.MandantEigenschaft MandantEigenschaft(int eigenschaft, int jahr)
         {
-            DataTable dt = _dbManager.GetDataTable("SELECT * FROM KHKMandanten WHERE Mandant = " + MandantID
-                + " AND Eigenschaft = " + eigenschaft + " AND Jahr = " + jahr, "KHKMandanten");
-            if (dt == null || dt.Rows.Count == 0)
+            // read from the device database, as the login and the form colour read the client's properties
+            DataTable dt = new DataTable("KHKMandanten");
+            _dbManager.OpenConnectionCE();
+            using (SqlCeCommand cmd = new SqlCeCommand("SELECT * FROM KHKMandanten WHERE Mandant = @Mandant AND Eigenschaft = @Eigenschaft AND Jahr = @Jahr", _dbManager.LokaleVerbindung))
+            {
+                cmd.Parameters.AddWithValue("@Mandant", MandantID);
+                cmd.Parameters.AddWithValue("@Eigenschaft", eigenschaft);
+                cmd.Parameters.AddWithValue("@Jahr", jahr);
+                new SqlCeDataAdapter(cmd).Fill(dt);
+            }
+            if (dt.Rows.Count == 0)
                 return new Structurs.MandantEigenschaft(eigenschaft, (short)jahr, MandantID, string.Empty, string.Empty, 0, 0, 0, false);
             DataRow r = dt.Rows[0];
             return new Structurs.MandantEigenschaft(eigenschaft, (short)jahr, MandantID, Text(r, "Bezeichnung"), Text(r, "Wert"),

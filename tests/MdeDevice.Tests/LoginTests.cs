@@ -20,6 +20,9 @@ namespace MdeDevice.Tests
 
                 Assert.Equal(new List<short> { 1, 2 }, engine.GetMandantenList());
                 Assert.Equal(new List<string> { "Lager1", "Lager2" }, engine.GetBenutzersList());
+                // the signed-in client's properties come from the same table; one it lacks does not exist
+                Assert.Equal("Zweiter Mandant", new Mandant(2, 0, db).MandantEigenschaft(1, 0).Wert);
+                Assert.False(new Mandant(2, 0, db).MandantEigenschaft(2, 0).Exist);
                 db.CloseConnection();
             }
         }
