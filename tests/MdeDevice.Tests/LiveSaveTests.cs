@@ -12,12 +12,6 @@ namespace MdeDevice.Tests
     [Collection("device folder")]
     public class LiveSaveTests
     {
-        static object Scalar(string cs, string sql)
-        {
-            using (var con = new SqlConnection(cs))
-            using (var cmd = new SqlCommand(sql, con)) { con.Open(); return cmd.ExecuteScalar(); }
-        }
-
         [Fact]
         public void ASavedLiveDocumentLeavesNoPositionWithoutItsHeaderAndKeepsItsCaptureStart()
         {
@@ -28,18 +22,12 @@ namespace MdeDevice.Tests
                     "SqlFiles/abaEigenschaften.sql", "Tables/USysClassFields.sql");
                 SollbelegTests.Exec(cs, "INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, MaxAnzahlPositionen, MaxMenge, ScanModus)"
                     + " VALUES ('WEL', 'Wareneingang live', -1, 1, 1, 1, 0, -1, 0, 99, 100000, 1)");
-                new belnetor.MDE.SqlCeTools.DbManager().GenerateSqlCeDB(folder.Path, "DEV", cs, false);
-                folder.CreateDatabase("Resources35.sdf", "Resources35.sql");
-                Konfigurator konfigurator = new Konfigurator();
-                konfigurator.DataBasePath = Path.Combine(folder.Path, "DEV.sdf");
+                DBManager db = SollbelegTests.Device(folder, server, cs);
+                Konfigurator konfigurator = db.Konfiguration;
                 // SendSql checks the host on ServerPort before it connects to Server (a named instance with its port)
                 konfigurator.Server = @"127.0.0.1\MDE," + server.Port;
                 konfigurator.ServerPort = server.Port.ToString();
-                konfigurator.ServerDatabase = "MDE";
-                konfigurator.ServerLogin = "sa";
                 konfigurator.Settings.Online = true;
-                DBManager db = new DBManager(konfigurator);
-                db.OpenConnectionCE();
                 Mandant mandant = new Mandant(1, 2026, db);
                 Tools tools = new Tools(db, 1);
                 Belegarten belegarten = new Belegarten(db, tools, 1);
@@ -65,12 +53,12 @@ namespace MdeDevice.Tests
                 beleg.SaveBeleg(null);
                 db.SendSql();
 
-                Assert.Equal(1, Convert.ToInt32(Scalar(cs, "SELECT COUNT(*) FROM abaMdeBelege")));
-                Assert.Equal(1, Convert.ToInt32(Scalar(cs, "SELECT COUNT(*) FROM abaMdeBelegePositionen p JOIN abaMdeBelege b"
+                Assert.Equal(1, Convert.ToInt32(SollbelegTests.Scalar(cs, "SELECT COUNT(*) FROM abaMdeBelege")));
+                Assert.Equal(1, Convert.ToInt32(SollbelegTests.Scalar(cs, "SELECT COUNT(*) FROM abaMdeBelegePositionen p JOIN abaMdeBelege b"
                     + " ON b.Mandant = p.Mandant AND b.MachineID = p.MachineID AND b.SessionID = p.SessionID AND b.MdeBelID = p.MdeBelID")));
-                Assert.Equal(1, Convert.ToInt32(Scalar(cs, "SELECT COUNT(*) FROM abaMdeBelegePositionen")));
-                DateTime beginn = Convert.ToDateTime(Scalar(cs, "SELECT MdeErfassungBeginn FROM abaMdeBelege"));
-                Assert.InRange(beginn, start.AddSeconds(-1), Convert.ToDateTime(Scalar(cs, "SELECT MdeErfassungEnde FROM abaMdeBelege")));
+                Assert.Equal(1, Convert.ToInt32(SollbelegTests.Scalar(cs, "SELECT COUNT(*) FROM abaMdeBelegePositionen")));
+                DateTime beginn = Convert.ToDateTime(SollbelegTests.Scalar(cs, "SELECT MdeErfassungBeginn FROM abaMdeBelege"));
+                Assert.InRange(beginn, start.AddSeconds(-1), Convert.ToDateTime(SollbelegTests.Scalar(cs, "SELECT MdeErfassungEnde FROM abaMdeBelege")));
                 db.CloseConnection();
                 SqlConnection.ClearAllPools();
             }

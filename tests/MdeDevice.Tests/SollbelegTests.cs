@@ -19,7 +19,7 @@ namespace MdeDevice.Tests
             using (var cmd = new SqlCommand(sql, con)) { con.Open(); cmd.ExecuteNonQuery(); }
         }
 
-        static object Scalar(string cs, string sql)
+        internal static object Scalar(string cs, string sql)
         {
             using (var con = new SqlConnection(cs))
             using (var cmd = new SqlCommand(sql, con)) { con.Open(); return cmd.ExecuteScalar(); }
