@@ -19,7 +19,7 @@ namespace MdeDevice.Tests
             using (var cmd = new SqlCommand(sql, con)) { con.Open(); cmd.ExecuteNonQuery(); }
         }
 
-        static object Scalar(string cs, string sql)
+        internal static object Scalar(string cs, string sql)
         {
             using (var con = new SqlConnection(cs))
             using (var cmd = new SqlCommand(sql, con)) { con.Open(); return cmd.ExecuteScalar(); }
@@ -112,6 +112,28 @@ namespace MdeDevice.Tests
                 // the statement the target-document list sends when it opens frees the operator's documents
                 db.ExecuteNonQueryPublisher("exec abaMDEsp_entschperrenSollBelege" + Tools.Str2Sql("Lager1") + ";");
                 Assert.Equal(0, Convert.ToInt32(Scalar(cs, "SELECT SperrStatus FROM abaMdeBelege WHERE MdeBelID = 9002")));
+                db.CloseConnection();
+                SqlConnection.ClearAllPools();
+            }
+        }
+
+        [Fact]
+        public void InPalletModeTheRecipientCarriesTheIlnOfItsAddress()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+            using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
+            {
+                string cs = ServerDatabase(server);
+                Exec(cs, "UPDATE KHKKontokorrent SET Adresse = 12 WHERE Kto = '70001'");
+                Exec(cs, "INSERT INTO KHKAdressen (Mandant, Adresse, Matchcode, USER_ILN) VALUES (1, 12, 'Farbwerk Nord', '4012345000009')");
+                DBManager db = Device(folder, server, cs);
+                db.Konfiguration.Settings.PalettenMode = true;
+                Empfaenger empfaenger = new Empfaenger(db, 1);
+
+                empfaenger.Read("70001");
+
+                Assert.True(empfaenger.IsInitialize);
+                Assert.Equal("4012345000009", empfaenger.EmpfaengerILN);
                 db.CloseConnection();
                 SqlConnection.ClearAllPools();
             }
