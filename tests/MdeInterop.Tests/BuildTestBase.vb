@@ -37,14 +37,6 @@ Public MustInherit Class BuildTestBase
         End Using
     End Sub
 
-    ''' <summary>The handhelds' batch, serial number and pallet reference tables (053's scripts, abaSysSyncTables first).</summary>
-    Protected Sub GeraeteTabellen()
-        Dim ordner = Path.Combine(Path.GetDirectoryName(GetType(BuildTestBase).Assembly.Location), "SqlFiles")
-        For Each script In {"abaSync_abaMdeBelegerfassungCE35.sql", "abaMdeGeraetDaten.sql"}
-            Ausfuehren(File.ReadAllText(Path.Combine(ordner, script)))
-        Next
-    End Sub
-
     Protected Function Wert(sql As String, ParamArray werte As Object()) As Object
         Using c As New SqlConnection(_server.ConnectionString("Mde")), cmd As SqlCommand = Befehl(c, sql, werte)
             Return cmd.ExecuteScalar()

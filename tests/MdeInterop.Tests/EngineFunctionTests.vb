@@ -110,7 +110,6 @@ Public Class EngineFunctionTests
 
     <Fact>
     Public Sub SerialNumbersGoOnceIntoThePalletOfTheirPositionButNotOntoSeveral()
-        GeraeteTabellen()
         Seed("WS", "IstVKBeleg", "VLI", "", "S100 2", "S200 1")
         Ausfuehren("INSERT INTO abaMdeBelegePositionenReferenzPal (Mandant, MachineID, SessionID, MdeBelID, MdeBelPosID, MdeBelPosPalID, Versandeinheit, Belegjahr, StID) VALUES" &
                    " (1, 'MDE01', 7, 1001, 1, 1, 340012340000000015, 2026, 1), (1, 'MDE01', 7, 1001, 2, 1, 340012340000000022, 2026, 1), (1, 'MDE01', 7, 1001, 2, 2, 340012340000000039, 2026, 1)")

@@ -72,7 +72,6 @@ Public Class EngineRecordTests
 
     <Fact>
     Public Sub BatchAndSerialNumberOfAReferenceAreSavedAndLoadedBack()
-        GeraeteTabellen()
         Dim ref = Referenz()
         Dim ch = ref.addMdePositionCharge("CH-7")
         ch.cMenge = 2.5D
