@@ -7,7 +7,7 @@ using Xunit;
 
 namespace MdeDevice.Tests
 {
-    /// <summary>Pallets: a scanned NVE is found offline in the device database the server builds (pallet tables synced from 082's definitions), online on the server.</summary>
+    /// <summary>Pallets: a scanned NVE is found offline in the device database the server builds (pallet tables synced from 082's definitions), online on the server; with pallets batches are traced.</summary>
     [Collection("device folder")]
     public class PalletTests
     {
@@ -72,6 +72,13 @@ namespace MdeDevice.Tests
                 Assert.True(palette.IsInitialize);
                 Assert.Equal(2, palette.LagerPlatzID);
                 Assert.Equal("A100", palette.MasterPosition.Artikel.Artikelnummer);
+
+                // with pallets the device traces batches: a batch is read live with the host's traceability fields
+                using (var con = new SqlConnection(cs)) { con.Open(); new SqlCommand("INSERT INTO KHKChargen (Mandant, Artikel, AuspraegungID, Charge, USER_FaBelID, abaFreigabeStatus) VALUES (1, 'A100', 0, 'CH-01', 5001, 1)", con).ExecuteNonQuery(); }
+                KHKCharge charge = new KHKCharge(db, mandant);
+                charge.ReadChargeFromDB("A100", 0, "CH-01");
+                Assert.True(charge.IsInitialize);
+                Assert.Equal(5001, charge.USER_FaBelID);
                 db.CloseConnection();
                 SqlConnection.ClearAllPools();
             }

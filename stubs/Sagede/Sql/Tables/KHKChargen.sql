@@ -11,5 +11,14 @@ CREATE TABLE KHKChargen (
     SchichtID int NULL,
     FreigabeStatus smallint NOT NULL DEFAULT 0,
     Bestand decimal(21,6) NOT NULL DEFAULT 0,
+    USER_FaBelID int NULL,
+    USER_IstFreigegeben smallint NULL,
+    abaFreigabeStatus smallint NULL,
+    USER_MaschinenNr varchar(20) NULL,
+    USER_AuslieferterminHersteller datetime NULL,
+    USER_AuslieferterminZentrallager datetime NULL,
+    USER_AuslieferterminVerkaufsstelle datetime NULL,
+    USER_Sperrgrund smallint NULL,
+    USER_ChargeExtern varchar(30) NULL,
     PRIMARY KEY (Mandant, Artikel, AuspraegungID, Charge)
 )
