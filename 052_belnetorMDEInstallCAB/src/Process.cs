@@ -10,7 +10,7 @@ namespace belnetor.MDE.InstallCAB
     /// Builds a process list from a toolhelp snapshot. The handle field holds the process ID from
     /// the snapshot, not a handle from OpenProcess.
     /// </summary>
-    class Process
+    public class Process
     {
         private const int TH32CS_SNAPPROCESS = 2;
         private const int PROCESS_TERMINATE = 0x0001;
