@@ -788,7 +788,10 @@ namespace belnetor.MDE.Device.App
 
             _dbManager.CloseConnection();
             this.soundTschus();
-            Application.Exit();
+            // The question is answered and frmStart closes itself once this dialog returns; on Mono
+            // Application.Exit in a modal form raised Closing again (endless question) and left frmStart's loop running.
+            this.Closing -= this.frmMain_Closing;
+            this.Close();
         }
 
         private int getSollbelegeCount(string kennzeichen)
