@@ -27,8 +27,12 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             PrintMdeBelege = New MdeBelege()
             Filter = New belnetor.OfficeLine.Shared.FilterCollection()
             SetMdeBelegart(mdeBelegart, True)
-            Return LicenseProvider.ValidateLicense(man, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, suppressMessages, Errors)
+            _Lizenz = LicenseProvider.ValidateLicense(man, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, suppressMessages, Errors)
+            Return Lizenz
         End Function
+
+        ''' <summary>The licence answer Initialize kept: without it the release refuses with the licence error.</summary>
+        Public ReadOnly Property Lizenz As Boolean
 
         Public Function SetMdeBelegart(mdeBelegart As String, arg1 As Object) As Boolean
             Me.MdeBelegart = MdeBelegarten.Laden(Mandant, mdeBelegart)
@@ -75,12 +79,16 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Return (If(text, "")).Split(New Char() {","c, ";"c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(t) CLng(t.Trim())).ToList()
         End Function
 
+        Public Function BelegFreigabeAbf(sBelIdList As String, lPosMode As MdeEnum.MDE_BELEGFREIGABE_POS_MODES, sPosIdList As String, bAllBelege As Boolean, sMachineID4Beleg As String) As Boolean
+            Return MdeBuildBase.Lizenziert(Lizenz, Errors) AndAlso BelegeFreigeben(sBelIdList, lPosMode, sPosIdList, bAllBelege, sMachineID4Beleg)
+        End Function
+
         ''' <summary>
         ''' Builds one ERP document per picked MDE document; with POS_AUSWAHL only the positions whose MdeBelPosID
         ''' stands in sPosIdList. An MDE document another user holds, or one the build refuses, is left open and
         ''' logged as an error. True when every picked document was built.
         ''' </summary>
-        Public Function BelegFreigabeAbf(sBelIdList As String, lPosMode As MdeEnum.MDE_BELEGFREIGABE_POS_MODES, sPosIdList As String, bAllBelege As Boolean, sMachineID4Beleg As String) As Boolean
+        Public Function BelegeFreigeben(sBelIdList As String, lPosMode As MdeEnum.MDE_BELEGFREIGABE_POS_MODES, sPosIdList As String, bAllBelege As Boolean, sMachineID4Beleg As String) As Boolean
             If MdeBelegart Is Nothing Then Return False
             Dim belege = Auswahl(sBelIdList, bAllBelege, sMachineID4Beleg)
             Dim posIds = Liste(sPosIdList)
@@ -158,6 +166,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
 
         ''' <summary>Deletes the MDE documents of this type that refer to the given document (ReferenzBelID).</summary>
         Public Function BelegFreigabeAbfDelete(referenzBelId As Integer) As Boolean
+            If Not MdeBuildBase.Lizenziert(Lizenz, Errors) Then Return False
             Dim cmd = Mandant.MainDevice.GenericConnection.CreateSqlStringCommand("SELECT MachineID, SessionID, MdeBelID FROM abaMdeBelege WHERE Mandant = @Mandant AND MdeBelegKennzeichen = @Kz AND ReferenzBelID = @RefBelID")
             cmd.AppendInParameter("Mandant", GetType(Short), Mandant.Id)
             cmd.AppendInParameter("Kz", GetType(String), MdeBelegart.Kennzeichen)

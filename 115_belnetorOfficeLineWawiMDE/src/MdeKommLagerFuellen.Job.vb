@@ -23,8 +23,12 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             MdeProtokoll.Initialize(oMan)
             MdeSollBelege = New MdeBelege()
             AnzahlGeraete = 1
-            Return LicenseProvider.ValidateLicense(oMan, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, True, Me.Errors)
+            _Lizenz = LicenseProvider.ValidateLicense(oMan, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, True, Me.Errors)
+            Return Lizenz
         End Function
+
+        ''' <summary>The licence answer Initialize kept: without it Prepare and Execute refuse with the licence error.</summary>
+        Public ReadOnly Property Lizenz As Boolean
 
         ''' <summary>The refill type must exist, source types be given and a picking bin be known.</summary>
         Public Function Validate() As Boolean
@@ -66,8 +70,12 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             End Using
         End Function
 
-        ''' <summary>Computes the refill proposal; GetStatusText tells its size.</summary>
         Public Sub Prepare()
+            If MdeBuildBase.Lizenziert(Lizenz, Errors) Then VorschlagBerechnen()
+        End Sub
+
+        ''' <summary>Computes the refill proposal; GetStatusText tells its size.</summary>
+        Public Sub VorschlagBerechnen()
             _vorschlag = New List(Of SollPosition)
             For Each p In Bedarf()
                 p.ZielLagerplatzID = If(ArtikelMitPickplatz, MdeBasicFunctions.GetArtikelPickPlatzID(Mandant, p.Artikelnummer), ZielLagerplatzId)
@@ -95,8 +103,12 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Return _vorschlag.Count & " Artikel, Menge " & _vorschlag.Sum(Function(p) p.Menge).ToString("0.####") & " auffüllen"
         End Function
 
-        ''' <summary>Writes the proposal as target documents of the refill type, one per device, positions dealt round.</summary>
         Public Sub Execute()
+            If MdeBuildBase.Lizenziert(Lizenz, Errors) Then SollbelegeSchreiben()
+        End Sub
+
+        ''' <summary>Writes the proposal as target documents of the refill type, one per device, positions dealt round.</summary>
+        Public Sub SollbelegeSchreiben()
             If SollbelegeLoeschen Then MdeSollbelegSchreiber.OffeneLoeschen(Mandant, MdeBelegart)
             Dim anzahl = Math.Max(1, Math.Min(CInt(AnzahlGeraete), _vorschlag.Count))
             For g = 0 To anzahl - 1

@@ -25,8 +25,12 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             MdeProtokoll.Initialize(oMan)
             MdeSollBelege = New MdeBelege()
             Bedarfstermin = Date.Today
-            Return LicenseProvider.ValidateLicense(oMan, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, True, Me.Errors)
+            _Lizenz = LicenseProvider.ValidateLicense(oMan, MdeEnum.SECURITY_APPS.SECURITY_APP_MDE, Nothing, True, Me.Errors)
+            Return Lizenz
         End Function
+
+        ''' <summary>The licence answer Initialize kept: without it Prepare and Execute refuse with the licence error.</summary>
+        Public ReadOnly Property Lizenz As Boolean
 
         Private Function Abfrage(sql As String) As SqlCommand
             Dim con = Mandant.MainDevice.GenericConnection
@@ -60,8 +64,12 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Return result
         End Function
 
-        ''' <summary>Computes the transfer proposal per source bin; GetStatusText tells its size.</summary>
         Public Sub Prepare()
+            If MdeBuildBase.Lizenziert(Lizenz, Errors) Then VorschlagBerechnen()
+        End Sub
+
+        ''' <summary>Computes the transfer proposal per source bin; GetStatusText tells its size.</summary>
+        Public Sub VorschlagBerechnen()
             _vorschlag = New List(Of SollPosition)
             Dim offen As Dictionary(Of String, Decimal) = Nothing
             If MitDispoEinkauf Then
@@ -89,8 +97,12 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Return _vorschlag.Count & " Positionen, Menge " & _vorschlag.Sum(Function(p) p.Menge).ToString("0.####") & " umlagern"
         End Function
 
-        ''' <summary>Writes the proposal as one MDE target document (nothing when the proposal is empty).</summary>
         Public Sub Execute()
+            If MdeBuildBase.Lizenziert(Lizenz, Errors) Then SollbelegeSchreiben()
+        End Sub
+
+        ''' <summary>Writes the proposal as one MDE target document (nothing when the proposal is empty).</summary>
+        Public Sub SollbelegeSchreiben()
             If _vorschlag.Count = 0 Then Return
             MdeSollbelegSchreiber.Schreiben(Mandant, ConnectionId, MdeBelegart, Lagerbewegungsart, Quellbereich & " > " & Zielbereich, _zielPlatz, _vorschlag, MdeProtokoll, MdeSollBelege)
             MdeProtokoll.Save()

@@ -33,10 +33,14 @@ Public Class KommLagerTests
 
     Private Const SollZeilen As String = "SELECT p.Artikelnummer + ':' + CONVERT(nvarchar(20), CONVERT(int, p.MengeBasis)) + ':' + CONVERT(nvarchar(20), ISNULL(p.LagerplatzID, 0)) + '>' + CONVERT(nvarchar(20), ISNULL(p.ZielLPKennung, 0)) AS Zeile FROM abaMdeBelegePositionen p JOIN abaMdeBelege b ON b.MachineID = p.MachineID AND b.SessionID = p.SessionID AND b.MdeBelID = p.MdeBelID WHERE b.MdeBelegKennzeichen = @p0"
 
+    ' The jobs behind the facades: their work runs behind the refused licence.
+    Private ReadOnly Fuellung As New belnetor.OfficeLine.Wawi.MDE.MdeKommLagerFuellen()
+    Private ReadOnly Umlagerung As New belnetor.OfficeLine.Wawi.MDE.MdeKommLagerUmlagerungsBelege()
+
     Private Function Fuellen() As MdeKommLagerFuellen
         Ausfuehren("INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, IstKommissionierung) VALUES ('KO', 'Kommissionierung', -1)")
         Ausfuehren("INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, IstLagerUmbuchung) VALUES ('NF', 'Nachfüllen', -1)")
-        Dim job As New MdeKommLagerFuellen()
+        Dim job As New MdeKommLagerFuellen(Fuellung)
         Assert.False(job.bInitialize(Man, New Sagede.OfficeLine.Wawi.Basic.Interop90.AbfMessage(New Sagede.OfficeLine.Wawi.Basic.Message()), New Sagede.OfficeLine.Interop90.ErrorCollection()))
         job.sMdeBelegart = "NF"
         job.sMdeQuellbelegarten = "KO"
@@ -54,9 +58,9 @@ Public Class KommLagerTests
         job.lZiellagerplatzID = 10
 
         Assert.True(job.bValidate())
-        job.Prepare()
+        Fuellung.VorschlagBerechnen()
         Assert.StartsWith("1 Artikel", job.sGetStatusText())
-        job.Execute()
+        Fuellung.SollbelegeSchreiben()
 
         Assert.Equal("A100:7:20>10", Zeilen("NF"))
         Assert.Equal(1, job.oMdeSollBelege.Count)
@@ -82,8 +86,8 @@ Public Class KommLagerTests
         job.bKomSollbelege = True
 
         Assert.True(job.bValidate())
-        job.Prepare()
-        job.Execute()
+        Fuellung.VorschlagBerechnen()
+        Fuellung.SollbelegeSchreiben()
 
         Assert.Equal("A100:50:20>11 B200:3:20>12", Zeilen("NF"))
         Assert.Equal(2, CInt(Wert("SELECT COUNT(*) FROM abaMdeBelege WHERE MdeBelegKennzeichen = 'NF'")))
@@ -102,7 +106,7 @@ Public Class KommLagerTests
     Private Function Umlagern(mitDispo As Boolean) As MdeUmlagerungsBelege
         Ausfuehren("INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, IstLagerUmbuchung) VALUES ('UL', 'Umlagerung', -1)")
         Lager("20:WE 21:WE 30:HL 31:HL", "A100@20=40", "A100@21=15", "B200@21=5", "A100@31=10", "C300@30=3")
-        Dim job As New MdeUmlagerungsBelege()
+        Dim job As New MdeUmlagerungsBelege(Umlagerung)
         Assert.False(job.bInitialize(Man, New Sagede.OfficeLine.Wawi.Basic.Interop90.AbfMessage(New Sagede.OfficeLine.Wawi.Basic.Message()), New Sagede.OfficeLine.Interop90.ErrorCollection()))
         job.sMdeBelegart = "UL"
         job.sQuellbereich = "WE"
@@ -118,8 +122,8 @@ Public Class KommLagerTests
         Dim job = Umlagern(False)
 
         Assert.True(job.bValidate())
-        job.Prepare()
-        job.Execute()
+        Umlagerung.VorschlagBerechnen()
+        Umlagerung.SollbelegeSchreiben()
 
         Assert.Equal("A100:15:21>30 A100:40:20>30 B200:5:21>30", Zeilen("UL"))
         Assert.Equal("WE > HL", CStr(Wert("SELECT Matchcode FROM abaMdeBelege WHERE MdeBelegKennzeichen = 'UL'")))
@@ -133,10 +137,32 @@ Public Class KommLagerTests
         Ausfuehren("INSERT INTO KHKDispoStapel (Mandant, DispoStapelPosId, Artikelnummer, MengeBasis, Bedarfstermin) VALUES (1, 3, 'C300', 2, '2026-12-18')")
 
         Assert.True(job.bValidate())
-        job.Prepare()
-        job.Execute()
+        Umlagerung.VorschlagBerechnen()
+        Umlagerung.SollbelegeSchreiben()
 
         Assert.Equal("A100:35:20>30", Zeilen("UL"))
+    End Sub
+
+    <Fact>
+    Public Sub RefusedLicenceStopsRefillAndTransferAndKeepsOpenRefills()
+        Dim transfer = Umlagern(False)
+        Dim job = Fuellen()
+        Soll(1, "KO", 0, "A100 8")
+        Soll(9, "NF", 0, "A100 1")
+        job.lZiellagerplatzID = 30
+        job.bSollbelegeLoeschen = True
+
+        job.Prepare()
+        transfer.Prepare()
+        Assert.StartsWith("0 Artikel", job.sGetStatusText())
+        Assert.StartsWith("0 Positionen", transfer.sGetStatusText())
+        job.Execute()
+        transfer.Execute()
+
+        Assert.Equal("A100:1:0>0", Zeilen("NF"))
+        Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM abaMdeBelege WHERE MdeBelegKennzeichen = 'UL'")))
+        Assert.Contains("keine Lizenz", Fuellung.Errors.GetDescriptionSummary())
+        Assert.Contains("keine Lizenz", Umlagerung.Errors.GetDescriptionSummary())
     End Sub
 
 End Class

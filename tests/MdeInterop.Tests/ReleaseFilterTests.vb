@@ -42,7 +42,7 @@ Public Class ReleaseFilterTests
         Beleg(1006, "MDE01", "VL", "D20000", "", "C300")
         conv.oFilter.Add("Empfaenger", "D10000")
 
-        Assert.True(conv.bBelegFreigabeAbf("", belteBex.MDE_BELEGFREIGABE_POS_MODES.MDE_BELEGFREIGABE_POS_ALLE, "", True, "MDE01"))
+        Assert.True(conv.GetRealObject().BelegeFreigeben("", belteBex.MDE_BELEGFREIGABE_POS_MODES.MDE_BELEGFREIGABE_POS_ALLE, "", True, "MDE01"))
 
         Assert.Equal(1, CInt(Wert("SELECT COUNT(*) FROM KHKVKBelege")))
         Assert.Equal(2, CInt(Wert("SELECT COUNT(*) FROM KHKVKBelegePositionen")))
@@ -55,13 +55,25 @@ Public Class ReleaseFilterTests
     End Sub
 
     <Fact>
+    Public Sub RefusedLicenceStopsTheReleaseAndNothingIsBuilt()
+        Dim conv = Converter()
+        Beleg(1001, "MDE01", "VL", "D10000", "", "A100")
+
+        Assert.False(conv.bBelegFreigabeAbf("", belteBex.MDE_BELEGFREIGABE_POS_MODES.MDE_BELEGFREIGABE_POS_ALLE, "", True, ""))
+
+        Assert.False(Verarbeitet(1001))
+        Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM KHKVKBelege")))
+        Assert.Contains("keine Lizenz", conv.GetRealObject().Errors.GetDescriptionSummary())
+    End Sub
+
+    <Fact>
     Public Sub IdListPicksOnlyListedOpenDocumentsAndPositionChoiceKeepsListedLines()
         Dim conv = Converter()
         Beleg(1001, "MDE01", "VL", "D10000", "", "A100")
         Beleg(1002, "MDE02", "VL", "D10000", "", "A100", "B200", "C300")
         Beleg(1003, "MDE01", "VL", "D10000", "IstVerarbeitet=-1", "A100")
 
-        Assert.True(conv.bBelegFreigabeAbf("1002;1003", belteBex.MDE_BELEGFREIGABE_POS_MODES.MDE_BELEGFREIGABE_POS_AUSWAHL, "1,3", False, ""))
+        Assert.True(conv.GetRealObject().BelegeFreigeben("1002;1003", belteBex.MDE_BELEGFREIGABE_POS_MODES.MDE_BELEGFREIGABE_POS_AUSWAHL, "1,3", False, ""))
 
         Assert.False(Verarbeitet(1001))
         Assert.True(Verarbeitet(1002))
@@ -76,7 +88,7 @@ Public Class ReleaseFilterTests
         Beleg(1001, "MDE01", "VL", "D10000", "InBearbeitung=Kollege", "A100")
         Beleg(1002, "MDE01", "VL", "D10000", "", "A100")
 
-        Assert.False(conv.bBelegFreigabeAbf("", belteBex.MDE_BELEGFREIGABE_POS_MODES.MDE_BELEGFREIGABE_POS_ALLE, "", True, ""))
+        Assert.False(conv.GetRealObject().BelegeFreigeben("", belteBex.MDE_BELEGFREIGABE_POS_MODES.MDE_BELEGFREIGABE_POS_ALLE, "", True, ""))
 
         Assert.False(Verarbeitet(1001))
         Assert.True(Verarbeitet(1002))
@@ -89,7 +101,7 @@ Public Class ReleaseFilterTests
         Dim conv = Converter("LB")
         Beleg(1001, "MDE01", "LB", "", "", "A100")
 
-        Assert.False(conv.bBelegFreigabeAbf("", belteBex.MDE_BELEGFREIGABE_POS_MODES.MDE_BELEGFREIGABE_POS_ALLE, "", True, ""))
+        Assert.False(conv.GetRealObject().BelegeFreigeben("", belteBex.MDE_BELEGFREIGABE_POS_MODES.MDE_BELEGFREIGABE_POS_ALLE, "", True, ""))
 
         Assert.False(Verarbeitet(1001))
         Assert.Equal(0, CInt(Wert("SELECT COUNT(*) FROM KHKLagerplatzbuchungen")))
