@@ -3,8 +3,18 @@ Namespace belnetor.OfficeLine.Wawi.MDE
 
     Partial Public Class MdeBasicFunctions
 
+        ''' <summary>The add-on's folder: "Shared" under the Root of the newest version key of the ERP; "" without key or value.</summary>
         Public Shared Function MDEPfad(man As Sagede.OfficeLine.Engine.Mandant) As String
-            Throw New NotImplementedException()
+            Dim olKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Sage\Office Line")
+            If olKey Is Nothing Then Return ""
+            Dim version As String = Nothing
+            For Each s As String In olKey.GetSubKeyNames()
+                ' Version names are compared as decimals, as 036 picks the current version.
+                If version Is Nothing OrElse CDec(s) >= CDec(version) Then version = s
+            Next
+            If version Is Nothing Then Return ""
+            Dim root = CStr(olKey.OpenSubKey(version).GetValue("Root"))
+            Return If(String.IsNullOrEmpty(root), "", root & "\Shared")
         End Function
         Public Shared Function MDE_FUELLZEICHEN_TEXT(man As Sagede.OfficeLine.Engine.Mandant) As String
             Throw New NotImplementedException()

@@ -1,4 +1,4 @@
-Imports belnetor.OfficeLine.Wawi.MDE.Interop
+﻿Imports belnetor.OfficeLine.Wawi.MDE.Interop
 
 ''' <summary>
 ''' Helpers of the engine the facade hands on: accounts between the company's and the MDE format, recipients of
@@ -142,6 +142,20 @@ Public Class EngineFunctionTests
         helper.PrepareFrachtzettel()
         Assert.Equal(0, helper.lJobID)
         Assert.Equal(1, helper.oErrors.Count)
+    End Sub
+
+    <Fact>
+    Public Sub MdeFolderIsTheSharedFolderOfTheNewestErpVersionAndEmptyWithoutTheKey()
+        ' Mono keeps HKEY_LOCAL_MACHINE in files under this folder; nothing else here reads the registry.
+        Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", IO.Path.Combine(IO.Path.GetTempPath(), "mde-registry-" & Guid.NewGuid().ToString("N")))
+        Dim f As New MdeBasicFunctions()
+        Assert.Equal("", f.gsMDEPfad(Man))
+
+        Using ol = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Sage\Office Line")
+            ol.CreateSubKey("9.0").SetValue("Root", "/opt/ol90")
+            ol.CreateSubKey("10.0").SetValue("Root", "/opt/ol100")
+        End Using
+        Assert.Equal("/opt/ol100\Shared", f.gsMDEPfad(Man))
     End Sub
 
 End Class
