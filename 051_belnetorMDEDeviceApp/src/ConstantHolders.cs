@@ -2,7 +2,7 @@ using System;
 using System.Text;
 
 // Constant holders and small enums the app reads by name. Values stored in database columns are
-// listed in /work/team/mde-enums.md; message numbers are ids of abaSysMessages.
+// the numbers that 053's SQL scripts use; message numbers are ids of abaSysMessages.
 namespace belnetor.MDE.Device.App
 {
     /// <summary>Modes of a target document (Sollbeleg) as set on the document type.</summary>

@@ -3,9 +3,8 @@ using System;
 namespace belnetor.MDE.Device.App
 {
     /// <summary>
-    /// The app's enumerations. Values stored in database columns are listed in
-    /// /work/team/mde-enums.md (the SQL scripts use the same numbers). Message numbers are ids of
-    /// abaSysMessages. Modes that the code compares with short columns are constant holders.
+    /// The app's enumerations. Values stored in database columns are the numbers that 053's SQL
+    /// scripts use. Message numbers are ids of abaSysMessages (rows in 053's abaSync_Texte.sql). Modes that the code compares with short columns are constant holders.
     /// </summary>
     public class Enumerations
     {
@@ -200,7 +199,7 @@ namespace belnetor.MDE.Device.App
 
         public static class MDEMeldungen
         {
-            public const int RESERVIERUNGEN_SYNCHRONISIEREN = 0;
+            public const int RESERVIERUNGEN_SYNCHRONISIEREN = 5811;
         }
 
         public enum MDEMengeArten
@@ -255,7 +254,7 @@ namespace belnetor.MDE.Device.App
 
         public enum Messages
         {
-            AnzahlIstUngueltig = 0
+            AnzahlIstUngueltig = 5812
         }
 
         public static class MitPruefungBestandAufZielLager

@@ -4,7 +4,7 @@ namespace belnetor.MDE.Device.App
 {
     public partial class Messages
     {
-        /// <summary>Message numbers (abaSysMessages) the app names; listed in /work/team/mde-enums.md.</summary>
+        /// <summary>Message numbers (abaSysMessages, rows in 053's abaSync_Texte.sql) the app names.</summary>
         public static class MessagesEnum
         {
             public const int Mengenbestaetigung_keine_Null_erlaubt = 5800;

@@ -49,6 +49,7 @@ namespace MDESyncConfig
         private const string SQL_FILENAME_VALIDATE_SYNC = "SqlFiles\\abaSync_abaMdeBelegerfassungCE35.sql";
         private const string SQL_FILENAME_MDE_MESSAGES = "SqlFiles\\abaSync_Messages.sql";
         private const string SQL_FILENAME_MDE_STRINGS = "SqlFiles\\abaSync_Strings.sql";
+        private const string SQL_FILENAME_MDE_TEXTE = "SqlFiles\\abaSync_Texte.sql";
         private const string SQL_FILENAME_ABA_EIGENSCHAFTEN = "SqlFiles\\abaEigenschaften.sql";
         #endregion
 
@@ -616,10 +617,10 @@ namespace MDESyncConfig
                             // Tabellenversionierung:
                             sqlFile = SQL_FILENAME_VALIDATE_SYNC;
                             // The scripts run in a fixed order, and the first failure skips the
-                            // remaining scripts and the user grant for this database. Only the
-                            // versioning script is read as UTF-8. The others are read with the
-                            // system ANSI code page, so each file must be saved in the matching
-                            // encoding.
+                            // remaining scripts and the user grant for this database. The
+                            // versioning script and the texts are read as UTF-8. The others are read
+                            // with the system ANSI code page, so each file must be saved in the
+                            // matching encoding.
                             if (!ValidateDatabaseForSync(dbName, sqlFile, Encoding.UTF8))
                             {
                                 myErr = true;
@@ -639,6 +640,15 @@ namespace MDESyncConfig
                             // MDE-Strings:
                             sqlFile = SQL_FILENAME_MDE_STRINGS;
                             if (!ValidateDatabaseForSync(dbName, sqlFile, Encoding.Default))
+                            {
+                                myErr = true;
+                                System.Windows.Forms.MessageBox.Show(string.Format(MDESyncConfig.Properties.Resources.prepareDatabaseFailedScript, dbName, sqlFile, "").Replace("\\n", Environment.NewLine), this._appName);
+                                continue;
+                            }
+
+                            // German rows of the MDE texts and messages (UTF-8):
+                            sqlFile = SQL_FILENAME_MDE_TEXTE;
+                            if (!ValidateDatabaseForSync(dbName, sqlFile, Encoding.UTF8))
                             {
                                 myErr = true;
                                 System.Windows.Forms.MessageBox.Show(string.Format(MDESyncConfig.Properties.Resources.prepareDatabaseFailedScript, dbName, sqlFile, "").Replace("\\n", Environment.NewLine), this._appName);

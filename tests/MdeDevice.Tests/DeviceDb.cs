@@ -1,6 +1,7 @@
 using System;
 using System.Data.SqlServerCe;
 using System.IO;
+using System.Text.RegularExpressions;
 
 namespace MdeDevice.Tests
 {
@@ -21,17 +22,17 @@ namespace MdeDevice.Tests
 
         public string Path { get; private set; }
 
-        /// <summary>Creates a local database file from a script of Data/ (statements end with ';').</summary>
-        public string CreateDatabase(string fileName, string script)
+        /// <summary>Creates a local database file from scripts of Data/ (statements end with ';' at the end of a line).</summary>
+        public string CreateDatabase(string fileName, params string[] scripts)
         {
             string file = System.IO.Path.Combine(Path, fileName);
             string connection = "Data Source=" + file;
             using (SqlCeEngine engine = new SqlCeEngine(connection)) engine.CreateDatabase();
-            string sql = File.ReadAllText(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(typeof(DeviceFolder).Assembly.Location), "Data", script));
             using (SqlCeConnection con = new SqlCeConnection(connection))
             {
                 con.Open();
-                foreach (string statement in sql.Split(';'))
+                foreach (string script in scripts)
+                foreach (string statement in Regex.Split(File.ReadAllText(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(typeof(DeviceFolder).Assembly.Location), "Data", script)), @";\s*$", RegexOptions.Multiline))
                 {
                     string text = string.Join("\n", Array.FindAll(statement.Split('\n'), l => !l.TrimStart().StartsWith("--"))).Trim();
                     if (text.Length == 0) continue;

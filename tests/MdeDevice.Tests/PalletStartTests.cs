@@ -27,7 +27,7 @@ namespace MdeDevice.Tests
                         + " VALUES ('WK', 'Kommissionierung', -1, 2, 1, -1, 0, -1, 0, 99, 100000, 1), ('WA', 'Warenausgang', -1, 2, 2, -1, 0, -1, 0, 99, 100000, 0)", con).ExecuteNonQuery();
                 }
                 new belnetor.MDE.SqlCeTools.DbManager().GenerateSqlCeDB(folder.Path, "DEV", cs, false);
-                folder.CreateDatabase("Resources35.sdf", "Resources35.sql");
+                folder.CreateDatabase("Resources35.sdf", "Resources35.sql", "../SqlFiles/abaSync_Texte.sql");
                 Konfigurator konfigurator = new Konfigurator();
                 konfigurator.DataBasePath = Path.Combine(folder.Path, "DEV.sdf");
                 konfigurator.Settings.Online = false;

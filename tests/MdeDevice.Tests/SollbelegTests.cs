@@ -44,7 +44,7 @@ namespace MdeDevice.Tests
         internal static DBManager Device(DeviceFolder folder, Server server, string cs)
         {
             new belnetor.MDE.SqlCeTools.DbManager().GenerateSqlCeDB(folder.Path, "DEV", cs, false);
-            folder.CreateDatabase("Resources35.sdf", "Resources35.sql");
+            folder.CreateDatabase("Resources35.sdf", "Resources35.sql", "../SqlFiles/abaSync_Texte.sql");
             Konfigurator konfigurator = new Konfigurator();
             konfigurator.DataBasePath = Path.Combine(folder.Path, "DEV.sdf");
             konfigurator.Server = "127.0.0.1," + server.Port;

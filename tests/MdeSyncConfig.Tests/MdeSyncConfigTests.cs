@@ -80,6 +80,8 @@ namespace MdeSyncConfig.Tests
                     Assert.Subset(tables.ToHashSet(), new[] { "abaSysSyncTables", "abaMdeBrowser", "abaMdeBrowserFields", "abaSysMessages", "abaSysStrings", "abaEigenschaften" }.ToHashSet());
                     Assert.Contains("abaGetInsertsSQLite", install.Names(db, "SELECT name FROM sys.objects"));
                     Assert.Equal(new[] { "abaEigenschaften", "abaSysMessages", "abaSysStrings" }, install.Names(db, "SELECT article FROM abaSysSyncTables WHERE app = 'mde' ORDER BY article"));
+                    // the app's German texts and messages, replaced on the second run
+                    Assert.Equal(new[] { "Anmelden" }, install.Names(db, "SELECT String FROM abaSysStrings WHERE ID = 604 AND Language = 'Deutsch'"));
                 }
                 Assert.DoesNotContain("abaSysMessages", install.Names("MDEGlobal", "SELECT name FROM sys.tables"));
             }

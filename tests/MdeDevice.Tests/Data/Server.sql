@@ -32,10 +32,6 @@ INSERT INTO abaAiSchemaDetails (AiSchemaID, AI, Bezeichnung, Kurzbezeichnung, Be
 INSERT INTO abaAiSchemaDetails (AiSchemaID, AI, Bezeichnung, Kurzbezeichnung, BezeichnerLaenge, Datenlaenge, VariableDatenlaenge) VALUES (1, '37', 'Menge', 'MENGE', 2, 8, -1)
 INSERT INTO abaAiSchemaDetails (AiSchemaID, AI, Bezeichnung, Kurzbezeichnung, BezeichnerLaenge, PlatzhalterLaenge, AnbruchLaenge, Datenlaenge, VariableDatenlaenge) VALUES (1, '310', 'Nettogewicht kg', 'NETTO', 3, 1, 0, 6, 0)
 INSERT INTO KHKArtikelVarianten (Mandant, Artikelnummer, AuspraegungID, EANNummer) VALUES (1, 'B200', 0, '04000000000002')
--- the save question as the device reads it from the synced messages (an activity event of the document when shown)
-INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5079, 'Deutsch', 'Beleg speichern?', 4, 32, 0)
--- a new batch entered in the batch form: the form goes on only on Yes
-INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5069, 'Deutsch', '''{0}'' ist nicht vorhanden! Diese Charge wird für Artikel ''{1}'' neu angelegt.', 4, 32, 0)
 -- production: a PPS time capture document type (ZeitErfassungModus: the type opens the time capture, no document),
 -- employees (Meier is preselected for device user Lager1), production order 4711 with work step AG10 on line 1, a standstill reason
 INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, AnzeigeIndex, Bestandswirkung, MengeArt, IstOhneEmpfaenger, IstSollBeleg, IstPPS, ZeitErfassungModus)
@@ -62,8 +58,6 @@ INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, Aktiv, AnzeigeGruppe, An
 INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit)
     VALUES (1, 'T120', 'Tisch 120', 'Stk', 'Stk', 'Stk', 'Stk')
 INSERT INTO KHKArtikelStueckliste (Mandant, Stueckliste, Element, AuspraegungID, Menge, Sortierung) VALUES (1, 'T120', 'A100', 0, 4, 1)
-INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5302, 'Deutsch', 'Die Ressourcen sind noch nicht vollständig erfasst. Trotzdem buchen?', 4, 32, 0)
-INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5049, 'Deutsch', 'Artikel ''{0}'': Menge {1} ist größer als {2}. Trotzdem übernehmen?', 4, 32, 0)
 -- target documents: a goods receipt against a target document chosen offline from the device database (ScanModus 3),
 -- the same chosen live on the server with the document locked (ScanModus 1, lock mode 1),
 -- and a goods receipt that asks for its supplier (purchase document with recipient)
@@ -90,8 +84,6 @@ INSERT INTO abaMdeBrowserFields (ID, [INDEX], FieldName, Caption, ColumnWidth) V
 -- the offline target type refuses more than a target position's maximum (tolerance check 1)
 UPDATE abaMDEBelegarten SET ToleranzPruefung = 1 WHERE Kennzeichen = 'WES'
 UPDATE abaMdeBelegePositionen SET MengeBasisMax = MengeBasis WHERE MachineID = 'ERP' AND MdeBelID = 9001
--- a target document chosen live that has a live document in progress: continue it (Yes), start a new one (No) or cancel
-INSERT INTO abaSysMessages (ID, Language, Message, Type, Icon, [Default]) VALUES (5329, 'Deutsch', 'Zu ''{0}'' gibt es einen Beleg in Bearbeitung. Fortsetzen?', 3, 32, 0)
 -- an article with serial-number duty (Nachweispflicht 1): its scan opens the serial-number form
 INSERT INTO KHKArtikel (Mandant, Artikelnummer, Bezeichnung1, Lagermengeneinheit, Basismengeneinheit, Verkaufsmengeneinheit, Verpackungsmengeneinheit, Nachweispflicht)
     VALUES (1, 'S300', 'Akkuschrauber', 'Stk', 'Stk', 'Stk', 'Stk', 1)
