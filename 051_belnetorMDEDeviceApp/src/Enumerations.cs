@@ -4,7 +4,8 @@ namespace belnetor.MDE.Device.App
 {
     /// <summary>
     /// The app's enumerations. Values stored in database columns are the numbers that 053's SQL
-    /// scripts use. Message numbers are ids of abaSysMessages (rows in 053's abaSync_Texte.sql). Modes that the code compares with short columns are constant holders.
+    /// scripts use. Message numbers are ids of abaSysMessages (rows in 053's abaSync_Texte.sql).
+    /// Modes that the code compares with short columns are constant holders.
     /// </summary>
     public class Enumerations
     {

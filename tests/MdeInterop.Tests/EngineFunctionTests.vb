@@ -1,4 +1,4 @@
-﻿Imports belnetor.OfficeLine.Wawi.MDE.Interop
+Imports belnetor.OfficeLine.Wawi.MDE.Interop
 
 ''' <summary>
 ''' Helpers of the engine the facade hands on: accounts between the company's and the MDE format, recipients of
