@@ -68,6 +68,7 @@ namespace belnetor.App.Server.Domain.Reflection
             var fi = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location);
             fi = Path.Combine(fi, "plugins");
             // Only direct subfolders of "plugins" are returned.
+            if (!Directory.Exists(fi)) return new List<string>();
             return Directory.GetDirectories(fi).ToList();
         }
         public static List<string> GetOlPaths()
