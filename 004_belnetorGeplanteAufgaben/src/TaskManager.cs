@@ -74,6 +74,8 @@ namespace belnetor.GeplanteAufgaben
                 // connection is loaded again.
                 System.Threading.Tasks.Task unloadTasks = new System.Threading.Tasks.Task(() =>
                 {
+                    lock (_processingPipelines)
+                    {
                     foreach (TaskProcessingPipeline pipeline in _processingPipelines.Values)
                     {
                         pipeline.StopConsumer();
@@ -81,6 +83,7 @@ namespace belnetor.GeplanteAufgaben
 
                     _processingPipelines.Clear();
                     _tasks.Clear();
+                    }
                     ConnectionsManager.Instance.DataConnections.Values.ToList().ForEach((conn) => loadTasks(conn));
                 });
                 unloadTasks.Start();
@@ -110,13 +113,17 @@ namespace belnetor.GeplanteAufgaben
             
             // A manual enqueue only uses an existing pipeline and never creates one. Without one,
             // it just logs a warning.
+            TaskProcessingPipeline pipeline;
+            lock (_processingPipelines)
+            {
             if (!_processingPipelines.ContainsKey(key))
             {
                 logger.Warn($"Enqueue Task failed! Connection {key} not defined");
                 return;
             }
 
-            TaskProcessingPipeline pipeline = _processingPipelines[key];
+            pipeline = _processingPipelines[key];
+            }
             pipeline.EnqueueTask(task);
         }
         public void AddTask(Task task)
@@ -132,14 +139,16 @@ namespace belnetor.GeplanteAufgaben
             {
                 logger.Info("Remove Existing Task Connection: " + oldTask.ConnectionName + " TaskName: " + oldTask.Name);
                 task.StatusPipeline = oldTask.StatusPipeline;
-                tasks.Remove(oldTask);
+                lock (tasks)
+                    tasks.Remove(oldTask);
             }
 
             // The due time is recalculated before saving and before the scheduler can see the task
             // in the list.
             task.CalculateExecutionDate();
             TaskData.Save(conn.GetDbConnection(), task);            
-            tasks.Add(task);
+            lock (tasks)
+                tasks.Add(task);
             logger.Info("Added Task Connection: " + task.ConnectionName + " TaskName: " + task.Name);
         }
         public void DeleteTask(string connName, string name)
@@ -147,7 +156,9 @@ namespace belnetor.GeplanteAufgaben
             Task toDelete = getTask(connName, name);
             if (toDelete == null)
                 return;
-            GetTasks(connName).Remove(toDelete);
+            List<Task> tasks = GetTasks(connName);
+            lock (tasks)
+                tasks.Remove(toDelete);
             DataConnection conn = getDataConnection(connName);
             TaskData.Delete(conn.GetDbConnection(), name, conn.ManId);
         }
@@ -165,7 +176,10 @@ namespace belnetor.GeplanteAufgaben
         {
             foreach (List<Task> tasks in _tasks.Values)
             {
-                var enabledTasks = tasks.Where(t => t.IstAktiv && t.NextExecutionDate <= DateTime.Now);
+                List<Task> snapshot;
+                lock (tasks)
+                    snapshot = tasks.ToList();
+                var enabledTasks = snapshot.Where(t => t.IstAktiv && t.NextExecutionDate <= DateTime.Now);
                 foreach(var task in enabledTasks)
                 {
                     // The daily window runs from the time of day of StartDatum to
@@ -213,6 +227,10 @@ namespace belnetor.GeplanteAufgaben
         }
         private void unloadConnectionTasks(string connName)
         {
+            List<Task> removedTasks;
+            lock (_processingPipelines)
+            {
+            _tasks.TryRemove(connName, out removedTasks);
             // The pipelines are copied with ToList first, so removing entries inside the loop does
             // not change the collection being enumerated.
             IEnumerable<TaskProcessingPipeline> pipelines = _processingPipelines.Values.ToList().Where(j => j.ConnectionName == connName);
@@ -220,6 +238,7 @@ namespace belnetor.GeplanteAufgaben
             {
                 pipline.StopConsumer();
                 _processingPipelines.Remove(pipline.CollectionKey);
+            }
             }
         }
         private TaskProcessingPipeline GetPipeline(Task task)
@@ -229,6 +248,10 @@ namespace belnetor.GeplanteAufgaben
 
             // Pipelines are created on first use, one per connection and pipeline name. Their
             // events are forwarded and the consumer is started before the pipeline is returned.
+            lock (_processingPipelines)
+            {
+            if (!_tasks.ContainsKey(task.ConnectionName))
+                return null;
             if (_processingPipelines.ContainsKey(key))
                 return _processingPipelines[key];
 
@@ -252,6 +275,7 @@ namespace belnetor.GeplanteAufgaben
             };
             pipeline.StartConsumer();
             return pipeline;
+            }
         }
         private void stopPipelines(string connectionName)
         {
