@@ -108,13 +108,14 @@ namespace belnetor.GeplanteAufgaben
         {
             _cancelationTokenSource = new CancellationTokenSource();
             _consumerTask = System.Threading.Tasks.Task.Factory.StartNew(() => Consumer(_cancelationTokenSource.Token)).ContinueWith(tsk => { 
+                if (!tsk.IsFaulted) return;
                 AggregateException exs = tsk.Exception.Flatten();
 
                 // Only a client instantiation failure is reported; other faults ending the
                 // consumer are not raised.
                 if (exs.InnerException is MandantInstantinateException) TaskExecutionFatalFailure?.Invoke(exs.InnerException);
 
-            }, TaskContinuationOptions.OnlyOnFaulted);
+            }, TaskContinuationOptions.None);
         }
 
         /// <summary>
