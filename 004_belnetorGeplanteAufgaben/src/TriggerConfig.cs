@@ -140,9 +140,9 @@ namespace belnetor.GeplanteAufgaben {
 			// and minute.
 			if (EndDate.HasValue) {
 				TimeSpan ts = nextExecution.TimeOfDay;
-				// A time of day already past today is moved to now, which also changes the date to
-				// today.
-				if (ts < DateTime.Now.TimeOfDay)
+				// A time of day already past, on today or an earlier day, is moved to now, which also
+				// changes the date to today.
+				if (nextExecution.Date <= DateTime.Now.Date && ts < DateTime.Now.TimeOfDay)
 					nextExecution = DateTime.Now;
 				DateTime securityEndDate = new DateTime(nextExecution.Year, nextExecution.Month, nextExecution.Day, EndDate.Value.Hour, EndDate.Value.Minute, 0);
 				if (securityEndDate < nextExecution) {
