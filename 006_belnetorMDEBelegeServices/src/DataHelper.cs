@@ -70,6 +70,11 @@ namespace belnetor.MDE.BelegeServices
 
             alias = Path.Combine(folderPath, machineID + ".sdf");
 
+            if (!isInsideFolder(folderPath, alias))
+            {
+                return string.Empty;
+            }
+
             if (File.Exists(alias))
             {
                 File.Delete(alias);
@@ -448,7 +453,9 @@ namespace belnetor.MDE.BelegeServices
 
             parseConnectionString(MDEDatenbankConnectionString, out string1, out catalog, out string2, out string3);
 
-            connectionString = MDEDatenbankConnectionString.Replace(catalog, database);
+            var csb = new SqlConnectionStringBuilder(MDEDatenbankConnectionString);
+            csb.InitialCatalog = database;
+            connectionString = csb.ConnectionString;
             if (_htConnctionsString == null)
             {
                 _htConnctionsString = new Hashtable();
@@ -516,6 +523,14 @@ namespace belnetor.MDE.BelegeServices
                 EventLog.WriteEntry("belnetor MDE Synchronisationsdienst", e.Message + "\n" + e.StackTrace, EventLogEntryType.Error);
                 ds = null;
             }
+            finally
+            {
+                if (con.State == ConnectionState.Open)
+                {
+                    con.Close();
+                }
+                con.Dispose();
+            }
 
             return ds;
         }
@@ -558,6 +573,14 @@ namespace belnetor.MDE.BelegeServices
 
                 Tools.LogSave(sql + "\n" + msg);
                 EventLog.WriteEntry("belnetor MDE Synchronisationsdienst", e.Message + "\n" + e.StackTrace, EventLogEntryType.Error);
+            }
+            finally
+            {
+                if (con.State == ConnectionState.Open)
+                {
+                    con.Close();
+                }
+                con.Dispose();
             }
 
             return rowsAffected;
