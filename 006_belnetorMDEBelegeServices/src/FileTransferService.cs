@@ -38,7 +38,7 @@ namespace belnetor.MDE.BelegeServices
             {
                 Directory.CreateDirectory(filePath + "\\IN");
             }
-            string targetPath = Path.Combine(filePath, fileName);
+            string targetPath = Path.Combine(filePath + "\\IN", fileName);
             using (fileStream = new FileStream(targetPath, FileMode.Create,
                                 FileAccess.Write, FileShare.None))
             {
