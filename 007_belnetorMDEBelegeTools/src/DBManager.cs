@@ -405,7 +405,7 @@ namespace belnetor.MDE.BelegeTools
             {
                 // SCOPE_IDENTITY must run on the same connection and transaction as the insert to
                 // see its identity.
-                IdNew = (int)ExecuteScalar(tranDbTransaction, "SELECT SCOPE_IDENTITY()");
+                IdNew = Convert.ToInt32(ExecuteScalar(tranDbTransaction, "SELECT SCOPE_IDENTITY()"));
             }
             catch (Exception ex)
             {
