@@ -21,19 +21,25 @@ namespace belnetor.Mde.Host
 
     private void SaveLastActivity(MdeActivityDto activityItem)
     {
-      if (!_lastActivities.ContainsKey(activityItem.mdeDevice))
+      lock (_lastActivities)
       {
-        _lastActivities.Add(activityItem.mdeDevice, activityItem);
-      }
-      else
-      {
-        _lastActivities[activityItem.mdeDevice] = activityItem;
+        if (!_lastActivities.ContainsKey(activityItem.mdeDevice))
+        {
+          _lastActivities.Add(activityItem.mdeDevice, activityItem);
+        }
+        else
+        {
+          _lastActivities[activityItem.mdeDevice] = activityItem;
+        }
       }
     }
 
     public MdeActivityDto LastActivity(string mdeDevice)
     {
-      if (_lastActivities.ContainsKey(mdeDevice)) return _lastActivities[mdeDevice];
+      lock (_lastActivities)
+      {
+        if (_lastActivities.ContainsKey(mdeDevice)) return _lastActivities[mdeDevice];
+      }
       return new MdeActivityDto { mdeDevice = mdeDevice, eventType = MdeActivityEventType.noActivitySinceStart,
         activityEvent = new MdeActivityEventDto()};
     }
