@@ -22,8 +22,9 @@ namespace belnetor.MDE.Shared
             {
                 try
                 {
-                    // A file that fails to load, or whose types cannot all be loaded, makes the
-                    // exception propagate and aborts the whole scan.
+                    // A file that is not an assembly is skipped. A file that otherwise fails to load,
+                    // or whose types cannot all be loaded, makes the exception propagate and aborts
+                    // the whole scan.
                     var dll = Assembly.LoadFrom( file );
                     foreach ( var element in from t in dll.GetTypes( )
                                              where t.Name.Contains( nameContains )
@@ -33,6 +34,10 @@ namespace belnetor.MDE.Shared
                     {
                         result.Add( element );
                     }
+                }
+                catch ( BadImageFormatException )
+                {
+                    continue;
                 }
                 catch ( Exception )
                 {
