@@ -170,7 +170,7 @@ namespace belnetor.MDE.SqlCeTools
         /// <summary>
         /// Copies every 'mde' row of abaSysSyncTables in id order inside one Compact transaction.
         /// One failing statement rolls back all tables. The failure is then logged with the current
-        /// table and filter, and the rows counted so far are still returned.
+        /// table and filter, and 0 is returned.
         /// </summary>
         private long CopyData(string path, string fileName, bool isOnline)
         {            
@@ -256,6 +256,7 @@ namespace belnetor.MDE.SqlCeTools
             {
                 Log.Save("CopyData\r\n" + ex.Message + "\r\ntable -> '" + tableName + "'\r\nfilterclause -> '" + whereClause
                 + "'\r\nTransaction.Rollback()");
+                rows = 0;
                 t.Rollback();
             }
             finally
