@@ -129,6 +129,7 @@ namespace belnetor.MDE.SQLiteTools
       {
         _connection.Close();
         _connection.Dispose();
+        _connection = null;
       }
     }
 
@@ -234,7 +235,7 @@ namespace belnetor.MDE.SQLiteTools
         queryGetTables = "SELECT [article], [join_filterclause], [filterclauseOffline] as filterclause, [is_optional_article], sys.tables.object_id FROM [abaSysSyncTables] LEFT JOIN sys.tables ON (abaSysSyncTables.article = sys.tables.name) WHERE app = 'mde' order by abaSysSyncTables.id";
 
       //Update journal mode pragma
-      executeNonQuerySQLite("PRAGMA journal_mode = OFF;");
+      executeNonQuerySQLite("PRAGMA journal_mode = MEMORY;");
 
       SQLiteTransaction transaction = _connectionSQlite.BeginTransaction();
 
@@ -269,7 +270,7 @@ namespace belnetor.MDE.SQLiteTools
           // The join clause is only prepended when there is a filter, so a join on its own is
           // never sent.
           if (!string.IsNullOrEmpty(queryFilter))
-            queryFilter = queryJoin + " " + queryFilter;
+            queryFilter = queryJoin.Replace("'", "''") + " " + queryFilter;
 
           string query = "exec abaGetInsertsSQLite '" + tableName.Replace("'", "''") + "','" + queryFilter + "'";
           using (SqlDataReader sqlDataReader = executeReader(query))
