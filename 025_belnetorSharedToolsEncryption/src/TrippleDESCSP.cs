@@ -20,7 +20,7 @@ namespace belnetor.Shared.Tools.Encryption
 					MemoryStream ms = new MemoryStream();
 					CryptoStream encStream = new CryptoStream(ms, 
 						new TripleDESCryptoServiceProvider().CreateEncryptor(Key, IV), CryptoStreamMode.Write);
-					byte[] plainbyte = new ASCIIEncoding().GetBytes(data);
+					byte[] plainbyte = new UTF8Encoding().GetBytes(data);
 					encStream.Write(plainbyte, 0, plainbyte.Length);
 					encStream.FlushFinalBlock();
 					byte[] cryptbyte = ms.ToArray();
@@ -57,7 +57,7 @@ namespace belnetor.Shared.Tools.Encryption
 						if(plainbyte[i-1] == 0) Trex --;
 					}
 					string result;
-					result = new ASCIIEncoding().GetString(plainbyte, 0, Trex);
+					result = new UTF8Encoding().GetString(plainbyte, 0, Trex);
 					return result;
 				}
 				catch(System.Security.Cryptography.CryptographicException)
