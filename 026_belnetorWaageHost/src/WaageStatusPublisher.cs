@@ -10,6 +10,7 @@ namespace belnetor.Waage.Host {
         WaageContextHolder _contextHolder;
         Dictionary<string, string> _waageClients;
         Dictionary<string, Waage.Core.Waage> _waagen;
+        readonly object _lock = new object();
         public WaageStatusPublisher(WaageContextHolder contextHolder) {
             _contextHolder = contextHolder;
             _waageClients = new Dictionary<string, string>();
@@ -17,6 +18,7 @@ namespace belnetor.Waage.Host {
         }
 
         public void AttachClient(string clientId, string connName, short manId, int waageId) {
+            lock (_lock) {
             var waageKey = $"{connName}:{manId}:{waageId}";
 
             // falls der client schon registriert ist aber auf einer anderen Waage,
@@ -39,9 +41,11 @@ namespace belnetor.Waage.Host {
             }
 
             _waageClients.Add(clientId, waageKey);
+            }
         }
 
         public void DeleteClient(string clientId) {
+            lock (_lock) {
             if (!_waageClients.ContainsKey(clientId))
                 return;
 
@@ -54,13 +58,16 @@ namespace belnetor.Waage.Host {
                 RemoveWaage(waageKey);
 
             _waageClients.Remove(clientId);
+            }
         }
 
         public string GetClientGroup(string clientId) {
+            lock (_lock) {
             if (!_waageClients.ContainsKey(clientId))
                 return "";
 
             return _waageClients[clientId];
+            }
         }
 
         private void RemoveWaage(string key) {
