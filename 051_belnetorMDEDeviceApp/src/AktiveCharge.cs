@@ -81,9 +81,9 @@ namespace belnetor.MDE.Device.App
             SqlCeDataReader myReader;
 
             //Query
-            string myQuery = "SELECT * FROM abaAktiveCharge WHERE " +
+            string myQuery = "SELECT * FROM abaAktiveChargen WHERE " +
             "Mandant = " + Mandant.ToString() + " " +
-            "AND Arbeitspaltz = " + Tools.Str2Sql(arbeitspaltz) + " " +
+            "AND Arbeitsplatz = " + Tools.Str2Sql(arbeitspaltz) + " " +
             "AND Artikelnummer = " + Tools.Str2Sql(artikelnummer) + " " +
             "AND EndeDatum = " + Tools.DateTime2SQl(endeDatum, "d", _dateFormat, true);
 
@@ -96,10 +96,10 @@ namespace belnetor.MDE.Device.App
                     // also trimmed.
                     if (myReader.Read())
                         InitAktiveCharge(
-                                (myReader["Arbeitspaltz"] == System.DBNull.Value ? string.Empty : (string)myReader["Arbeitspaltz"]),
+                                (myReader["Arbeitsplatz"] == System.DBNull.Value ? string.Empty : (string)myReader["Arbeitsplatz"]),
                                 (myReader["Artikelnummer"] == System.DBNull.Value ? string.Empty : (string)myReader["Artikelnummer"]),
                                 (myReader["BeginnDatum"] == System.DBNull.Value ? new DateTime() : (DateTime)myReader["BeginnDatum"]),
-                                (myReader["BeginBearbeiter"] == System.DBNull.Value ? string.Empty : (string)myReader["BeginBearbeiter"]),
+                                (myReader["BeginnBearbeiter"] == System.DBNull.Value ? string.Empty : (string)myReader["BeginnBearbeiter"]),
                                 (myReader["EndeDatum"] == System.DBNull.Value ? new DateTime() : (DateTime)myReader["EndeDatum"]),
                                 (myReader["EndeBearbeiter"] == System.DBNull.Value ? string.Empty : (string)myReader["EndeBearbeiter"]),
                                 (myReader["Charge"] == System.DBNull.Value ? string.Empty : myReader["Charge"].ToString().Trim()),
