@@ -152,6 +152,7 @@ namespace belnetor.MDE.Device.App
                 return dlgResult;
 
             selectedTerm = frmInputBox.ReturnValue;
+            this.Reset();
             // The empty check comes before the option buttons, so an empty entry always loads the
             // full list whichever option is chosen.
             if (selectedTerm == "")
