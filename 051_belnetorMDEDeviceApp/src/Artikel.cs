@@ -765,6 +765,7 @@ namespace belnetor.MDE.Device.App
                     if (dres != DialogResult.Cancel && Artikelnummer != "")
                     {
                         gefunden = true;
+                        selectedAuspraegungsID = AuspraegungID;
                         Cursor.Current = Cursors.WaitCursor;
                         dtArtikelDatensatz = GetArtikelDataTableByArtikelNummer(Artikelnummer);
                         Cursor.Current = Cursors.Default;
@@ -3141,14 +3142,11 @@ namespace belnetor.MDE.Device.App
             DataRow drLPbestand;
 
             {
-                // The match uses the DataTable index, which equals the list index only when no
-                // order batches were pre-sorted to the top. The first row with this batch number
-                // is selected.
-                for (int i = 0; dtLagerplatzbestaendeChargen.Rows.Count > i; i++)
+                // The match uses the list index, so order batches pre-sorted to the top are
+                // handled as well. The first row with this batch number is selected.
+                for (int i = 0; frmBestand.lstView.Items.Count > i; i++)
                 {
-                    drLPbestand = dtLagerplatzbestaendeChargen.Rows[i];
-
-                    if (drLPbestand["Charge"].ToString().Trim() == charge)
+                    if (frmBestand.lstView.Items[i].SubItems[2].Text == charge)
                     {
                         iSelected = i;
                         break;
