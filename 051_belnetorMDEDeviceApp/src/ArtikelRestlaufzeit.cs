@@ -24,6 +24,7 @@ namespace belnetor.MDE.Device.App
         public bool IsInitialize;
 
         private DBManager _dbManager;
+        private string _angefragteArtikelnummer = string.Empty;
 
         public ArtikelRestlaufzeit ( DBManager dbManager, short mandant, short restlaufzeitPruefen )
         {
@@ -50,6 +51,7 @@ namespace belnetor.MDE.Device.App
         {
             Reset();
             IsInitialize = false;
+            _angefragteArtikelnummer = artikelnummer;
             if (EigenschaftRestlaufzeitPruefen == 0)
             {
                 return;
@@ -134,7 +136,7 @@ namespace belnetor.MDE.Device.App
                 {
                     if (dtKunden.Rows.Count == 1)
                     {
-                        Artikelnummer = artikelnummer;
+                        Artikelnummer = artikelnummer == "*" ? _angefragteArtikelnummer : artikelnummer;
                         Kundengruppe = kundengruppe;
                         Kundennummer = kundennummer;
                         // NULL columns become 0, which for the mode is cast to
