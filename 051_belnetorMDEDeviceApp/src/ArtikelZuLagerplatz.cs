@@ -212,8 +212,8 @@ namespace belnetor.MDE.Device.App
             newFrm.lstView.CheckBoxes = false;
             newFrm.lstView.FullRowSelect = true;
             // The first column has width 0, so the article number is kept in Text but hidden. The
-            // remaining headers are offset against the sub-items getItem2ArtikelBestand adds,
-            // which start with the article number again.
+            // remaining headers match the sub-items getItem2ArtikelBestand adds, which start
+            // with the stock.
             newFrm.lstView.Columns.Add(headerArtikelnummer, 0, HorizontalAlignment.Left);
             newFrm.lstView.Columns.Add(headerBestand, -2, HorizontalAlignment.Left);            
             newFrm.lstView.Columns.Add(headerBezeichnung, -2, HorizontalAlignment.Left);
@@ -422,11 +422,15 @@ namespace belnetor.MDE.Device.App
             // it, so both calls are needed in this order.
             result.SetLagerPlatz(false, _lagerplatzID, _lagerplatzID, ref dummyLp);
             result.SetLagerPlatz(dummyLp);
-            // SetMenge may null result after the position was created, and the return below leaves
-            // that position in the document. The batch failure path further down, by contrast,
-            // deletes it explicitly.
+            // SetMenge may null result after the position was created, so that position is
+            // removed from the document before returning, as on the batch failure path below.
+            BelegPosition erzeugtePosition = result;
             SetMenge(drLagerbestand, khkArtikel, ref result);
-            if (result == null) { return result; }
+            if (result == null)
+            {
+                _session.aktuellerBeleg.DeleteBelegPosition(erzeugtePosition.Index);
+                return result;
+            }
             Cursor.Current = Cursors.WaitCursor;
             // Loads the batch stocks into khkArtikel.ArtikelLagerplatzbestaendeChargen, which
             // SetCharge reads below. It has to run before SetCharge.
@@ -779,14 +783,11 @@ namespace belnetor.MDE.Device.App
             }
             decimal mengeBasis = menge * mengeUmrechnung;
 
-            // mengeBasis is overwritten with menge rounded to the base decimal places, so the
-            // product computed on the line above is never used here. The check below therefore
-            // only compares menge with its own rounding. Example: Bestand 2.5 with
-            // DezimalstellenBasis 0 rounds to 3 (banker's rounding gives 2), the values differ and
-            // the position is dropped.
-            mengeBasis = decimal.Round(menge, preScaleBasisMenge);
+            // The converted base quantity is compared with its rounding to the base decimal
+            // places, so a stock that cannot be expressed in the base unit drops the position.
+            decimal mengeBasisGerundet = decimal.Round(mengeBasis, preScaleBasisMenge);
             // Menge wurde gerundet
-            if (menge != mengeBasis)
+            if (mengeBasis != mengeBasisGerundet)
             {
                 Messages.ZeigeMeldung(5157);
                 belPos = null;
@@ -1086,7 +1087,6 @@ namespace belnetor.MDE.Device.App
                 Bezeichnung = drArtikelCharge.IsNull("Bezeichnung1") ? "" : (string)drArtikelCharge["Bezeichnung1"];
 
                 result.Text = Artikelnummer;
-                result.SubItems.Add(Artikelnummer);
                 // With "G0" the decimal keeps its significant digits, so 2.50 is shown as 2.5.
                 result.SubItems.Add(Bestand.ToString("G0"));
                 result.SubItems.Add(Bezeichnung);
