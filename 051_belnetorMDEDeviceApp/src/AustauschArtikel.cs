@@ -201,7 +201,7 @@ namespace belnetor.MDE.Device.App
 
             "FROM " +
             "abaAustauschArtikel " +
-            " LEFT JOIN KHKArtikelVarianten  ON (abaAustauschArtikel.Mandant\t      = KHKArtikelVarianten.Mandant and abaAustauschArtikel.Artikelnummer =  KHKArtikelVarianten.Artikelnummer and abaAustauschArtikel.AuspraegungID =  KHKArtikelVarianten.AuspraegungID) " +
+            " LEFT JOIN KHKArtikelVarianten  ON (abaAustauschArtikel.Mandant\t      = KHKArtikelVarianten.Mandant and abaAustauschArtikel.AustauschArtikelnummer =  KHKArtikelVarianten.Artikelnummer and abaAustauschArtikel.AustauschAuspraegungID =  KHKArtikelVarianten.AuspraegungID) " +
             "INNER JOIN KHKArtikel  ON (abaAustauschArtikel.AustauschArtikelnummer =  KHKArtikel.Artikelnummer and abaAustauschArtikel.Mandant = KHKArtikel.Mandant) " +
             "LEFT JOIN KHKVariantenAuspraegungen  ON (KHKArtikelVarianten.AuspraegungID=KHKVariantenAuspraegungen.AuspraegungID AND KHKArtikelVarianten.Mandant=KHKVariantenAuspraegungen.Mandant) " +
             "LEFT JOIN  KHKVarianten  ON (KHKVarianten.Variante=KHKVariantenAuspraegungen.Variante AND KHKVarianten.Mandant=KHKVariantenAuspraegungen.Mandant) " +
