@@ -584,7 +584,7 @@ namespace belnetor.MDE.Device.App
 
         /// <summary>
         /// Resets every string field to empty so callers can test for empty instead of null. GRAI
-        /// is not touched here.
+        /// is reset to its default, so both of its strings are null again.
         /// </summary>
         private void DefaultInit()
         {
@@ -607,6 +607,7 @@ namespace belnetor.MDE.Device.App
             this.Bruttogewicht = string.Empty;
             this.Artikelnummer = string.Empty;
             this.Lager = string.Empty;
+            this.GRAI = new Data.GRAI();
         }
 
         #endregion
@@ -950,8 +951,8 @@ namespace belnetor.MDE.Device.App
         public struct Data
         {
             /// <summary>
-            /// Both strings stay null until an 8003 field is parsed, because DefaultInit does not
-            /// reset this struct.
+            /// Both strings stay null until an 8003 field is parsed, because DefaultInit resets
+            /// this struct to its default.
             /// </summary>
             public struct GRAI
             {
