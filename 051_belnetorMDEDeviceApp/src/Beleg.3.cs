@@ -137,10 +137,9 @@ namespace belnetor.MDE.Device.App
                             );
 
 
-                            // This cast has no null check, so a reference row with an empty
-                            // ReferenzBelPosID fails here and ends reference loading through the
-                            // catch below.
-                            int belPosRefId = (int)drBelPosRef["ReferenzBelPosID"];
+                            // A reference row with an empty ReferenzBelPosID is read as zero, as
+                            // above.
+                            int belPosRefId = drBelPosRef.IsNull("ReferenzBelPosID") ? 0 : (int)drBelPosRef["ReferenzBelPosID"];
                             //Paletten
                             dtBelegePositionenReferenzPal.DefaultView.RowFilter = 
                                 "SessionID=" + sessionId + " AND MdeBelID=" + mdeBelId + " AND MdeBelPosID=" + mdeBelPosId + " AND ReferenzBelPosID=" + belPosRefId;
@@ -229,7 +228,7 @@ namespace belnetor.MDE.Device.App
             catch (Exception ex)
             {
                 // Any error in the outer block yields null, which callers such as positionLaden
-                // dereference without a check.
+                // must check.
                 Messages.ZeigeMeldung(5332, ex.Message);
                 belPos = null;
             }
@@ -288,6 +287,11 @@ namespace belnetor.MDE.Device.App
                     // loaded.
                     IstPositionAufloesen = true;
                     BelegPosition belPos = positionLaden(drBelPos);
+                    if (belPos == null)
+                    {
+                        IstPositionAufloesen = false;
+                        continue;
+                    }
 
                     BelegPosition belegPos;
                     CopyValuesFromSollPosition(belPos, out belegPos);
@@ -319,6 +323,8 @@ namespace belnetor.MDE.Device.App
         private BelegPosition positionLaden(DataRow dr)
         {
             BelegPosition belPos = InitBelegPosition(dr);
+            if (belPos == null)
+                return null;
             belPos.Artikel.ReadArtikelKHKByArtikelNummer(belPos.Artikelnummer);
 
             // The variant from the position is applied only when the article read by number has
@@ -535,16 +541,19 @@ namespace belnetor.MDE.Device.App
             
 
             // Without positions the method returns before the count update and before
-            // IstGeschpeichert is set, and a self-opened transaction is neither committed nor
-            // disposed here.
+            // IstGeschpeichert is set, and a self-opened transaction is finished here.
             if (BelPosList == null )
             {
+                if (isTransNotNull)
+                    transaktionBeenden(t);
                 Tools.Metr.Close();
                 return;
             }
 
             if (BelPosList.Count == 0)
             {
+                if (isTransNotNull)
+                    transaktionBeenden(t);
                 Tools.Metr.Close();
                 return;
             }
@@ -626,6 +635,14 @@ namespace belnetor.MDE.Device.App
             Tools.Metr.Close();
 
             IstGeschpeichert = true;
+        }
+        private void transaktionBeenden(SqlCeTransaction t)
+        {
+            if (t.TrackingContext != _dbManager.GetTransactionErrorNummer())
+                t.Commit();
+            else
+                t.Rollback();
+            t.Dispose();
         }
         /// <summary>
         /// Speichern des Beleges falls ein live Produktion erfoderlich ist 
