@@ -528,8 +528,8 @@ namespace belnetor.MDE.Device.App
 
             // Reference data is only copied when the target line's first reference has no
             // ReferenzBelPosID of its own. This writes into belPos.BelPosReferenzListe[0], so
-            // belPos must already hold at least one reference entry.
-            if (sollBelPos.BelPosReferenzListe.Count > 0 && sollBelPos.BelPosReferenzListe[0].ReferenzBelPosID == 0)
+            // it is skipped when belPos holds no reference entry.
+            if (belPos.BelPosReferenzListe.Count > 0 && sollBelPos.BelPosReferenzListe.Count > 0 && sollBelPos.BelPosReferenzListe[0].ReferenzBelPosID == 0)
             {
                 belPos.BelPosReferenzListe[0].VorPosID = sollBelPos.BelPosReferenzListe[0].VorPosID;
                 belPos.BelPosReferenzListe[0].Kostenstelle = sollBelPos.BelPosReferenzListe[0].Kostenstelle;
