@@ -1628,7 +1628,7 @@ namespace belnetor.MDE.Device.App
             {
                 if (newMenge > 0)
                 {
-                    outMenge = newMenge * umrechungFaktor;
+                    outMenge = newMenge / umrechungFaktor;
                 }
             }
              
@@ -3072,7 +3072,7 @@ namespace belnetor.MDE.Device.App
         {
             Boolean retVal = true;
 
-            if (this.Belegart.MengeAenderbarModus != 0)
+            if (this.Belegart.MengeAenderbarModus == 0)
                 return retVal;
 
             if (this.Belegart.MengeAenderbarModus != 4)
