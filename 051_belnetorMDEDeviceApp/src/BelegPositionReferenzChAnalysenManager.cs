@@ -253,14 +253,14 @@ namespace belnetor.MDE.Device.App
 				decimal istWert = (decimal)dtChargeAnalysen.Rows[i]["IstWertNum"];
 				decimal min = dtChargeAnalysen.Rows[i].IsNull("ToleranzAbsolutMinNum") ? 0 : (decimal)dtChargeAnalysen.Rows[i]["ToleranzAbsolutMinNum"];
 				decimal max = dtChargeAnalysen.Rows[i].IsNull("ToleranzAbsolutMaxNum") ? 0 : (decimal)dtChargeAnalysen.Rows[i]["ToleranzAbsolutMaxNum"];
-				// A row without a minimum, or with a minimum of zero, is skipped completely, so
-				// its maximum is not checked either. Example: min 0, max 5, measured 9 still
-				// counts as valid.
-				if (min == 0)
+				// A row without a minimum, or with a minimum of zero, has no lower limit; a row
+				// with neither limit is skipped. Example: min 0, max 5, measured 9 is not
+				// valid.
+				if (min == 0 && max == 0)
 				{
 					continue;
 				}
-				if (istWert < min)
+				if (min != 0 && istWert < min)
 				{
 					valid = false;
 					break;
