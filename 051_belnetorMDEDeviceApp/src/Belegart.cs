@@ -609,14 +609,13 @@ namespace belnetor.MDE.Device.App
         }
 
         /// <summary>
-        /// This reads property ID 61, the same ID MaterialrueckmeldungPruefen reads as Int16, so
-        /// both values come from one stored setting.
+        /// This reads property ID 63, its own stored setting.
         /// </summary>
         public bool MitKHKChargenAuspraegungID
         {
             get
             {
-                return getBoolEigenschaft(61, "MitKHKChargenAuspraegungID", false);
+                return getBoolEigenschaft(63, "MitKHKChargenAuspraegungID", false);
             } 
         }
 
