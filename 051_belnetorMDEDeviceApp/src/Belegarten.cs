@@ -38,14 +38,15 @@ namespace belnetor.MDE.Device.App
         public Belegart GetBelegart(string Kennzeichen)
         {
             Belegart _belegart = null;
-            if (_htBelegarten.Contains(Kennzeichen))
+            string key = Kennzeichen == null ? null : Kennzeichen.ToUpper();
+            if (_htBelegarten.Contains(key))
             {
-                _belegart = (Belegart)_htBelegarten[Kennzeichen];
+                _belegart = (Belegart)_htBelegarten[key];
             }
             else
             {
                 initBelegart(Kennzeichen);
-                _belegart = (Belegart)_htBelegarten[Kennzeichen];
+                _belegart = (Belegart)_htBelegarten[key];
             }
             return _belegart;
         }
@@ -53,14 +54,15 @@ namespace belnetor.MDE.Device.App
         public Belegart GetBelegartByStandardKennzeichen(string StandardBelegartKennzeichen)
         {
             Belegart _belegart = null;
-            if (_htBelegartenOl.Contains(StandardBelegartKennzeichen))
+            string key = StandardBelegartKennzeichen == null ? null : StandardBelegartKennzeichen.ToUpper();
+            if (_htBelegartenOl.Contains(key))
             {
-                _belegart = (Belegart)_htBelegartenOl[StandardBelegartKennzeichen];
+                _belegart = (Belegart)_htBelegartenOl[key];
             }
             else
             {
                 initOlBelegart(StandardBelegartKennzeichen);
-                _belegart = (Belegart)_htBelegartenOl[StandardBelegartKennzeichen];
+                _belegart = (Belegart)_htBelegartenOl[key];
             }
             return _belegart;
         }
