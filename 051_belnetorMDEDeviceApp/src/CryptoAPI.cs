@@ -13,7 +13,7 @@ namespace belnetor.MDE.Device.App
 
         private const int CERT_STORE_PROV_SYSTEM_W = 10;
 
-        private const uint CERT_SYSTEM_STORE_CURRENT_USER = 0x00000001;
+        private const uint CERT_SYSTEM_STORE_CURRENT_USER = 0x00010000;
 
         private const int CERT_STORE_ADD_NEW = 1;
         private const int CERT_STORE_ADD_USE_EXISTING = 2;
@@ -147,15 +147,11 @@ namespace belnetor.MDE.Device.App
                     while ((pCertContext = CertEnumCertificatesInStore(hTempCertStore, pCertContext)) != IntPtr.Zero)
                     {
                         // Add to persitant HP7M store
-                        bOk = CertAddCertificateContextToStore(hp7m, pCertContext, CERT_STORE_ADD_REPLACE_EXISTING, IntPtr.Zero) != 0;
-                        if (!bOk)
+                        bool bAdded = CertAddCertificateContextToStore(hp7m, pCertContext, CERT_STORE_ADD_REPLACE_EXISTING, IntPtr.Zero) != 0;
+                        if (!bAdded)
                         {
                             errorInfo = "Failed to add personal certificate:\n" + new System.ComponentModel.Win32Exception(Marshal.GetLastWin32Error()).Message;
                             bOk = false;
-                        }
-                        else
-                        {
-                            bOk = true;
                         }
                     }
                 }
@@ -195,7 +191,7 @@ namespace belnetor.MDE.Device.App
             if (!File.Exists(filename))
                 return null;
 
-            Stream stream = new FileStream(filename, FileMode.Open);
+            Stream stream = new FileStream(filename, FileMode.Open, FileAccess.Read);
             // The whole file is read in one buffer, so its length must fit in an int.
             int length = (int)stream.Length;
 
