@@ -439,6 +439,7 @@ namespace belnetor.MDE.Device.App
                 Messages.ZeigeMeldung(5274, ex1.Message);
                 string ex3 = "Fehler beim Datenbank entpacken " + "\n " + ex1.StackTrace;
                 Log.Save(ex3);
+                isSuccessful = false;
             }
 
             DateTime dtEnd = DateTime.Now;
@@ -732,6 +733,13 @@ namespace belnetor.MDE.Device.App
                     }
                     strbuSql.Length = 0;
 
+                    #endregion
+
+                    Log.Save("SendSql-CommitTransaction");
+                    t.Commit();
+                    transactionStarted = false;
+                    this._send_sql_attempt = 0;
+
                     if (File.Exists(sendSqlPath))
                     {
                         Log.Save("sendSql File.Delete " + sendSqlPath);
@@ -741,12 +749,6 @@ namespace belnetor.MDE.Device.App
                     {
                         Log.Save("sendSql File.Delete " + sendSqlPath + " file not found");
                     }
-                    #endregion
-
-                    Log.Save("SendSql-CommitTransaction");
-                    t.Commit();
-                    transactionStarted = false;
-                    this._send_sql_attempt = 0;
                 }
                 catch (SqlException sqlex)
                 {
