@@ -264,7 +264,7 @@ public class DirektProduktion {
 				if (endPos.Artikelnummer == artikelnummer && endPos.AuspraegungID == auspraegungID) {
 					okArtikel = true;
 				}
-				if (okArtikel) {
+				if (okArtikel && endPos.Artikelnummer == artikelnummer && endPos.AuspraegungID == auspraegungID) {
 					decimal _menge = _session.aktuellerBeleg.GetMenge2Artikel(0,endPos.Artikelnummer,endPos.AuspraegungID,endPos.MengeArt,endPos.Mengeneinheit,endPos.MengeUmrechnung,0,0,0);
 					decimal endMenge2Pos = endPos.GetBasisMenge(_menge,(Enumerations.MDEMengeArten)endPos.MengeArt);
 					decimal endMenge2 = pos.GetMenge(endMenge2Pos,Enumerations.MDEMengeArten.MDEMengeArtLager);
