@@ -70,7 +70,7 @@ namespace belnetor.MDE.Device.App
                         // A malformed line throws here, which ends the loop and makes the method
                         // return false.
                         line = Tools.FromBase64String(line);
-                        saveText(filename2, line);
+                        if (!saveText(filename2, line)) { Ok = false; break; }
                     }
                 }
             }
