@@ -48,6 +48,7 @@ namespace belnetor.MDE.Device.App
             {
                 Messages.ZeigeMeldung(5120);
                 Application.Exit();
+                return;
             }
 
             // The configuration is read only when the database file existed and its connection was
@@ -56,6 +57,8 @@ namespace belnetor.MDE.Device.App
             {
                 _engine._dbManager.LoadConfigFromDB();
             }
+
+            frm.ShowDialog();
         }
 
         private void loadErfasserAndMandanten(frmAnmelden frm)
@@ -166,7 +169,7 @@ namespace belnetor.MDE.Device.App
                     }
                 }
             }
-            while (showagain);
+            while (showagain && codes.Count > 0);
 
             return code;
         }
