@@ -138,7 +138,7 @@ namespace belnetor.MDE.Device.App
             {
                 return flag;
             }
-            if ((int)num == (int)name.Version.Major && (int)num2 == (int)name.Version.Minor && (int)num3 == (int)name.Version.Build && (int)result == (int)name.Version.Revision)
+            if (num != (short)0 || num2 != (short)0 || num3 != (short)0)
             {
                 flag = true;
             }
@@ -167,7 +167,7 @@ namespace belnetor.MDE.Device.App
         {
             bool flag = false;
             System.Reflection.AssemblyName name = System.Reflection.Assembly.GetExecutingAssembly().GetName();
-            string sql = " IF EXISTS (SELECT dbo.sysobjects.name AS Name FROM dbo.sysobjects WHERE (dbo.sysobjects.name = 'abaMdeGeraeteSetup')) BEGIN SELECT TOP(1) ID, CabMajor, CabMinor, CabBuild, CabRevision, GueltigBis FROM abaMdeGeraeteSetup WHERE  (GueltigVon <= CONVERT(DATE, GETDATE()) AND (GueltigBis >= CONVERT(DATE, GETDATE())) OR GueltigBis IS NULL) ORDER BY GueltigBis DESC, CabMajor, CabMinor, CabBuild, CabRevision DESC END ELSE SELECT NULL;";
+            string sql = " IF EXISTS (SELECT dbo.sysobjects.name AS Name FROM dbo.sysobjects WHERE (dbo.sysobjects.name = 'abaMdeGeraeteSetup')) BEGIN SELECT TOP(1) ID, CabMajor, CabMinor, CabBuild, CabRevision, GueltigBis FROM abaMdeGeraeteSetup WHERE  (GueltigVon <= CONVERT(DATE, GETDATE()) AND (GueltigBis >= CONVERT(DATE, GETDATE())) OR GueltigBis IS NULL) ORDER BY GueltigBis DESC, CabMajor DESC, CabMinor DESC, CabBuild DESC, CabRevision DESC END ELSE SELECT NULL;";
             System.Data.DataTable dataTableFromPublisher = this._dbManager.GetDataTableFromPublisher(sql, "abaMdeGeraeteSetup");
             if (dataTableFromPublisher != null && dataTableFromPublisher.Rows.Count > 0 && dataTableFromPublisher.Rows[0].Table.Columns.Contains("ID"))
             {
@@ -178,7 +178,7 @@ namespace belnetor.MDE.Device.App
                 short num4 = row.IsNull("CabRevision") ? (short)0 : (short)row["CabRevision"];
                 if (dataTableFromPublisher.Rows[0].IsNull("GueltigBis"))
                 {
-                    if (num1 > name.Version.Major || num2 > name.Version.Minor || num3 > name.Version.Build || num4 > name.Version.Revision)
+                    if (num1 > name.Version.Major || (num1 == name.Version.Major && (num2 > name.Version.Minor || (num2 == name.Version.Minor && (num3 > name.Version.Build || (num3 == name.Version.Build && num4 > name.Version.Revision))))))
                     {
                         flag = true;
                     }
@@ -220,7 +220,7 @@ namespace belnetor.MDE.Device.App
         private void downloadCAB(string fileName)
         {
             System.Reflection.AssemblyName name = System.Reflection.Assembly.GetExecutingAssembly().GetName();
-            string sqlSelect = "SELECT TOP(1) CabFile FROM abaMdeGeraeteSetup WHERE  (GueltigVon <= CONVERT(DATE, GETDATE()) AND (GueltigBis >= CONVERT(DATE, GETDATE())) OR GueltigBis IS NULL) ORDER BY GueltigBis DESC, CabRevision DESC";
+            string sqlSelect = "SELECT TOP(1) CabFile FROM abaMdeGeraeteSetup WHERE  (GueltigVon <= CONVERT(DATE, GETDATE()) AND (GueltigBis >= CONVERT(DATE, GETDATE())) OR GueltigBis IS NULL) ORDER BY GueltigBis DESC, CabMajor DESC, CabMinor DESC, CabBuild DESC, CabRevision DESC";
             System.Data.DataTable dataTableFromPublisher = null;
             dataTableFromPublisher = this._dbManager.GetDataTableFromPublisher(sqlSelect, "abaMdeGeraeteSetup");
             if (dataTableFromPublisher == null)
@@ -236,8 +236,7 @@ namespace belnetor.MDE.Device.App
                 return;
             }
             byte[] bytes = (byte[])dataTableFromPublisher.Rows[0]["CabFile"];
-            this.writeFile(fileName, bytes);
-            UpdateMDE.RunMDEInstelroLixE = true;
+            UpdateMDE.RunMDEInstelroLixE = this.writeFile(fileName, bytes);
         }
 
         private void downloadCABFuerDieserGeraet(string fileName)
@@ -258,8 +257,7 @@ namespace belnetor.MDE.Device.App
                 return;
             }
             byte[] bytes = (byte[])dataTableFromPublisher.Rows[0]["CabFile"];
-            this.writeFile(fileName, bytes);
-            UpdateMDE.RunMDEInstelroLixE = true;
+            UpdateMDE.RunMDEInstelroLixE = this.writeFile(fileName, bytes);
         }
 
         private bool writeFile(string fileName, byte[] bytes)

@@ -45,7 +45,7 @@ namespace MdeDevice.Tests
                 ServerProcedureTests.RunScript(cs, Path.Combine(folder.Path, "setup.sql"));
 
                 Assert.True(Ask(update, "istAndereVersionExist"));
-                Assert.False(Ask(update, "istMdeFuerDieserGeraeteDefeniert"));
+                Assert.True(Ask(update, "istMdeFuerDieserGeraeteDefeniert"));
                 Assert.False(Ask(update, "istDiefenierteVersionRichtig"));
                 Assert.True(Ask(update, "istVersionExist"));
                 SqlConnection.ClearAllPools();
