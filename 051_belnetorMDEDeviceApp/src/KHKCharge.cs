@@ -546,10 +546,19 @@ namespace belnetor.MDE.Device.App
 			strSQLx = Tools.Str2Sql(strSQLx);
 			string strSQL = "execute(" + strSQLx + ")";
 
-			res =_dbManager.ExecuteNonQuery(strSQL, t);
+			try
+			{
+				res =_dbManager.ExecuteNonQuery(strSQL, t);
+			}
+			catch
+			{
+				if(!catchTransaction)
+					t.Rollback();
+				throw;
+			}
 
 			// Only -1 from ExecuteNonQuery counts as failure. On failure a transaction started
-			// here is neither committed nor rolled back.
+			// here is rolled back.
 			if(res != -1)
 			{
 				if(!catchTransaction)
@@ -558,6 +567,8 @@ namespace belnetor.MDE.Device.App
 			}
 			else
 			{
+				if(!catchTransaction)
+					t.Rollback();
 				return false;
 			}
 		}
