@@ -2653,7 +2653,7 @@ namespace belnetor.MDE.Device.App
                         {
                             // Each entry becomes one <add key="..." value="..."/> line under
                             // appSettings. This is the same shape that read() parses.
-                            sw.WriteLine("\t\t<add key=\"{0}\" value=\"{1}\" />", idE.Key.ToString(), idE.Value);
+                            sw.WriteLine("\t\t<add key=\"{0}\" value=\"{1}\" />", escapeXml(idE.Key.ToString()), escapeXml(Convert.ToString(idE.Value)));
                         }
                     }
 
@@ -2666,6 +2666,15 @@ namespace belnetor.MDE.Device.App
             {
             }
 
+        }
+
+        private static string escapeXml(string s)
+        {
+            if (s == null)
+            {
+                return string.Empty;
+            }
+            return s.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("\"", "&quot;");
         }
 
         private void read(string fileName, myHashtable myCollection)
