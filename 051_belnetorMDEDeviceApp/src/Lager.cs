@@ -85,6 +85,7 @@ namespace belnetor.MDE.Device.App
             Lager lagerInCache = Cash.GetLager(id);
             if (lagerInCache != null)
             {
+                this.Lagerplaetze = null;
                 InitLager(lagerInCache.PlatzID, lagerInCache.Lagerkennung, lagerInCache.Kurzbezeichnung, lagerInCache.IstSperrlager, lagerInCache.IstGesperrt, lagerInCache.IstGesperrtInventur, lagerInCache.IstPalettenlager);
                 return;
             }
@@ -674,7 +675,8 @@ namespace belnetor.MDE.Device.App
             cmdText = "SELECT TOP(1) KHKLagerplaetze.PlatzID, KHKLagerplaetze.Lagerkennung, KHKLagerplaetze.Kurzbezeichnung, KHKLagerorte.IstSperrlager FROM KHKLagerplaetze " +
                       " INNER JOIN KHKLagerorte ON(KHKLagerplaetze.Lagerkennung = KHKLagerorte.Lagerkennung AND KHKLagerplaetze.Mandant = KHKLagerorte.Mandant) " +
                       " WHERE KHKLagerplaetze.Lagerkennung IN " +
-                      " (SELECT KHKLagerplaetze.Lagerkennung FROM KHKLagerplaetze WHERE KHKLagerplaetze.PlatzID = " + artikel.HauptlagerplatzID + ") " +
+                      " (SELECT KHKLagerplaetze.Lagerkennung FROM KHKLagerplaetze WHERE KHKLagerplaetze.PlatzID = " + artikel.HauptlagerplatzID + " AND KHKLagerplaetze.Mandant = " + this._mandantID.ToString() + ") " +
+                      " AND KHKLagerplaetze.Mandant = " + this._mandantID.ToString() +
                       " AND KHKLagerplaetze.PlatzID NOT IN (SELECT abaPaletten.LagerplatzID FROM abaPaletten WHERE abaPaletten.IstInBestand = -1) " + whereClause;
 
             dt = this._dbManager.GetDataTable(cmdText, "KHKLagerplaetze");
