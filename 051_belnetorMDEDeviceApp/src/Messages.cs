@@ -561,9 +561,8 @@ namespace belnetor.MDE.Device.App
 			}
 			else
 			{
-				// Without a document type the filter has no Property > 0 condition, so the first
-				// row for the ID is taken whatever its Property.
-				sqlText = "ID = " + messageID.ToString();
+				// Without a document type the filter matches entries of any type.
+				sqlText = "ID = " + messageID.ToString() + " AND Property > 0";
 			}
 
 			_dtAbaMdeBelegartenMessages.DefaultView.RowFilter = sqlText;
