@@ -109,12 +109,12 @@ namespace belnetor.MDE.Device.App
         }
 
         /// <summary>
-        /// An empty box is accepted with no check. ok() then rejects it because the stored ID stays
-        /// 0.
+        /// An empty box is accepted with no check. ok() then rejects it because the stored IDs are
+        /// reset to 0.
         /// </summary>
         public void txt1_Validating(object sender, System.EventArgs e)
         {
-            if (txt1.Text.Trim()==string.Empty) return ;
+            if (txt1.Text.Trim()==string.Empty) { _faBelId = 0; _faPositionID = 0; label1.Text = ""; return ; }
 
             int i=0;
 
@@ -127,7 +127,7 @@ namespace belnetor.MDE.Device.App
 
         public void txt2_Validating(object sender, System.EventArgs e)
         {
-            if (txt2.Text.Trim()==string.Empty) return ;
+            if (txt2.Text.Trim()==string.Empty) { _lagerplatzID = 0; label4.Text = "Lagerplatz"; return ; }
             string l=txt2.Text.Trim();
             #region teste String int
             // Only checks that the text is numeric; the string itself, not the parsed number, is
