@@ -79,7 +79,7 @@ namespace belnetor.MDE.Device.App
             // With no open record the result is default(DateTime), which callers must treat as no
             // start time.
             DateTime datumZeitStart = new DateTime();
-            if (dataTable.Rows.Count > 0)
+            if (dataTable != null && dataTable.Rows.Count > 0)
             {
                 DataRow dataRow = dataTable.Rows[0];
                 datumZeitStart = dataRow.IsNull("DatumZeitStart") ? new DateTime() : (DateTime)dataRow["DatumZeitStart"];
