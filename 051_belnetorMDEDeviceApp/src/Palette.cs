@@ -465,10 +465,15 @@ namespace belnetor.MDE.Device.App
             {
                 Log.AddLine("--Palette.Save - Error");
             }
-            // A palette without positions returns here before the load carrier is saved and, if it
-            // owns the transaction, before Commit.
+            // A palette without positions returns here before the load carrier is saved. If it
+            // owns the transaction, it commits it first.
             if (PalettePosList.Count == 0)
             {
+                if (!Externerror)
+                {
+                    t.Commit();
+                    t.Dispose();
+                }
                 return;
             }
             for (int i = 0; i < this.PalettePosList.Count; i++)
