@@ -233,7 +233,8 @@ namespace belnetor.MDE.Device.App
                     MEHandelseinheit = drPalEtiJob.IsNull("MEHandelseinheit") ? "" : (string)drPalEtiJob["MEHandelseinheit"];
                     MengeHandelseinheitUmrechnung = drPalEtiJob.IsNull("MengeHandelseinheitUmrechnung") ? 0 : (Decimal)drPalEtiJob["MengeHandelseinheitUmrechnung"];
                     MengeartHandelseinheit = drPalEtiJob.IsNull("MengeartHandelseinheit") ? (short)0 : (Int16)drPalEtiJob["MengeartHandelseinheit"];
-                    MengeHandelseinheitNks = drPalEtiJob.IsNull("MengeVKNKS") ? (short)0 : (Int16)drPalEtiJob["MengeVKNKS"]; 
+                    string nksSpalte = MengeartHandelseinheit == 0 ? "MengeBasisNKS" : MengeartHandelseinheit == 3 ? "MengeLagerNKS" : MengeartHandelseinheit == 2 ? "MengeVPNKS" : "MengeVKNKS";
+                    MengeHandelseinheitNks = drPalEtiJob.IsNull(nksSpalte) ? (short)0 : (Int16)drPalEtiJob[nksSpalte]; 
 
                     MengeVKUmrechnung = drPalEtiJob.IsNull("MengeVKUmrechnung") ? 0 : (Decimal)drPalEtiJob["MengeVKUmrechnung"];
                     MengeVKEinheit = drPalEtiJob.IsNull("MengeVKEinheit") ? "" : (string)drPalEtiJob["MengeVKEinheit"];
