@@ -1248,7 +1248,7 @@ namespace belnetor.MDE.Device.App
         public void RecalcAnzahlGewicht()
         {
             // Basismenge (von Artikel)
-            if (this.MengeBasis == 0)
+            if (this.MengeBasis == 0 || this.Menge == 0)
             {
                 //tu nix.
                 return;
@@ -1381,7 +1381,7 @@ namespace belnetor.MDE.Device.App
             }
 
             // For the four standard unit types, the factor is known directly and CUinVKME is
-            // derived from the current counts. Only the non-standard path rebuilds the trade-unit
+            // derived from the unit factors. Only the non-standard path rebuilds the trade-unit
             // quantity and MengeBasis from the entered consumer quantity.
             if (Mengeart == Enumerations.MDEMengeArten.MDEMengeArtBasis ||
                 Mengeart == Enumerations.MDEMengeArten.MDEMengeArtLager ||
@@ -1526,20 +1526,20 @@ namespace belnetor.MDE.Device.App
             }
   
              
-            if (this.MengeartVerbrauchereinheit != (short)Enumerations.MDEMengeArten.MDEMengeArtBasis &&
-                this.MengeartVerbrauchereinheit != (short)Enumerations.MDEMengeArten.MDEMengeArtLager &&
-                this.MengeartVerbrauchereinheit != (short)Enumerations.MDEMengeArten.MDEMengeArtVK &&
-                this.MengeartVerbrauchereinheit != (short)Enumerations.MDEMengeArten.MDEMengeArtVP)
+            if (this.MengeartVerbrauchereinheit == (short)Enumerations.MDEMengeArten.MDEMengeArtBasis ||
+                this.MengeartVerbrauchereinheit == (short)Enumerations.MDEMengeArten.MDEMengeArtLager ||
+                this.MengeartVerbrauchereinheit == (short)Enumerations.MDEMengeArten.MDEMengeArtVK ||
+                this.MengeartVerbrauchereinheit == (short)Enumerations.MDEMengeArten.MDEMengeArtVP)
             {
                 clcMVJHE = 0 ;
-                if (clcFA != 0)
+                if (clcFVE != 0)
                 {
-                    clcMVJHE = (clcFVE / clcFA);    //Berechnug: 1 Action = clcMEJVHJE Before
+                    clcMVJHE = (clcFA / clcFVE);    //Berechnug: 1 Action = clcMEJVHJE Before
                 }
             }
             else
             {
-                // For a standard consumer unit type, the figure is the ratio of the two current
+                // For a non-standard consumer unit type, the figure is the ratio of the two current
                 // counts. For example, 48 consumer units in 2 trade units gives 24. If there is no
                 // trade-unit quantity, it stays 0.
                 clcMVJHE = 0;
