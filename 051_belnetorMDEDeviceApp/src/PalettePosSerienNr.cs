@@ -103,7 +103,7 @@ namespace belnetor.MDE.Device.App
             }
 
             sbCommand.Append("INSERT INTO abaPalettenPosSerienNr");
-            sbCommand.Append("(Mandant,Versandeinheit,Belegjahr,StID,Tag)");
+            sbCommand.Append("(Mandant,Versandeinheit,Belegjahr,StID,Seriennummer)");
             sbCommand.Append(" VALUES (");
             sbCommand.Append(Mandant.ToString());
             sbCommand.Append("," + Versandeinheit);
