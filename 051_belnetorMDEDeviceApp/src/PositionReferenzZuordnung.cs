@@ -302,11 +302,10 @@ namespace belnetor.MDE.Device.App
                 this.copyValues(belegPos, referenzBelPosID);
                 return;
             }
-            // A single batch takes the scanned batch's quantity as it stands, not the new base
-            // quantity.
+            // A single batch takes the new base quantity of this position.
             if (this._aktuellePosition.ChargenListe.Count == 1)
             {
-                belegPos.BelPosReferenzListe[0].NewBelPosRefCh(referenzBelPosID, 0, this._aktuellePosition.ChargenListe[0].Charge, this._aktuellePosition.ChargenListe[0].Menge, new DateTime(), Enumerations.FreigabeStatus.Ungeprueft, referenzBelPosStID, true);
+                belegPos.BelPosReferenzListe[0].NewBelPosRefCh(referenzBelPosID, 0, this._aktuellePosition.ChargenListe[0].Charge, belegPos.MengeBasis, new DateTime(), Enumerations.FreigabeStatus.Ungeprueft, referenzBelPosStID, true);
             }
             else
             {
@@ -382,9 +381,9 @@ namespace belnetor.MDE.Device.App
                             break;
                         }
                     }
-                    // Once the quantity is exactly used up, this batch and all later ones are
+                    // Once the quantity is exactly used up, all later batches are
                     // marked as not to be saved.
-                    if (num <= new Decimal(0) && index < this._aktuellePosition.ChargenListe.Count)
+                    else if (index < this._aktuellePosition.ChargenListe.Count)
                         belegPositionPalette.BelPosReferenzListe[0].BelPosReferenzChListe[index].SaveZulassig = false;
                 }
                 // A leftover after all batches is added to the last batch entry, as in the article
