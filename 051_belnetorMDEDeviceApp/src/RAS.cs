@@ -200,6 +200,12 @@ namespace belnetor.MDE.Device.App
                     Marshal.WriteByte(new IntPtr(pb), p);
                     pb++;
                 }
+                pb = (byte*)pbRasDialParam + 1430;
+                foreach (byte d in Encoding.Unicode.GetBytes(Domain ?? string.Empty))
+                {
+                    Marshal.WriteByte(new IntPtr(pb), d);
+                    pb++;
+                }
                 cResult = RasDial(IntPtr.Zero, IntPtr.Zero, new IntPtr(pbRasDialParam), 0, IntPtr.Zero, ref RasConn);
 
 
