@@ -91,25 +91,25 @@ namespace belnetor.MDE.Device.App
 			RSACryptoServiceProvider rsa = signingCertificateGetPublicKey(cert);
 
 			// Plaintext:
-			byte[] plaintext = System.Text.Encoding.ASCII.GetBytes(str_msg);
+			byte[] plaintext = System.Text.Encoding.UTF8.GetBytes(str_msg);
 
 			// Encrypt data
 			byte[] ciphertext = rsa.Encrypt(plaintext, false);
 
 
-			return System.Text.Encoding.Default.GetString(ciphertext, 0, ciphertext.Length);
+			return Convert.ToBase64String(ciphertext);
 		}
 		
-		// Public key decryption
+		// Private key decryption
 		public string DecryptMessage(string encryptd_message, X509Certificate cert)
 		{
-			RSACryptoServiceProvider rsa = signingCertificateGetPublicKey(cert);
+			RSACryptoServiceProvider rsa = new X509Certificate2(cert).PrivateKey as RSACryptoServiceProvider;
 		    
 			//     Decrypt to plaintext
-			byte[] ciphertext = System.Text.Encoding.Default.GetBytes(encryptd_message);
+			byte[] ciphertext = Convert.FromBase64String(encryptd_message);
             byte[] newplaintext = rsa.Decrypt(ciphertext, false);
 
-            return System.Text.Encoding.Default.GetString(newplaintext, 0, newplaintext.Length);
+            return System.Text.Encoding.UTF8.GetString(newplaintext, 0, newplaintext.Length);
 		}
 
 		private RSACryptoServiceProvider signingCertificateGetPublicKey(X509Certificate cert) 
@@ -118,7 +118,7 @@ namespace belnetor.MDE.Device.App
 			RSACryptoServiceProvider key = new RSACryptoServiceProvider();
 			RSAParameters param = new RSAParameters();
 
-			param.Modulus = cert.GetPublicKey();
+			param.Modulus = ((RSA)new X509Certificate2(cert).PublicKey.Key).ExportParameters(false).Modulus;
 			// The exponent is always 65537, whatever exponent the certificate holds.
 			param.Exponent = new byte[3] { 1, 0, 1 };
 
