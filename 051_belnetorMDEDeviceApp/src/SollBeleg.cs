@@ -502,7 +502,7 @@ namespace belnetor.MDE.Device.App
             }
             //----------
             if (BelPosList != null) BelPosList.Clear();
-		    dtBelegePositionen.Clear();
+		    if (dtBelegePositionen != null) dtBelegePositionen.Clear();
 		    dtBelegePositionenReferenz.Clear();
 		    dtBelegePositionen = null;
 		    //----------
@@ -907,7 +907,7 @@ namespace belnetor.MDE.Device.App
                         if(pos.Artikelnummer == artikelnummer && 
                             pos.AuspraegungID == auspraegungID)
                         {
-                            if(pos.MengeBasisMin != 0) 
+                            if(pos.MengeBasisMax != 0) 
                             {
                                 gesamtMengeBasis += pos.MengeBasisMax;
                             }
@@ -3089,6 +3089,8 @@ namespace belnetor.MDE.Device.App
             for (int i = 0 ; i < belPos.BelPosReferenzListe.Count; i++)
             {
                 posRef = (BelegPositionReferenz)belPos.BelPosReferenzListe[i];
+                vectorPosIndex = null;
+                vectorOk = false;
                 if(!_htBerechneneRefPositionen.Contains(posRef.Counter) && posRef.ReferenzBelPosID != 0)
                 {
                     for (int j = 0 ; j < this.PositionVectorList.Count; j++)
@@ -3324,6 +3326,7 @@ namespace belnetor.MDE.Device.App
             for (int i = 0 ; i < istPosition.BelPosReferenzListe.Count; i++)
 			{
                 BelegPositionReferenz posRef = istPosition.BelPosReferenzListe[i];
+                posMengeVerarbeitet = 0;
                 if(posRef.SaveZulassig)
                 {
 		            for (int j = 0 ; j < dtBelegePositionenReferenz.Rows.Count; j++)
