@@ -96,12 +96,15 @@ namespace belnetor.MDE.Device.App
          string resource = "";
          string str = "";
 
-         // A failed load keeps _abaSysStrings null, and the RowFilter below then throws.
+         // A failed load keeps _abaSysStrings null, and the lookup then returns the missing-text message.
          if (_abaSysStrings == null)
             Init();
 
+         if (_abaSysStrings == null)
+            return mdeStringInit(ID, "", "");
+
          // Cached entries are keyed by ID only and come back with resource "*".
-         if ((_htStrings != null) && _htStrings.ContainsKey(ID))
+         if ((_htStrings != null) && (Resource == "*") && _htStrings.ContainsKey(ID))
          {
             status = mdeStringInit(ID, "*", _htStrings[ID].ToString());
             return status;
