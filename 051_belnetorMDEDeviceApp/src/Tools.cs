@@ -755,16 +755,20 @@ namespace belnetor.MDE.Device.App
                         }
                     }
 
+                    if (IsNumber(nummerStart))
+                    {
+                        iLaenge = 0;
+                    }
                     sNummer = nummerStart.Substring(0, iLaenge);
                     string q = nummerStart.Substring(iLaenge);
-                    Int32 t = Int32.Parse(q);
+                    Int64 t = Int64.Parse(q);
                     for (Int32 i = 0; i < anzahl; i++)
                     {
                         t++;
                         string tmp = t.ToString();
                         // Padding keeps the block width, so "AB0099" with 2 gives AB0100, AB0101.
-                        // For an all-digit start the first digit stays in the prefix, so "100"
-                        // gives 101, 102.
+                        // An all-digit start has no prefix and counts as one block, so "190"
+                        // gives 191, 192, and later 200.
                         tmp = tmp.PadLeft(q.Length, '0');
                         nummerliste.Add(sNummer + tmp);
                     }
