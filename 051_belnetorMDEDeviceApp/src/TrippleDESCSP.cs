@@ -25,7 +25,7 @@ namespace belnetor.MDE.Device.App
                 CryptoStream CryStream = new CryptoStream(MemStream, new TripleDESCryptoServiceProvider().CreateEncryptor(Key, IV), CryptoStreamMode.Write);
 
                 // Data to bytes
-                byte[] RawData = System.Text.Encoding.ASCII.GetBytes(data);
+                byte[] RawData = System.Text.Encoding.UTF8.GetBytes(data);
                 
                 // Write bytes to CryptoStream
                 CryStream.Write(RawData, 0, RawData.Length);
@@ -85,7 +85,7 @@ namespace belnetor.MDE.Device.App
                     }
                 }
 
-                string data = System.Text.Encoding.ASCII.GetString(StreamBlock, 0, iLength);
+                string data = System.Text.Encoding.UTF8.GetString(StreamBlock, 0, iLength);
                 return data;
             }
             catch (CryptographicException e)
