@@ -101,6 +101,9 @@ namespace belnetor.MDE.Device.App
       }
       else if (art.IndexOf("008") != -1)
       {
+        protokolId = Int32.Parse(speicherplatz);
+        ProtokolId = protokolId;
+
         retval = this.openWaageStatusForm(parameter, protokolId, machineID, mdeBelID, mdeBelPosID, memoPrefix);
       }
       else if (art.IndexOf("09") != -1)
