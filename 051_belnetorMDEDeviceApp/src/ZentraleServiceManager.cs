@@ -331,7 +331,7 @@ namespace belnetor.MDE.Device.App
          if (_mdeHttpClientCredentialType == HttpClientCredentialType.Basic)
          {
             binding.Security.Mode = BasicHttpSecurityMode.Transport;
-            binding.Security.Transport.ClientCredentialType = HttpClientCredentialType.Basic;
+            binding.Security.Transport.ClientCredentialType = HttpClientCredentialType.Certificate;
          }
          // Size limits are raised to the maximum so large compressed result sets are not rejected
          // by the binding.
