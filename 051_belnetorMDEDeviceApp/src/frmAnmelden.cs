@@ -395,7 +395,7 @@ namespace belnetor.MDE.Device.App
 
       Cursor.Current = Cursors.WaitCursor;
       //form
-      frmEnstellungen frm = new frmEnstellungen(_engine._konfigurator, _dbManager);
+      frmEnstellungen frm = new frmEnstellungen(_engine._konfigurator, _engine._dbManager);
       Cursor.Current = Cursors.Default;
       frm.ShowDialog();
 
