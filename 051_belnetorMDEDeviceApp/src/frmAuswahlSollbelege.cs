@@ -1038,7 +1038,7 @@ namespace belnetor.MDE.Device.App
             bool gefunden = false;
             string sEingabe = "";
 
-            if(_dtBelege.Rows.Count == 0)
+            if(_dtBelege == null || _dtBelege.Rows.Count == 0)
             {
                 ((System.Windows.Forms.TextBox)this.txtEingabe).Text = "";
                 return;
@@ -1111,6 +1111,10 @@ namespace belnetor.MDE.Device.App
                 {
                     // A failing cast or load clears Sollbeleg.
                     this.Sollbeleg = null;
+                    if(gefunden)
+                    {
+                        break;
+                    }
                 }
             }
             Cursor.Current = Cursors.Default;
