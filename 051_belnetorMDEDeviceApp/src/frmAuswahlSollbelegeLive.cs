@@ -1373,6 +1373,7 @@ namespace belnetor.MDE.Device.App
             {
                 this._session.Sollbeleg = null;
                 this.Sollbeleg = null;
+                this.DialogResult = DialogResult.None;
                 return;
             }
 
