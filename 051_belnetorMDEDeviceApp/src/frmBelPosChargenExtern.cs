@@ -1009,7 +1009,6 @@ namespace belnetor.MDE.Device.App
         void saveNeueCharge(string Artikelnummer, int AuspraegungID, string Charge, string ChargeExtern, DateTime MHD)
         {
             SqlCeConnection conn = this._dbManager.LokaleVerbindung;
-            SqlCeTransaction transaction = conn.BeginTransaction();
 
             if (Charge == string.Empty)
             {
@@ -1039,11 +1038,18 @@ namespace belnetor.MDE.Device.App
             this._khkCharge.InitCharge(Artikelnummer, AuspraegungID, Charge, "", MHD, 0, Enumerations.FreigabeStatus.Freigegeben, "", 0, true);
             this._khkCharge.USER_ChargeExtern = ChargeExtern;
 
-            bool saved = this._khkCharge.Save(transaction);
-
-            if (saved)
+            using (SqlCeTransaction transaction = conn.BeginTransaction())
             {
-                transaction.Commit();
+                bool saved = this._khkCharge.Save(transaction);
+
+                if (saved)
+                {
+                    transaction.Commit();
+                }
+                else
+                {
+                    transaction.Rollback();
+                }
             }
         }
 
@@ -1225,7 +1231,6 @@ namespace belnetor.MDE.Device.App
                     if (this._belPosRef.ParentPosition.ReferenzBelegPositionSoll.IsChargeExist(charge) == false)
                     {
                         Messages.ZeigeMeldung(5166, "'" + charge + "'");
-                        allowed = true;
                     }
                 }
             }
@@ -1519,7 +1524,7 @@ namespace belnetor.MDE.Device.App
             {
                 //Lagerplatz einstellen für chargenweise Lagerbestanddaten lesen
                 int lkenn = 0;
-                if (_belPos.LagerplatzID >= 0)
+                if (_belPos.LagerplatzID > 0)
                 {
                     lkenn = _belPos.LagerplatzID;
                 }
