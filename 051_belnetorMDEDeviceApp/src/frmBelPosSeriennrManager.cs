@@ -15,6 +15,10 @@ namespace belnetor.MDE.Device.App
         {
             _beleg = beleg;
             _position = position;
+            if (_seriennummerList != null)
+            {
+                SeriennummerList = _seriennummerList;
+            }
         }
         
                 /// <summary>
