@@ -567,6 +567,8 @@ namespace belnetor.MDE.Device.App
 		private void dgVerursacherManuellLief_Click(object sender, System.EventArgs e)
 		{
 			_currentRowIndexLieferung = dgVerursacherManuellLief.CurrentRowIndex;
+			if (_currentRowIndexLieferung < 0)
+				return;
 			dgVerursacherManuellLief.Select(_currentRowIndexLieferung);
 
 			int iAnzahl;
