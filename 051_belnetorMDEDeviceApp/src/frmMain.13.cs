@@ -132,6 +132,7 @@ namespace belnetor.MDE.Device.App
 
 				string strMsg = "Fehler Bei Belegspeichern \nFunction 'speichere_Beleg' \n" + ex.Message + "\n" + ex.StackTrace;
 				Tools.SaveErrLog(strMsg);
+				return false;
 			}
 			///End try
 			lblPosStatustext.Text = Strings.String("*", 21).String;
@@ -353,6 +354,7 @@ namespace belnetor.MDE.Device.App
 						else
 						{
 							transaction.Rollback();
+							blnReturn = false;
 						}
 					}
 					else
@@ -361,7 +363,7 @@ namespace belnetor.MDE.Device.App
 					}
 					transaction.Dispose();
 					///END Transaction
-					if (_session.aktuellerBeleg.Belegart.IstSollBeleg)
+					if (blnReturn && _session.aktuellerBeleg.Belegart.IstSollBeleg)
 					{
 						setBelegVerarbeitetBearbeitetInBearbeitung(zielbelegdrucken);
                         ActivityLog.SollBelegDone(_session.Sollbeleg);
