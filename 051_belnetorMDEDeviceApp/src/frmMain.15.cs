@@ -75,6 +75,7 @@ namespace belnetor.MDE.Device.App
                     else if (!ChekMenge2Position(_aktuelleBelegPosition.Menge))
                     {
                         belPosList.RemoveAt(i);
+                        pos = i;
                         _session.aktuellerBeleg.DeleteBelegPosition(_aktuelleBelegPosition.Index);
 
                         // fortschrittsbar aktuallisieren
@@ -114,7 +115,7 @@ namespace belnetor.MDE.Device.App
             // The user-defined search needs a database query, so it runs only when online and the
             // input is all digits.
             if ((_dbManager.Konfiguration.Settings.Online) && (_konfigurator.PaletteSucheEinstellungen.PaletteSucheBenutzerdefinierteSuche == true) &&
-                Tools.IsNumber(eingabe))
+                Tools.IsNumber(eingabe) && istLongZahl(eingabe))
             {
                 Cursor.Current = Cursors.WaitCursor;
                 Palette palette = new Palette(_mandant, _dbManager, _tools, _session);
@@ -126,6 +127,32 @@ namespace belnetor.MDE.Device.App
                         _konfigurator.Settings.PalettenMode = true;
                 }
                 Cursor.Current = Cursors.Default;
+            }
+        }
+
+        private static bool istLongZahl(string eingabe)
+        {
+            try
+            {
+                long.Parse(eingabe);
+                return true;
+            }
+            catch (OverflowException)
+            {
+                return false;
+            }
+        }
+
+        private static bool istIntZahl(string eingabe)
+        {
+            try
+            {
+                int.Parse(eingabe);
+                return true;
+            }
+            catch (OverflowException)
+            {
+                return false;
             }
         }
 
@@ -195,7 +222,7 @@ namespace belnetor.MDE.Device.App
                         }
                     }
 
-                    if (nveParser.IsNVE == false && _konfigurator.PaletteSucheEinstellungen.PaletteSucheByPalID && Tools.IsNumber(aktOriginalEingabe))
+                    if (nveParser.IsNVE == false && _konfigurator.PaletteSucheEinstellungen.PaletteSucheByPalID && Tools.IsNumber(aktOriginalEingabe) && istIntZahl(aktOriginalEingabe))
                     {
                         Palette palette = new Palette(_mandant, _dbManager, _tools, _session);
                         int iPalletenId = int.Parse(aktOriginalEingabe);
@@ -212,7 +239,7 @@ namespace belnetor.MDE.Device.App
                         }
                     }
 
-                    if (nveParser.IsNVE == false && (_dbManager.Konfiguration.Settings.Online) && (_konfigurator.PaletteSucheEinstellungen.PaletteSucheBenutzerdefinierteSuche == true) && Tools.IsNumber(sEingabe))
+                    if (nveParser.IsNVE == false && (_dbManager.Konfiguration.Settings.Online) && (_konfigurator.PaletteSucheEinstellungen.PaletteSucheBenutzerdefinierteSuche == true) && Tools.IsNumber(sEingabe) && istLongZahl(sEingabe))
                     {
                         Palette palette = new Palette(_mandant, _dbManager, _tools, _session);
                         long palID = long.Parse(sEingabe);
@@ -256,6 +283,7 @@ namespace belnetor.MDE.Device.App
                         txtPosArtikel.Focus();
                         istSplitArtikelgefunden = true;
                         sEingabe = "";
+                        ret = true;
                     }
                 }
 
