@@ -825,7 +825,7 @@ namespace belnetor.MDE.Device.App
         /// <summary>
         /// Handles the four answers of the cancel dialog: Yes deletes the document, No discards the
         /// current position, Cancel returns to input, and OK saves the document. Any exception here
-        /// is swallowed silently.
+        /// is logged and shown to the operator.
         /// </summary>
         private void openAbbrechenForm()
         {
@@ -1082,8 +1082,11 @@ namespace belnetor.MDE.Device.App
                     return;
                 }
             }
-            catch
+            catch (Exception ex)
             {
+                Cursor.Current = Cursors.Default;
+                Log.Save("frmMain.openAbbrechenForm() \n" + ex.Message + " \n" + ex.StackTrace);
+                MessageBox.Show("frmMain.openAbbrechenForm() \n" + ex.Message);
             }
         }
 
