@@ -693,7 +693,7 @@ namespace belnetor.MDE.Device.App
                 // The position count is compared against MaxAnzahlPositionen exactly as written
                 // here; the pallet is closed first so that the open online picking pallet is
                 // included in the save.
-                if (_session.aktuellerBeleg.Belegart.IstBelegAutoSpeichernBeiMaxAnzahlPositioen && _session.aktuellerBeleg.Belegart.MaxAnzahlPositionen >= _session.aktuellerBeleg.BelPosList.Count)
+                if (_session.aktuellerBeleg.Belegart.IstBelegAutoSpeichernBeiMaxAnzahlPositioen && _session.aktuellerBeleg.Belegart.MaxAnzahlPositionen > 0 && _session.aktuellerBeleg.BelPosList.Count >= _session.aktuellerBeleg.Belegart.MaxAnzahlPositionen)
                 {
                     if (_session.aktuellerBeleg.Belegart.OnlineKommissionierungModus > 0 && btnPosPaletteEnde.Visible)
                     {
@@ -1086,7 +1086,7 @@ namespace belnetor.MDE.Device.App
             {
                 return;
             }
-            if (_session.Sollbeleg == null)
+            if (_session.Sollbeleg == null && _session.aktuellerBeleg.Belegart.IstSollBeleg)
             {
                 return;
             }
