@@ -165,6 +165,7 @@ namespace belnetor.MDE.Device.App
             this._konfigurator.Settings.Form_Scale_Factor = x;
             this._konfigurator.Settings.Form_Size_Height = Height;
             this._konfigurator.Settings.Form_Size_Width = Width;
+            this._konfigurator.Save();
 
             // Makes the file-dialog button a square as tall as the path text box.
             this.imgAnmeldungOpenFileDialog.Size = new Size(this.txtAnmeldungDBPath.Size.Height, this.txtAnmeldungDBPath.Size.Height);
