@@ -119,9 +119,10 @@ namespace belnetor.MDE.Device.App
             //tragerbelegbezogene einstellungen laden 
             if(!setTRByBelegInit())
             {
-                // If the carrier settings fail to load, the main screen is shown but the flow goes
-                // on; later steps still run against the current document.
+                // If the carrier settings fail to load, the main screen is shown and the flow
+                // ends here.
                 zeige_Hauptbildschirm();
+                return;
             }
 
             setLPFromTransporteinheit();
