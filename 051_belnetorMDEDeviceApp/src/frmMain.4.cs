@@ -189,13 +189,13 @@ namespace belnetor.MDE.Device.App
                 //NVE wurde angegeben
                 try
                 {
-                    // Non-numeric input leaves neuNVE at its previous value, which is 0 on the
-                    // first pass, so message 407 can be shown twice. The flag makes the dialog
-                    // reappear.
+                    // Non-numeric input sets neuNVE back to 0, so message 407 can be shown twice.
+                    // The flag makes the dialog reappear.
                     neuNVE = Int64.Parse(neuNVEStr);
                 }
                 catch
                 {
+                    neuNVE = 0;
                     Messages.ZeigeMeldung(407);
                     istAbfragenNochmal = true;
                 }
