@@ -894,9 +894,11 @@ namespace belnetor.MDE.Device.App
 				}
 			}
 			decimal livemenge = _aktuelleBelegPosition.Menge;
-			// soll is still null on this path, so the remainder is computed for a null target
-			// line.
-			menge = _session.Sollbeleg.GetRestMenge2Position(_session.aktuellerBeleg, soll);
+			// The remainder is computed for the target line referenced by the recorded line.
+			if (belPos.ReferenzBelegPositionSoll != null)
+			{
+				menge = _session.Sollbeleg.GetRestMenge2Position(_session.aktuellerBeleg, belPos.ReferenzBelegPositionSoll);
+			}
 			lblPosRestMengePos.Text = menge.ToString();
 
 			fillBelPosTab2SolBelegCillis(belPos);
