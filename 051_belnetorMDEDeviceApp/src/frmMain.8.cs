@@ -38,6 +38,7 @@ namespace belnetor.MDE.Device.App
 
                 do
                 {
+                    doLoop = false;
                     // The dialog writes the chosen variant directly into artikel.AuspraegungID
                     // through the out parameter. This happens even when the dialog does not end
                     // with OK.
@@ -965,7 +966,7 @@ namespace belnetor.MDE.Device.App
                             "KHKPpsFaBelegePositionen.Mandant = abaPpsFaBelegePositionenChargen.Mandant) "
                         + "WHERE KHKPpsFaBelege.IstEingelastet = -1 AND KHKPpsFaBelege.IstBeendet = 0 "
                         + "AND KHKPpsFaBelegePositionen.RessourceNummer = " + Tools.Str2Sql(pos.Artikelnummer)
-                        + " AND KHKPpsFaBelegePositionen.PlatzID = " + pos.ZielLPKennung.ToString();
+                        + " AND KHKPpsFaBelegePositionen.PlatzID = " + lagerplatzId.ToString();
 
             Cursor.Current = Cursors.WaitCursor;
             DataTable dt = _dbManager.GetDataTableFromPublisher(sqlString, "KHKPpsFaBelege");
