@@ -41,9 +41,9 @@ namespace belnetor.MDE.Device.App
             sql = String.Format(sql, (int)Enumerations.MDEInventurmethode.Permanent, _mandantId.ToString(), zielLP.ToString());
             DataTable table = null;
 
-            // A null result is not handled here. If GetDataTable returns null, the Rows access on
-            // the next line throws.
+            // A null result from GetDataTable means the query failed, and false is returned.
             table = _dbManager.GetDataTable(sql, "");
+            if (table == null) { return retVal = false; }
             if (table.Rows.Count == 0) { return retVal; }
 
             //LP wurde schon im laufenden Jahr gezählt 
@@ -412,7 +412,7 @@ namespace belnetor.MDE.Device.App
                 bool mussEntferntWerden = false;
                 // What happens next depends on the mode. A plain message always removes the
                 // position. A yes/no question removes it only on No. The "not allowed" mode shows
-                // a message but keeps the position.
+                // a message and removes the position.
                 if ((_session.aktuellerBeleg.Belegart.MaxAnzahlArtikelProLagerplatz == (int)Enumerations.AnzahlArtikelProLagerplatz.mitMeldung))
                 {
                     Messages.ZeigeMeldung((int)Enumerations.MessageNr.FrageKeineArtikelviehfaltInAnLagerplatz);
@@ -427,6 +427,7 @@ namespace belnetor.MDE.Device.App
                 else if (_session.aktuellerBeleg.Belegart.MaxAnzahlArtikelProLagerplatz == (int)Enumerations.AnzahlArtikelProLagerplatz.mitUnzulässig)
                 {
                     Messages.ZeigeMeldung((int)Enumerations.MessageNr.KeineArtikelviehfaltAnLagerplatz);
+                    mussEntferntWerden = true;
                 }
                 if (mussEntferntWerden)
                 {
