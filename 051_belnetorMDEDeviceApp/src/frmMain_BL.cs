@@ -357,6 +357,7 @@ namespace belnetor.MDE.Device.App
                         if (!ChekMenge2Position(_aktuelleBelegPosition.Menge))
                         {
                             belPosList.RemoveAt(startPoint);
+                            x = startPoint;
                             _session.aktuellerBeleg.DeleteBelegPosition(_aktuelleBelegPosition.Index);
                             _aktuelleBelegPosition = null;
                             Tools.Metr.MoveBar();
