@@ -181,7 +181,7 @@ namespace belnetor.MDE.Device.App
 
 		private void imgAbbrechen_Click(object sender, EventArgs e)
 		{
-			DialogResult = DialogResult.OK;
+			DialogResult = DialogResult.Cancel;
 			Close();
 		}
 
@@ -233,6 +233,7 @@ namespace belnetor.MDE.Device.App
 			// menuItem1
 			// 
 			this.menuItem1.Text = "OK";
+			this.menuItem1.Click += new System.EventHandler(this.menuItem1_Click);
 			// 
 			// lblInfo
 			// 
