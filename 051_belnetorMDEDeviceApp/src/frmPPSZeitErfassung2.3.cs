@@ -1069,13 +1069,14 @@ namespace belnetor.MDE.Device.App
                     "KHKPpsFaBelegePositionen.RessourcenummerAg, " +
                     "KHKPpsFaBelegePositionen.RessourcenummerAp " +
                     "FROM KHKPpsArbeitsgaenge WITH(READUNCOMMITTED) " +
-                    "INNER JOIN KHKPpsFaBelege WITH(READUNCOMMITTED) ON (KHKPpsFaBelege.BelID = " + faBelId + ") " +
+                    "INNER JOIN KHKPpsFaBelege WITH(READUNCOMMITTED) ON (KHKPpsFaBelege.BelID = " + faBelId + " AND KHKPpsFaBelege.Mandant = " + mandantID + ") " +
                     "LEFT JOIN KHKPpsFaBelegePositionen WITH(READUNCOMMITTED) ON (KHKPpsFaBelegePositionen.BelID = KHKPpsFaBelege.BelID " +
                     "AND KHKPpsFaBelegePositionen.Mandant = KHKPpsFaBelege.Mandant " +
                     "AND KHKPpsFaBelegePositionen.RessourceNummer = KHKPpsArbeitsgaenge.Arbeitsgangnummer " +
                     "AND KHKPpsFaBelegePositionen.RessourceTyp = 'AG') " +
                     "WHERE   " +
-                    "KHKPpsArbeitsgaenge.Arbeitsgangnummer = " + Tools.Str2Sql(arbeitsgangNummer);
+                    "KHKPpsArbeitsgaenge.Arbeitsgangnummer = " + Tools.Str2Sql(arbeitsgangNummer) + " " +
+                    "AND KHKPpsArbeitsgaenge.Mandant = " + mandantID;
             tbl = _dbManager.GetDataTableFromPublisher(strSQL, "KHKPpsFaBelegePositionen");
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default;
             // The caller passes false for IstRusten, so rows loaded by operation number are always
