@@ -125,7 +125,7 @@ namespace belnetor.MDE.Device.App
             Cursor.Current = Cursors.WaitCursor;
             string Statement;
 
-            Statement = "select top(1) BeliD, BelPosid, RessourceNummerAg as RessourceNummer, Matchcode, Dimensionstext, NULL as USER_MDEStandardZeit" +
+            Statement = "select top(1) BeliD, BelPosid, RessourceNummerAg as RessourceNummer, Matchcode, Dimensionstext, NULL as USER_MDEStandardZeit " +
                                       "from KHKPpsFaBelegeAGPositionen  " +
                                       "WHERE  BelAGPosID = " + ReferenzBelPosID + " AND BeliD = " + ReferenzBelID + " AND Mandant = " + mandantID;
 
@@ -329,9 +329,9 @@ namespace belnetor.MDE.Device.App
                             Std = MDEStandardZeit.Substring(0, 2);
                             Min = MDEStandardZeit.Substring(3, 2);
                             Sec = MDEStandardZeit.Substring(6, 2);
-                            txtEndeStd.Tag = int.Parse(Std).ToString();
-                            txtEndeStd.Text = int.Parse(Min).ToString();
-                            txtEndeMin.Text = int.Parse(Sec).ToString();
+                            txtEndeStd.Text = int.Parse(Std).ToString();
+                            txtEndeMin.Text = int.Parse(Min).ToString();
+                            txtEndeSec.Text = int.Parse(Sec).ToString();
 
                             // With a valid standard time the manual time fields are locked.
                             txtEndeStd.Enabled = false;
@@ -428,7 +428,7 @@ namespace belnetor.MDE.Device.App
                 WerteVorhanden = false;
             }
 
-            if (dtKHKPpsFaBelegeAGPositionen.Rows.Count == 0)
+            else if (dtKHKPpsFaBelegeAGPositionen.Rows.Count == 0)
             {
                 WerteVorhanden = false;
             }
