@@ -198,9 +198,9 @@ namespace belnetor.MDE.Device.App
             // "R123/4". The "R" prefix is only set when the setup label is visible.
             if (_faBelID != 0) barcode = barcode + _faBelID.ToString() + "/" + _belPosId.ToString();
 
-            // This reads the setup label of the end panel, not lblBeginRusten, so the duplicate
-            // check uses whatever state that panel was left in.
-            bool rusten = lblEndeRusten.Visible;
+            // This reads the setup label of the begin panel, so the duplicate check uses the same
+            // setup state as the barcode prefix.
+            bool rusten = lblBeginRusten.Visible;
             string mitarbeiter = getMitarbeiterNummer(cboMitarbeiter.Text);
             
             short answer = (short)1;
