@@ -141,13 +141,13 @@ namespace belnetor.MDE.Device.App
                 if (!vorhanden)
                 {
                     // && binds tighter than ||, so this branch is taken when the Tag holds a value
-                    // or any of the hour, minute or second boxes is filled. Inside, Tag.ToString()
-                    // is called even when only the text boxes are filled.
+                    // or any of the hour, minute or second boxes is filled. Inside, the Tag is
+                    // read only when it is set.
                     if (txtEndeStd.Tag != null && txtEndeStd.Tag.ToString() != string.Empty
                          || txtEndeStd.Text != string.Empty || txtEndeMin.Text != string.Empty || txtEndeSec.Text != string.Empty)
                     {
                         int intTag = 0;
-                        if (txtEndeStd.Tag.ToString() != "")
+                        if (txtEndeStd.Tag != null && txtEndeStd.Tag.ToString() != "")
                         {
                             intTag = int.Parse(txtEndeStd.Tag.ToString());
                         }
@@ -194,7 +194,11 @@ namespace belnetor.MDE.Device.App
                     }
                 }
             }
-            catch{}
+            catch
+            {
+                Messages.ZeigeMeldung(407);    // ungültiger Wert
+                return;
+            }
             // Runs whether or not a start booking was created. Its result decides the completion
             // message and the upload below.
             bool istAuftragFertig=ende(scanFeld, zeitEnd);
