@@ -239,6 +239,10 @@ namespace belnetor.MDE.Device.App
                 if (_barCode.Length < 10)
                 {
                     _barcodeParser.ParseBarCode(_barCode);
+                    txtScanFeld.Text = "";
+                    txtScanFeld.Focus();
+                    _barCode.Remove(0, _barCode.Length);
+                    InitPositionenInfo();
                     return;
                 }
                 // Only codes at least 10 characters long that start with a recognised AI
@@ -399,7 +403,7 @@ namespace belnetor.MDE.Device.App
 
             // The count is stored only when it differs from the listed packages and a deviating
             // count is allowed.
-            if (PositionenAnzahl != anzahl && _belPos.IstAbweichendeColliAnzahlZulassig)
+            if (res && PositionenAnzahl != anzahl && _belPos.IstAbweichendeColliAnzahlZulassig)
             {
                 _belPos.USER_ColliAnzahl = anzahl;
 
@@ -536,6 +540,7 @@ namespace belnetor.MDE.Device.App
                 txtColliAnzahl.Text = PositionenAnzahl.ToString();
                 txtColliAnzahl.SelectAll();
                 txtColliAnzahl.Focus();
+                return;
             }
 
             // When MitColli is 2, OK is refused with message 5321 as long as no package is listed.
