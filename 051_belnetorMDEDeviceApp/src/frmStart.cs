@@ -235,6 +235,7 @@ namespace belnetor.MDE.Device.App
                     string caption = "Dieses Programm läuft bereits! Reaktivieren Sie die laufende Anwendung über das Symbol in der Taskleiste.";
                     MessageBox.Show(caption, "belnetor MDE");
                     Application.Exit();
+                    return;
                 }
             }
             catch
