@@ -156,11 +156,11 @@ namespace belnetor.MDE.Device.App
                     }
                     else
                     {
-                        // This branch sets the same controls as the one above, so the picking mode
-                        // makes no difference when there is no resource position.
-                        this.btnPosAufloesenOnlineProduktion.Location = this.btnPosPaletteStart.Location;
+                        // With online picking the pallet-start slot is taken, so "new" is hidden and
+                        // the resolve button takes its place.
+                        this.btnPosNeu.Visible = false;
+                        this.btnPosAufloesenOnlineProduktion.Location = this.btnPosNeu.Location;
                         this.btnPosAufloesenOnlineProduktion.Visible = true;
-                        this.btnPosNeu.Visible = true;
                         this.btnPosBuchenOnlineProduktion.Location = this.btnPosBelegSpeichern.Location;
                         this.btnPosBuchenOnlineProduktion.Visible = false;
 
