@@ -425,14 +425,13 @@ namespace MDESyncConfig
                         {
                             if (connectionString.Name == MDESyncConfig.Properties.Resources.SyncConfig_BelegServiceConnectionString)
                             {
-                                // The connection string is always written with SQL Server
-                                // authentication (IntegratedSecurity false), whatever SqlAuthModus
-                                // holds. Other keywords already in the stored string are kept.
+                                // IntegratedSecurity is written from SqlAuthModus. Other keywords
+                                // already in the stored string are kept.
                                 SqlConnectionStringBuilder sqlConnectionStringBuilder = new SqlConnectionStringBuilder(connectionString.ConnectionString)
                                 {
                                     DataSource = ServiceSqlLogin.SqlServerName,
                                     InitialCatalog = ServiceSqlLogin.DatabaseName,
-                                    IntegratedSecurity = false,
+                                    IntegratedSecurity = ServiceSqlLogin.SqlAuthModus == MdeSyncConst.ServerAuthentifizierungsModi.WindowsAuthentifizierung,
                                     UserID = ServiceSqlLogin.SqlUser
                                 };
                                 // The password is stored encrypted. ReadConfig decrypts it again.
@@ -1165,7 +1164,7 @@ namespace MDESyncConfig
                 {
                     temp = ex.InnerException.Message;
                 }
-                System.Windows.Forms.MessageBox.Show(string.Format(MDESyncConfig.Properties.Resources.serviceStopped, ex.Message, temp), this._appName);
+                System.Windows.Forms.MessageBox.Show(ex.Message + Environment.NewLine + temp, this._appName);
             }
         }
 
@@ -1177,15 +1176,19 @@ namespace MDESyncConfig
         {
             HttpWebRequest webRequest = System.Net.WebRequest.Create(GetMdeBelegServiceURL()) as HttpWebRequest;
             webRequest.Timeout = 10000;
-            HttpWebResponse responseString = webRequest.GetResponse() as HttpWebResponse;
-            return webRequest.HaveResponse;
+            using (HttpWebResponse responseString = webRequest.GetResponse() as HttpWebResponse)
+            {
+                return webRequest.HaveResponse;
+            }
         }
         public bool DoWebRequestMdeFileService()
         {
             HttpWebRequest webRequest = System.Net.WebRequest.Create(GetMdeFileServiceURL()) as HttpWebRequest;
             webRequest.Timeout = 10000;
-            HttpWebResponse responseString = webRequest.GetResponse() as HttpWebResponse;
-            return webRequest.HaveResponse;
+            using (HttpWebResponse responseString = webRequest.GetResponse() as HttpWebResponse)
+            {
+                return webRequest.HaveResponse;
+            }
         }
         /// <summary>
         /// Fills the URL template with the protocol, host and port. In UseIPAddress mode with no IP
@@ -1246,10 +1249,9 @@ namespace MDESyncConfig
                 };
                 //Start the process 
                 proc.Start();
-                proc.WaitForExit();
+                var outTask = proc.StandardOutput.ReadToEndAsync();
                 string errorText = proc.StandardError.ReadToEnd();
-                proc.WaitForExit();
-                string outText = proc.StandardOutput.ReadToEnd();
+                string outText = outTask.Result;
                 proc.WaitForExit();
                 int exitCode = proc.ExitCode;
                 proc.Close();
