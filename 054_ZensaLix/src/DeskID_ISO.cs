@@ -539,10 +539,12 @@ namespace ZensaLix
                         // An exception thrown in this finally block replaces any exception from
                         // the try block. The caller then sees the RF-off error instead of the
                         // original one.
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!", exception);
                     }
                     if (result != "OK! 9356")
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!");
                     }
                 }
@@ -619,10 +621,12 @@ namespace ZensaLix
                     }
                     catch (System.Exception exception)
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!", exception);
                     }
                     if (result != "OK! 9356")
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!");
                     }
                 }
@@ -731,7 +735,7 @@ namespace ZensaLix
                 tag.TagId = response.Substring(0, response.Length - 5);	//strip off CRC
                 // Only this overload records the AFI filter on the queued tag.
                 tag.Afi = afi;
-                _TagQueue.Enqueue(tag);
+                lock (_TagQueue) _TagQueue.Enqueue(tag);
                 if (TagIdReadEvent != null) TagIdReadEvent(this, new EventArgs());
                 if (InventoryCompletedEvent != null) InventoryCompletedEvent(this, new EventArgs());
             }
@@ -751,10 +755,12 @@ namespace ZensaLix
                     }
                     catch (System.Exception exception)
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!", exception);
                     }
                     if (result != "OK! 9356")
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!");
                     }
                 }
@@ -804,7 +810,7 @@ namespace ZensaLix
                 RfidTag tag = new RfidTag(tagType);
                 tag.TagId = response.Substring(0, response.Length - 5);
                 // No AFI is set on tags read without a filter.
-                this._TagQueue.Enqueue(tag);
+                lock (_TagQueue) this._TagQueue.Enqueue(tag);
                 if (TagIdReadEvent != null) TagIdReadEvent(this, new EventArgs());
                 if (InventoryCompletedEvent != null) InventoryCompletedEvent(this, new EventArgs());
             }
@@ -824,10 +830,12 @@ namespace ZensaLix
                     }
                     catch (System.Exception exception)
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!", exception);
                     }
                     if (result != "OK! 9356")
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!");
                     }
                 }
@@ -1210,10 +1218,12 @@ namespace ZensaLix
                     }
                     catch (System.Exception exception)
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!", exception);
                     }
                     if (result != "OK! 9356")
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!");
                     }
                 }
@@ -1311,10 +1321,12 @@ namespace ZensaLix
                     }
                     catch (System.Exception exception)
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!", exception);
                     }
                     if (result != "OK! 9356")
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!");
                     }
                 }
@@ -1409,10 +1421,12 @@ namespace ZensaLix
                     }
                     catch (System.Exception exception)
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!", exception);
                     }
                     if (result != "OK! 9356")
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!");
                     }
                 }
@@ -1505,10 +1519,12 @@ namespace ZensaLix
                     }
                     catch (System.Exception exception)
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!", exception);
                     }
                     if (result != "OK! 9356")
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!");
                     }
                 }
@@ -1739,10 +1755,12 @@ namespace ZensaLix
                     }
                     catch (System.Exception exception)
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!", exception);
                     }
                     if (result != "OK! 9356")
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!");
                     }
                 }
@@ -1881,10 +1899,12 @@ namespace ZensaLix
                     }
                     catch (System.Exception exception)
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!", exception);
                     }
                     if (result != "OK! 9356")
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!");
                     }
                 }
@@ -2030,10 +2050,12 @@ namespace ZensaLix
                     }
                     catch (System.Exception exception)
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!", exception);
                     }
                     if (result != "OK! 9356")
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!");
                     }
                 }
@@ -2172,10 +2194,12 @@ namespace ZensaLix
                     }
                     catch (System.Exception exception)
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!", exception);
                     }
                     if (result != "OK! 9356")
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!");
                     }
                 }
@@ -2234,6 +2258,7 @@ namespace ZensaLix
             try
             {
                 this._writeBlock = startBlock;
+                this._TagType = tagType;
                 this._AsyncWriteData = new System.Threading.Thread(new System.Threading.ThreadStart(this._AsyncWriteBlockMethod));
                 this._AsyncWriteData.IsBackground = true;
                 this._AsyncWriteData.Start();
@@ -2373,10 +2398,12 @@ namespace ZensaLix
                     {
                         // Unlike the data methods, a send or read failure in this RF-off step is
                         // reported as "Communication error with reader!".
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Communication error with reader!", exception);
                     }
                     if (result != "OK! 9356")
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!");
                     }
                 }
@@ -2492,10 +2519,12 @@ namespace ZensaLix
                     }
                     catch (System.Exception exception)
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Communication error with reader!", exception);
                     }
                     if (result != "OK! 9356")
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!");
                     }
                 }
@@ -2658,10 +2687,12 @@ namespace ZensaLix
                     }
                     catch (System.Exception exception)
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Communication error with reader!", exception);
                     }
                     if (result != "OK! 9356")
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!");
                     }
                 }
@@ -2778,10 +2809,12 @@ namespace ZensaLix
                     }
                     catch (System.Exception exception)
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Communication error with reader!", exception);
                     }
                     if (result != "OK! 9356")
                     {
+                        Monitor.Exit(_isBusy);
                         throw new System.InvalidOperationException("Couldn't turn off RF power!");
                     }
                 }
@@ -2843,7 +2876,7 @@ namespace ZensaLix
             {
                 // Tags come out in the order they were found. Only InvalidOperationException from
                 // an empty queue is caught and rewrapped.
-                return (_TagQueue.Dequeue());
+                lock (_TagQueue) return (_TagQueue.Dequeue());
             }
             catch (System.InvalidOperationException exception)
             {
@@ -2858,7 +2891,7 @@ namespace ZensaLix
         /// <exception cref="System.InvalidOperationException">Thrown if the reader is busy.</exception> 
         public void EmptyTagQueue()
         {
-            this._TagQueue.Clear();
+            lock (_TagQueue) this._TagQueue.Clear();
         }
 
         #endregion tagQueue
@@ -3029,7 +3062,7 @@ namespace ZensaLix
 							RfidTag tag = new RfidTag(_lastTagType);
 							tag.TagId = tagId;
 							tag.Afi = this._AFIvalue;
-							_TagQueue.Enqueue(tag);
+							lock (_TagQueue) _TagQueue.Enqueue(tag);
 							if (TagIdReadEvent != null) TagIdReadEvent(this, new EventArgs());
 						}
 					}
@@ -3175,7 +3208,7 @@ namespace ZensaLix
 							RfidTag tag = new RfidTag(_lastTagType);
 							tag.TagId = tagId;
 							tag.Afi = this._AFIvalue;
-							this._TagQueue.Enqueue(tag);
+							lock (_TagQueue) this._TagQueue.Enqueue(tag);
 							if (TagIdReadEvent != null) TagIdReadEvent(this, new EventArgs());
 						}
 					}
@@ -3309,7 +3342,7 @@ namespace ZensaLix
 							RfidTag tag = new RfidTag(_lastTagType);
 							tag.TagId = tagId;
 							tag.Afi = this._AFIvalue;
-							this._TagQueue.Enqueue(tag);
+							lock (_TagQueue) this._TagQueue.Enqueue(tag);
 							if (TagIdReadEvent != null) TagIdReadEvent(this, new EventArgs());
 							// In this mode every accepted tag line is followed by
 							// InventoryCompletedEvent as well as TagIdReadEvent.
@@ -3442,7 +3475,7 @@ namespace ZensaLix
 							}
 							// Only tags that passed the REQ 2202 step reach _TagQueue.
 							// TagIdReadEvent fires once per tag, in the order they were found.
-							this._TagQueue.Enqueue(tag);
+							lock (_TagQueue) this._TagQueue.Enqueue(tag);
 							if (TagIdReadEvent != null) TagIdReadEvent(this, new EventArgs());
 						}
 						// Cancel is honoured here, after the round's tags have been published, so
@@ -3783,11 +3816,11 @@ namespace ZensaLix
             }
             try
             {
-                if (!this._RF_Flag)
+                if ((this._TagType != this._lastTagType) || (!this._RF_Flag))
                 {
                     try
                     {
-                        this._SetTagType(_lastTagType);
+                        this._SetTagType(_TagType);
                     }
                     catch (System.Exception exception)
                     {
