@@ -20,10 +20,10 @@ namespace ZensaLix
         private static string _newlinestring = "\r";
 
         /// <summary>
-        /// Shared by all instances; partial data left by a timed-out read is prefixed to the next
-        /// read() on any connection.
+        /// Kept per instance; partial data left by a timed-out read is prefixed to the next
+        /// read() on the same connection.
         /// </summary>
-        private static string _remainsstring = "";
+        private string _remainsstring = "";
 
         internal static bool _debug = false;
 
@@ -188,6 +188,10 @@ namespace ZensaLix
                         // Decoding single bytes breaks multi-byte UTF-8 characters, as in
                         // SerialDevice.
                         ReadStringBuilder.Append(Encoding.UTF8.GetString(ReadData));
+                    }
+                    else
+                    {
+                        throw new ObjectDisposedException("socketStream", "Connection closed by the remote device");
                     }
                 }
                 catch (IOException e)
