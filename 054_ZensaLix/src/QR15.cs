@@ -173,6 +173,7 @@ namespace ZensaLix
 				if (tempconnectresult != "OK! 9356")
 				{
 					_devicehandle.CloseConnection();
+					_devicehandle = null;
 					throw new System.InvalidOperationException("Could not create valid reader object!");
 				}
 				//retrieve reader serial number
@@ -202,6 +203,7 @@ namespace ZensaLix
 				catch (System.InvalidOperationException e)
 				{
 					_devicehandle.CloseConnection();
+					_devicehandle = null;
 					throw new System.InvalidOperationException("Could not create valid reader object!", e);
 				}
 				// This queries all eight input pins once and discards the states. Any reply other
@@ -216,7 +218,10 @@ namespace ZensaLix
 				// The outer catch also wraps the InvalidOperationExceptions thrown above. Callers
 				// therefore always see "Reader object could not be created" as the outermost
 				// message, with the specific cause nested inside.
-				_devicehandle.CloseConnection();
+				if (_devicehandle != null)
+				{
+					_devicehandle.CloseConnection();
+				}
 				throw new System.InvalidOperationException("Reader object could not be created", e);
 			}
 		}
@@ -250,6 +255,7 @@ namespace ZensaLix
 				if (tempconnectresult != "OK! 9356")
 				{
 					_devicehandle.CloseConnection();
+					_devicehandle = null;
 					throw new System.InvalidOperationException("Could not create valid reader object!");
 				}
 				//retrieve reader serial number
@@ -271,6 +277,7 @@ namespace ZensaLix
 				catch (System.InvalidOperationException e)
 				{
 					_devicehandle.CloseConnection();
+					_devicehandle = null;
 					throw new System.InvalidOperationException("Could not create valid reader object!", e);
 				}
 				for (int i = 1; i < 9; i++)
@@ -280,7 +287,10 @@ namespace ZensaLix
 			}
 			catch (System.Exception e)
 			{
-				_devicehandle.CloseConnection();
+				if (_devicehandle != null)
+				{
+					_devicehandle.CloseConnection();
+				}
 				throw new System.InvalidOperationException("Reader object could not be created", e);
 			}
 		}
@@ -1075,7 +1085,7 @@ namespace ZensaLix
 					tempTag.TagId = answer.Substring(0, answer.Length - 5);
 					// Only the AFI overload records the AFI on the tag.
 					tempTag.Afi = afi;
-					_TagQueue.Enqueue(tempTag);
+					lock (_TagQueue) { _TagQueue.Enqueue(tempTag); }
 					if (_TagIdReadEvent != null)
 					{
 						_TagIdReadEvent(this, new System.EventArgs());
@@ -1174,7 +1184,7 @@ namespace ZensaLix
 					// The tag's Afi is not set here.
 					RfidTag tempTag = new RfidTag(tagType);
 					tempTag.TagId = answer.Substring(0, answer.Length - 5);
-					_TagQueue.Enqueue(tempTag);
+					lock (_TagQueue) { _TagQueue.Enqueue(tempTag); }
 					if (_TagIdReadEvent != null)
 					{
 						_TagIdReadEvent(this, new System.EventArgs());
@@ -2853,6 +2863,7 @@ namespace ZensaLix
 				{
 					// Read by _AsyncWriteBlockMethod once it holds _isBusy.
 					_writeBlock = startBlock;
+					_TagType = tagType;
 					_AsyncWriteData = new System.Threading.Thread(_AsyncWriteBlockMethod);
 					_AsyncWriteData.IsBackground = true;
 					_AsyncWriteData.Start();
@@ -3544,7 +3555,7 @@ namespace ZensaLix
 		{
 			    try
 			    {
-				    return _TagQueue.Dequeue();
+				    lock (_TagQueue) { return _TagQueue.Dequeue(); }
     }
 			    catch (System.InvalidOperationException e)
 			    {
@@ -3559,7 +3570,7 @@ namespace ZensaLix
 		/// </summary>
 		public void EmptyTagQueue()
 		{
-			_TagQueue.Clear();
+			lock (_TagQueue) { _TagQueue.Clear(); }
 		}
 		
 		// public events
@@ -3910,7 +3921,7 @@ namespace ZensaLix
 								tempTag = new RfidTag(_lastTagType);
 								tempTag.TagId = tempString;
 								tempTag.Afi = _AFIvalue;
-								_TagQueue.Enqueue(tempTag);
+								lock (_TagQueue) { _TagQueue.Enqueue(tempTag); }
 								if (_TagIdReadEvent != null)
 								{
 									_TagIdReadEvent(this, new System.EventArgs());
@@ -4090,7 +4101,7 @@ namespace ZensaLix
 									tempTag = new RfidTag(_lastTagType);
 									tempTag.TagId = tempString;
 									tempTag.Afi = _AFIvalue;
-									_TagQueue.Enqueue(tempTag);
+									lock (_TagQueue) { _TagQueue.Enqueue(tempTag); }
 									if (_TagIdReadEvent != null)
 									{
 										_TagIdReadEvent(this, new System.EventArgs());
@@ -4269,7 +4280,7 @@ namespace ZensaLix
 									tempTag = new RfidTag(_lastTagType);
 									tempTag.TagId = tempString;
 									tempTag.Afi = _AFIvalue;
-									_TagQueue.Enqueue(tempTag);
+									lock (_TagQueue) { _TagQueue.Enqueue(tempTag); }
 									// Each UID line raises TagIdReadEvent followed by
 									// InventoryCompletedEvent.
 									if (_TagIdReadEvent != null)
@@ -4439,7 +4450,7 @@ namespace ZensaLix
 								}
 								// A tag reaches _TagQueue and raises TagIdReadEvent only after
 								// that reply.
-								_TagQueue.Enqueue(tempTag);
+								lock (_TagQueue) { _TagQueue.Enqueue(tempTag); }
 								if (_TagIdReadEvent != null)
 								{
 									_TagIdReadEvent(this, new System.EventArgs());
@@ -4878,11 +4889,11 @@ namespace ZensaLix
 					{
 						te.Append(dataevenbytes[i].ToString("X2"));
 					}
-					if(!_RF_Flag)
+					if(_TagType != _lastTagType || !_RF_Flag)
 					{
 						try
 						{
-							_SetTagType(_lastTagType);
+							_SetTagType(_TagType);
 						}
 						catch (System.Exception e)
 						{
