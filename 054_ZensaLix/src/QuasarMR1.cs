@@ -131,7 +131,7 @@ public class QuasarMR1 : IDisposable, IRfidReader
         }
         catch (System.Exception e)
         {
-            _devicehandle.CloseConnection();
+            if (_devicehandle != null) _devicehandle.CloseConnection();
             // Every failure above ends here, including the InvalidOperationExceptions thrown
             // earlier. The connection is closed and the exception is wrapped again.
             throw new System.InvalidOperationException("Creating reader object failed", e);
@@ -196,7 +196,7 @@ public class QuasarMR1 : IDisposable, IRfidReader
         }
         catch (System.Exception e)
         {
-            _devicehandle.CloseConnection();
+            if (_devicehandle != null) _devicehandle.CloseConnection();
             throw new System.InvalidOperationException("Could not set up reader object", e);
         }
     }
@@ -705,7 +705,7 @@ public class QuasarMR1 : IDisposable, IRfidReader
                     t.Afi = afi;
                     // The tag is queued before the events fire, so a TagIdReadEvent handler can
                     // take it with FetchNextTag.
-                    _TagQueue.Enqueue(t);
+                    lock (this._TagQueue) { _TagQueue.Enqueue(t); }
                     if (this.TagIdReadEvent != null) { this.TagIdReadEvent(this, new EventArgs()); }
                     if (this.InventoryCompletedEvent != null) { this.InventoryCompletedEvent(this, new EventArgs()); }
                 }
@@ -797,7 +797,7 @@ public class QuasarMR1 : IDisposable, IRfidReader
 
                 RfidTag t = new RfidTag(tagType);
                 t.TagId = actualID;
-                _TagQueue.Enqueue(t);
+                lock (this._TagQueue) { _TagQueue.Enqueue(t); }
                 if (this.TagIdReadEvent != null) { this.TagIdReadEvent(this, new EventArgs()); }
                 if (this.InventoryCompletedEvent != null) { this.InventoryCompletedEvent(this, new EventArgs()); }
             }
@@ -1547,7 +1547,7 @@ public class QuasarMR1 : IDisposable, IRfidReader
         {
             // Does not take _isBusy, so it can run while a worker thread is enqueuing. On an empty
             // queue, Dequeue throws InvalidOperationException, which is wrapped again.
-            return this._TagQueue.Dequeue();
+            lock (this._TagQueue) { return this._TagQueue.Dequeue(); }
         }
         catch (System.Exception e)
         {
@@ -1560,7 +1560,7 @@ public class QuasarMR1 : IDisposable, IRfidReader
     /// </summary>
     public void EmptyTagQueue()
     {
-        this._TagQueue.Clear();
+        lock (this._TagQueue) { this._TagQueue.Clear(); }
     }
 
 
@@ -1762,7 +1762,7 @@ public class QuasarMR1 : IDisposable, IRfidReader
                         t.Afi = afi;
                         // Holds the requested AFI, or 0 when the start method was called without
                         // one.
-                        this._TagQueue.Enqueue(t);
+                        lock (this._TagQueue) { this._TagQueue.Enqueue(t); }
                         if (this.TagIdReadEvent != null) { this.TagIdReadEvent(this, new EventArgs()); }
                     }
                 }
@@ -1888,7 +1888,7 @@ public class QuasarMR1 : IDisposable, IRfidReader
                     RfidTag t = new RfidTag(recognized);
                     t.TagId = actualID;
                     t.Afi = afi;
-                    this._TagQueue.Enqueue(t);
+                    lock (this._TagQueue) { this._TagQueue.Enqueue(t); }
                     if (this.TagIdReadEvent != null) { this.TagIdReadEvent(this, new EventArgs()); }
                 }
             }
@@ -2046,7 +2046,7 @@ public class QuasarMR1 : IDisposable, IRfidReader
                     RfidTag t = new RfidTag(recognized);
                     t.TagId = actualID;
                     t.Afi = afi;
-                    this._TagQueue.Enqueue(t);
+                    lock (this._TagQueue) { this._TagQueue.Enqueue(t); }
                     if (this.TagIdReadEvent != null) { this.TagIdReadEvent(this, new EventArgs()); }
                     // Raised after each tag, so in this mode it does not mark the end of an
                     // inventory.
@@ -2195,7 +2195,7 @@ public class QuasarMR1 : IDisposable, IRfidReader
                     RfidTag t = new RfidTag(recognized);
                     t.TagId = actualID;
                     t.Afi = afi;
-                    this._TagQueue.Enqueue(t);
+                    lock (this._TagQueue) { this._TagQueue.Enqueue(t); }
                     if (this.TagIdReadEvent != null) { this.TagIdReadEvent(this, new EventArgs()); }
                     if (this.InventoryCompletedEvent != null) { this.InventoryCompletedEvent(this, new EventArgs()); };
                 }
