@@ -156,7 +156,8 @@ namespace ZensaLix
 			{
 				// Every failure is wrapped once more here, so callers see "Reader object could not
 				// be created" as the outer exception, with the specific cause inside.
-				_devicehandle.CloseConnection();
+				if (_devicehandle != null)
+					_devicehandle.CloseConnection();
 				throw new InvalidOperationException("Reader object could not be created", _e);
 			}
 		}
@@ -205,7 +206,8 @@ namespace ZensaLix
             }
             catch (Exception _e)
             {
-                _devicehandle.CloseConnection();
+                if (_devicehandle != null)
+                    _devicehandle.CloseConnection();
                 throw new InvalidOperationException("Reader object could not be created", _e);
             }
         }
@@ -681,6 +683,8 @@ namespace ZensaLix
 				// With RF disabled, each operation ends with the WRR command, also after a
 				// failure. An exception thrown in this finally block replaces any exception
 				// already on its way out.
+				try
+				{
 				if (!_RF_Flag)
 				{
 					string _answerRF = "";
@@ -696,9 +700,13 @@ namespace ZensaLix
 					if (_answerRF != "OK! 9356")
 						throw new InvalidOperationException("Couldn't turn off RF power!");
 				}
+				}
+				finally
+				{
+					Monitor.Exit(_isBusy);
+				}
 				// The completion event is raised after the lock is released, also when the request
 				// failed.
-				Monitor.Exit(_isBusy);
 				if (BlockLockCompletedEvent != null)
 					BlockLockCompletedEvent(this, new EventArgs());
 			}
@@ -753,6 +761,8 @@ namespace ZensaLix
 			}
 			finally
 			{
+				try
+				{
 				if (!_RF_Flag)
 				{
 					string _answerRF = "";
@@ -768,7 +778,11 @@ namespace ZensaLix
 					if (_answerRF != "OK! 9356")
 						throw new InvalidOperationException("Couldn't turn off RF power!");
 				}
-				Monitor.Exit(_isBusy);
+				}
+				finally
+				{
+					Monitor.Exit(_isBusy);
+				}
 				if (BlockLockCompletedEvent != null)
 					BlockLockCompletedEvent(this, new EventArgs());
 			}
@@ -865,7 +879,8 @@ namespace ZensaLix
 					_readTag.TagId = _answer.Substring(0, _answer.Length - 5);
 					// The AFI used for the search is recorded on the queued tag.
 					_readTag.Afi = afi;
-					_TagQueue.Enqueue(_readTag);
+					lock (_TagQueue)
+						_TagQueue.Enqueue(_readTag);
 					if (TagIdReadEvent != null)
 						TagIdReadEvent(this, new EventArgs());
 					if (InventoryCompletedEvent != null)
@@ -878,6 +893,8 @@ namespace ZensaLix
 			}
 			finally
 			{
+				try
+				{
 				if (!_RF_Flag)
 				{
 					string _answerRF = "";
@@ -893,7 +910,11 @@ namespace ZensaLix
 					if (_answerRF != "OK! 9356")
 						throw new InvalidOperationException("Couldn't turn off RF power!");
 				}
-				Monitor.Exit(_isBusy);
+				}
+				finally
+				{
+					Monitor.Exit(_isBusy);
+				}
 				// TagIdReadCompletedEvent follows InventoryCompletedEvent after the lock is
 				// released, also when no tag was found.
 				if (TagIdReadCompletedEvent != null)
@@ -942,7 +963,8 @@ namespace ZensaLix
 				{
 					RfidTag _readTag = new RfidTag(tagType);
 					_readTag.TagId = _answer.Substring(0, _answer.Length - 5);
-					_TagQueue.Enqueue(_readTag);
+					lock (_TagQueue)
+						_TagQueue.Enqueue(_readTag);
 					if (TagIdReadEvent != null)
 						TagIdReadEvent(this, new EventArgs());
 					if (InventoryCompletedEvent != null)
@@ -955,6 +977,8 @@ namespace ZensaLix
 			}
 			finally
 			{
+				try
+				{
 				if (!_RF_Flag)
 				{
 					string _answerRF = "";
@@ -970,7 +994,11 @@ namespace ZensaLix
 					if (_answerRF != "OK! 9356")
 						throw new InvalidOperationException("Couldn't turn off RF power!");
 				}
-				Monitor.Exit(_isBusy);
+				}
+				finally
+				{
+					Monitor.Exit(_isBusy);
+				}
 				if (TagIdReadCompletedEvent != null)
 					TagIdReadCompletedEvent(this, new EventArgs());
 			}
@@ -1285,7 +1313,8 @@ namespace ZensaLix
 				// All blocks are joined before decoding, and nothing is queued if any block fails.
 				// Substring cuts bytearrayCount characters, which equals the data length only when
 				// every byte decodes to one character, as with ASCII.
-				_BlockQueue.Enqueue(Encoding.UTF8.GetString(_bytearray).Substring(0, bytearrayCount));
+				lock (_BlockQueue)
+					_BlockQueue.Enqueue(Encoding.UTF8.GetString(_bytearray).Substring(0, bytearrayCount));
 				// ReadBlockEvent fires once per call, after all blocks have been read.
 				if (ReadBlockEvent != null)
 					ReadBlockEvent(this, new EventArgs());
@@ -1296,6 +1325,8 @@ namespace ZensaLix
 			}
 			finally
 			{
+				try
+				{
 				if (!_RF_Flag)
 				{
 					string _answerRF = "";
@@ -1311,7 +1342,11 @@ namespace ZensaLix
 					if (_answerRF != "OK! 9356")
 						throw new InvalidOperationException("Couldn't turn off RF power!");
 				}
-				Monitor.Exit(_isBusy);
+				}
+				finally
+				{
+					Monitor.Exit(_isBusy);
+				}
 				if (ReadBlockCompletedEvent != null)
 					ReadBlockCompletedEvent(this, new EventArgs());
 			}
@@ -1393,6 +1428,8 @@ namespace ZensaLix
 			}
 			finally
 			{
+				try
+				{
 				if (!_RF_Flag)
 				{
 					string _answerRF = "";
@@ -1408,7 +1445,11 @@ namespace ZensaLix
 					if (_answerRF != "OK! 9356")
 						throw new InvalidOperationException("Couldn't turn off RF power!");
 				}
-				Monitor.Exit(_isBusy);
+				}
+				finally
+				{
+					Monitor.Exit(_isBusy);
+				}
 				if (ReadBlockCompletedEvent != null)
 					ReadBlockCompletedEvent(this, new EventArgs());
 			}
@@ -1475,7 +1516,8 @@ namespace ZensaLix
 					if (_stringInput != "NCL " + _computeCRC("NCL "))
 						throw new InvalidOperationException("Tag collision detected!");
 				}
-				_BlockQueue.Enqueue(Encoding.UTF8.GetString(_bytearray).Substring(0, bytearrayCount));
+				lock (_BlockQueue)
+					_BlockQueue.Enqueue(Encoding.UTF8.GetString(_bytearray).Substring(0, bytearrayCount));
 				if (ReadBlockEvent != null)
 					ReadBlockEvent(this, new EventArgs());
 			}
@@ -1485,6 +1527,8 @@ namespace ZensaLix
 			}
 			finally
 			{
+				try
+				{
 				if (!_RF_Flag)
 				{
 					string _answerRF = "";
@@ -1500,7 +1544,11 @@ namespace ZensaLix
 					if (_answerRF != "OK! 9356")
 						throw new InvalidOperationException("Couldn't turn off RF power!");
 				}
-				Monitor.Exit(_isBusy);
+				}
+				finally
+				{
+					Monitor.Exit(_isBusy);
+				}
 				if (ReadBlockCompletedEvent != null)
 					ReadBlockCompletedEvent(this, new EventArgs());
 			}
@@ -1577,6 +1625,8 @@ namespace ZensaLix
 			}
 			finally
 			{
+				try
+				{
 				if (!_RF_Flag)
 				{
 					string _answerRF = "";
@@ -1592,7 +1642,11 @@ namespace ZensaLix
 					if (_answerRF != "OK! 9356")
 						throw new InvalidOperationException("Couldn't turn off RF power!");
 				}
-				Monitor.Exit(_isBusy);
+				}
+				finally
+				{
+					Monitor.Exit(_isBusy);
+				}
 				if (ReadBlockCompletedEvent != null)
 					ReadBlockCompletedEvent(this, new EventArgs());
 			}
@@ -1641,7 +1695,8 @@ namespace ZensaLix
 			{
 				// Any failure here, an empty queue included, is rewrapped so callers only need to
 				// catch InvalidOperationException.
-				return _BlockQueue.Dequeue();
+				lock (_BlockQueue)
+					return _BlockQueue.Dequeue();
 			}
 			catch (Exception _e)
 			{
@@ -1652,7 +1707,8 @@ namespace ZensaLix
 		///<summary>Empties the data queue.</summary>
 		public void EmptyBlockQueue()
 		{
-			_BlockQueue.Clear();
+			lock (_BlockQueue)
+				_BlockQueue.Clear();
 		}
 
 		///<summary>Writes a string onto a tag to a specified block.</summary>
@@ -1777,6 +1833,8 @@ namespace ZensaLix
 			}
 			finally
 			{
+				try
+				{
 				if (!_RF_Flag)
 				{
 					string _answerRF = "";
@@ -1792,7 +1850,11 @@ namespace ZensaLix
 					if (_answerRF != "OK! 9356")
 						throw new InvalidOperationException("Couldn't turn off RF power!");
 				}
-				Monitor.Exit(_isBusy);
+				}
+				finally
+				{
+					Monitor.Exit(_isBusy);
+				}
 				if (WriteBlockCompletedEvent != null)
 					WriteBlockCompletedEvent(this, new EventArgs());
 			}
@@ -1910,6 +1972,8 @@ namespace ZensaLix
 			}
 			finally
 			{
+				try
+				{
 				if (!_RF_Flag)
 				{
 					string _answerRF = "";
@@ -1925,7 +1989,11 @@ namespace ZensaLix
 					if (_answerRF != "OK! 9356")
 						throw new InvalidOperationException("Couldn't turn off RF power!");
 				}
-				Monitor.Exit(_isBusy);
+				}
+				finally
+				{
+					Monitor.Exit(_isBusy);
+				}
 				if (WriteBlockCompletedEvent != null)
 					WriteBlockCompletedEvent(this, new EventArgs());
 			}
@@ -2052,6 +2120,8 @@ namespace ZensaLix
 			}
 			finally
 			{
+				try
+				{
 				if (!_RF_Flag)
 				{
 					string _answerRF = "";
@@ -2067,7 +2137,11 @@ namespace ZensaLix
 					if (_answerRF != "OK! 9356")
 						throw new InvalidOperationException("Couldn't turn off RF power!");
 				}
-				Monitor.Exit(_isBusy);
+				}
+				finally
+				{
+					Monitor.Exit(_isBusy);
+				}
 				if (WriteBlockCompletedEvent != null)
 					WriteBlockCompletedEvent(this, new EventArgs());
 			}
@@ -2184,6 +2258,8 @@ namespace ZensaLix
 			}
 			finally
 			{
+				try
+				{
 				if (!_RF_Flag)
 				{
 					string _answerRF = "";
@@ -2199,7 +2275,11 @@ namespace ZensaLix
 					if (_answerRF != "OK! 9356")
 						throw new InvalidOperationException("Couldn't turn off RF power!");
 				}
-				Monitor.Exit(_isBusy);
+				}
+				finally
+				{
+					Monitor.Exit(_isBusy);
+				}
 				if (WriteBlockCompletedEvent != null)
 					WriteBlockCompletedEvent(this, new EventArgs());
 			}
@@ -2349,6 +2429,8 @@ namespace ZensaLix
 			}
 			finally
 			{
+				try
+				{
 				if (!_RF_Flag)
 				{
 					string _answerRF = "";
@@ -2364,7 +2446,11 @@ namespace ZensaLix
 					if (_answerRF != "OK! 9356")
 						throw new InvalidOperationException("Couldn't turn off RF power!");
 				}
-				Monitor.Exit(_isBusy);
+				}
+				finally
+				{
+					Monitor.Exit(_isBusy);
+				}
 				if (WriteAfiCompletedEvent != null)
 					WriteAfiCompletedEvent(this, new EventArgs());
 			}
@@ -2461,6 +2547,8 @@ namespace ZensaLix
 			}
 			finally
 			{
+				try
+				{
 				if (!_RF_Flag)
 				{
 					string _answerRF = "";
@@ -2476,7 +2564,11 @@ namespace ZensaLix
 					if (_answerRF != "OK! 9356")
 						throw new InvalidOperationException("Couldn't turn off RF power!");
 				}
-				Monitor.Exit(_isBusy);
+				}
+				finally
+				{
+					Monitor.Exit(_isBusy);
+				}
 				if (WriteAfiCompletedEvent != null)
 					WriteAfiCompletedEvent(this, new EventArgs());
 			}
@@ -2606,6 +2698,8 @@ namespace ZensaLix
 			}
 			finally
 			{
+				try
+				{
 				if (!_RF_Flag)
 				{
 					string _answerRF = "";
@@ -2621,7 +2715,11 @@ namespace ZensaLix
 					if (_answerRF != "OK! 9356")
 						throw new InvalidOperationException("Couldn't turn off RF power!");
 				}
-				Monitor.Exit(_isBusy);
+				}
+				finally
+				{
+					Monitor.Exit(_isBusy);
+				}
 				if (LockAfiCompletedEvent != null)
 					LockAfiCompletedEvent(this, new EventArgs());
 			}
@@ -2720,6 +2818,8 @@ namespace ZensaLix
 			}
 			finally
 			{
+				try
+				{
 				if (!_RF_Flag)
 				{
 					string _answerRF = "";
@@ -2735,7 +2835,11 @@ namespace ZensaLix
 					if (_answerRF != "OK! 9356")
 						throw new InvalidOperationException("Couldn't turn off RF power!");
 				}
-				Monitor.Exit(_isBusy);
+				}
+				finally
+				{
+					Monitor.Exit(_isBusy);
+				}
 				if (LockAfiCompletedEvent != null)
 					LockAfiCompletedEvent(this, new EventArgs());
 			}
@@ -2779,7 +2883,8 @@ namespace ZensaLix
 			{
 				// Queue.Dequeue throws InvalidOperationException on an empty queue; it is
 				// rewrapped with a clearer message.
-				return _TagQueue.Dequeue();
+				lock (_TagQueue)
+					return _TagQueue.Dequeue();
 			}
 			catch (InvalidOperationException _e)
 			{
@@ -2790,7 +2895,8 @@ namespace ZensaLix
 		///<summary>Empties the tag queue.</summary>
 		public void EmptyTagQueue()
 		{
-			_TagQueue.Clear();
+			lock (_TagQueue)
+				_TagQueue.Clear();
 		}
 
 		///<summary>An inventory has been completed, succesfully or not.</summary>
@@ -2930,7 +3036,8 @@ namespace ZensaLix
 							// Without an AFI filter the starter set this field to 0, so queued
 							// tags then report AFI 0.
 							_readTag.Afi = this._AFIvalue;
-							_TagQueue.Enqueue(_readTag);
+							lock (_TagQueue)
+								_TagQueue.Enqueue(_readTag);
 							if (TagIdReadEvent != null)
 								TagIdReadEvent(this, new EventArgs());
 						}
@@ -3083,7 +3190,8 @@ namespace ZensaLix
 							RfidTag _readTag = new RfidTag(_lastTagType);
 							_readTag.TagId = _answer;
 							_readTag.Afi = this._AFIvalue;
-							_TagQueue.Enqueue(_readTag);
+							lock (_TagQueue)
+								_TagQueue.Enqueue(_readTag);
 							if (TagIdReadEvent != null)
 								TagIdReadEvent(this, new EventArgs());
 						}
@@ -3224,7 +3332,8 @@ namespace ZensaLix
 							RfidTag _readTag = new RfidTag(_lastTagType);
 							_readTag.TagId = _answer;
 							_readTag.Afi = this._AFIvalue;
-							_TagQueue.Enqueue(_readTag);
+							lock (_TagQueue)
+								_TagQueue.Enqueue(_readTag);
 							if (TagIdReadEvent != null)
 								TagIdReadEvent(this, new EventArgs());
 							// With SSL, each tag line also counts as a completed inventory.
@@ -3363,7 +3472,8 @@ namespace ZensaLix
 									AsynchronousExceptionEvent(this, new EventArgs());
 								return;
 							}
-							_TagQueue.Enqueue(tag);
+							lock (_TagQueue)
+								_TagQueue.Enqueue(tag);
 							if (TagIdReadEvent != null)
 								TagIdReadEvent(this, new EventArgs());
 						}
@@ -3654,7 +3764,8 @@ namespace ZensaLix
 							// Decodes the whole 16-byte buffer and keeps as many characters as the
 							// line had bytes. With ASCII data that is exactly this line's bytes,
 							// for example 4 for a 19-character line.
-							_BlockQueue.Enqueue(Encoding.UTF8.GetString(_bytearray).Substring(0, ((_answer.Length - 11) / 2)));
+							lock (_BlockQueue)
+								_BlockQueue.Enqueue(Encoding.UTF8.GetString(_bytearray).Substring(0, ((_answer.Length - 11) / 2)));
 							if (ReadBlockEvent != null)
 								ReadBlockEvent(this, new EventArgs());
 						}
