@@ -723,6 +723,7 @@ namespace ZensaLix
                 _TagType = tagType;
                 _AFIFlag = true;
                 _AFI_Async = afi;
+                _continueRead = true;
 
                 _AsyncRead = new Thread(new ThreadStart(_AsyncSCReaderMethod));
                 // A background thread does not keep the process alive, so at exit a running scan
@@ -757,6 +758,7 @@ namespace ZensaLix
                 _TagType = tagType;
                 _AFIFlag = false;
                 _AFI_Async = 0x00;
+                _continueRead = true;
 
                 _AsyncRead = new Thread(new ThreadStart(_AsyncSCReaderMethod));
                 _AsyncRead.IsBackground = true;
@@ -1493,14 +1495,14 @@ namespace ZensaLix
         {
             // Dequeue on an empty queue throws; that exception becomes the InnerException of the
             // one thrown here.
-            try { return _TagQueue.Dequeue(); }
+            try { lock (_TagQueue) { return _TagQueue.Dequeue(); } }
             catch (Exception e) { throw new InvalidOperationException("Tag queue was empty", e); }
         }
 
         ///<summary>Empties the queue of Tags already read</summary>
         public void EmptyTagQueue()
         {
-            _TagQueue.Clear();
+            lock (_TagQueue) { _TagQueue.Clear(); }
         }
 
         #endregion
@@ -1607,7 +1609,7 @@ namespace ZensaLix
                             // no AFI was given, not a value read back from the tag.
                             _tmpTag.Afi = _afi;
 
-                            _TagQueue.Enqueue(_tmpTag);
+                            lock (_TagQueue) { _TagQueue.Enqueue(_tmpTag); }
 
                             if (TagIdReadEvent != null) TagIdReadEvent(this, new EventArgs());
 
@@ -1874,7 +1876,6 @@ namespace ZensaLix
             }
             try
             {
-                _continueRead = true;
                 bool _finishCounter = true;
 
                 bool _afiFlag = _AFIFlag;
@@ -1893,6 +1894,7 @@ namespace ZensaLix
                 string _sCmdlength = _cmdlength.ToString("X2");
 
                 string _commandToSend = _sCmdlength + "14" + _computeTagType(_TagType) + (_afiFlag ? _afi.ToString("X2") : "");
+                if (!_continueRead) return;
                 _devicehandle.send("\x0D" + _commandToSend + _computeCRC(_commandToSend) + "\x0D");
                 string _readString = "";
                 _readcompleted = true;
