@@ -12,14 +12,14 @@ namespace ZensaLix
         #region Fields
 
         /// <summary>
-        /// Static, so one leftover partial reply is shared by every SerialDevice instance; a
-        /// timed-out read leaves its bytes here and the next read() on any port continues from
-        /// them.
+        /// Held per SerialDevice instance, so each port keeps its own leftover partial reply; a
+        /// timed-out read leaves its bytes here and the next read() on the same port continues
+        /// from them.
         /// </summary>
-        private static string _remainsstring = "";
+        private string _remainsstring = "";
 
         /// <summary>
-        /// Static as well: turning debug on or off for one serial device changes console logging
+        /// Static: turning debug on or off for one serial device changes console logging
         /// for all of them.
         /// </summary>
         internal static bool _debug = false;
