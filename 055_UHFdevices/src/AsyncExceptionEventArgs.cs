@@ -145,10 +145,9 @@ namespace UHFdevices
                 {
                     if (value.Length > 0)
                     {
-                        // This parses the whole string as one int, so a valid hex string longer
-                        // than 8 digits overflows and is rejected, unlike in the constructor,
-                        // which checks digit by digit.
-                        int.Parse(value, System.Globalization.NumberStyles.HexNumber);
+                        // Checks digit by digit, as the constructor does.
+                        for (int i = 0; i < value.Length; i++)
+                            int.Parse(value.Substring(i, 1), System.Globalization.NumberStyles.HexNumber);
                         _maskstring = value;
                     }
                     else
