@@ -42,7 +42,7 @@ namespace UHFdevices
         /// thread: it must be released on the thread that took it, and a thread that already owns
         /// it passes WaitOne again at once.
         /// </summary>
-        private static Mutex _mutex;
+        private Mutex _mutex;
         internal ICommunicationInterface _devicehandle;
         /// <summary>
         /// Worker of the most recent continuous operation. The public method returns as soon as
@@ -214,9 +214,9 @@ namespace UHFdevices
             try
             {
                 // The mutex is named after the IP address. While this handle is open, a second
-                // object for the same address finds createdNew false and fails here. The handle is
-                // only closed by Close or Dispose, which keeps the name reserved for the object's
-                // lifetime.
+                // object for the same address finds createdNew false and fails here. Once the object
+                // is created, the handle is only closed by Close or Dispose, which keeps the name
+                // reserved for the object's lifetime.
                 bool createdNew;
                 _mutex = new Mutex(false, ipAddress, out createdNew);
                 if (!createdNew) throw new InvalidOperationException("Reader is already being used by other software");
@@ -304,6 +304,12 @@ namespace UHFdevices
                 // Every failure is wrapped, including one thrown above after the connection was
                 // already closed. The original error is kept as the inner exception.
                 if (_devicehandle != null) _devicehandle.CloseConnection();
+                if (_mutex != null)
+                {
+                    if (MutexLocked) _mutex.ReleaseMutex();
+                    MutexLocked = false;
+                    _mutex.Close();
+                }
                 throw new InvalidOperationException("Reader object could not be created", ex);
             }
             finally
@@ -401,6 +407,12 @@ namespace UHFdevices
             catch (Exception ex)
             {
                 if (_devicehandle != null) _devicehandle.CloseConnection();
+                if (_mutex != null)
+                {
+                    if (MutexLocked) _mutex.ReleaseMutex();
+                    MutexLocked = false;
+                    _mutex.Close();
+                }
                 throw new InvalidOperationException("Reader object could not be created", ex);
             }
             finally
@@ -1463,7 +1475,7 @@ namespace UHFdevices
             {
                 // Dequeue on an empty queue throws. It is wrapped with the same message in all
                 // four fetch methods.
-                ret = _ReadTagQueue.Dequeue();
+                lock (_ReadTagQueue) ret = _ReadTagQueue.Dequeue();
             }
             catch (Exception ex)
             {
@@ -1476,7 +1488,7 @@ namespace UHFdevices
         /// </summary>
         public void EmptyReadTagQueue()
         {
-            _ReadTagQueue.Clear();
+            lock (_ReadTagQueue) _ReadTagQueue.Clear();
         }
         /// <summary>
         /// Gets the next locked RfidTag from the FIFO queue
@@ -1487,7 +1499,7 @@ namespace UHFdevices
             RfidTag ret;
             try
             {
-                ret = _LockedTagQueue.Dequeue();
+                lock (_LockedTagQueue) ret = _LockedTagQueue.Dequeue();
             }
             catch (Exception ex)
             {
@@ -1500,7 +1512,7 @@ namespace UHFdevices
         /// </summary>
         public void EmptyLockedTagQueue()
         {
-            _LockedTagQueue.Clear();
+            lock (_LockedTagQueue) _LockedTagQueue.Clear();
         }
         /// <summary>
         /// Gets the next killed RfidTag from the FIFO queue
@@ -1511,7 +1523,7 @@ namespace UHFdevices
             RfidTag ret;
             try
             {
-                ret = _KilledTagQueue.Dequeue();
+                lock (_KilledTagQueue) ret = _KilledTagQueue.Dequeue();
             }
             catch (Exception ex)
             {
@@ -1524,7 +1536,7 @@ namespace UHFdevices
         /// </summary>
         public void EmptyKilledTagQueue()
         {
-            _KilledTagQueue.Clear();
+            lock (_KilledTagQueue) _KilledTagQueue.Clear();
         }
         /// <summary>
         /// Gets the next written RfidTag from the FIFO queue
@@ -1535,7 +1547,7 @@ namespace UHFdevices
             RfidTag ret;
             try
             {
-                ret = _WrittenTagQueue.Dequeue();
+                lock (_WrittenTagQueue) ret = _WrittenTagQueue.Dequeue();
             }
             catch (Exception ex)
             {
@@ -1548,7 +1560,7 @@ namespace UHFdevices
         /// </summary>
         public void EmptyWrittenTagQueue()
         {
-            _WrittenTagQueue.Clear();
+            lock (_WrittenTagQueue) _WrittenTagQueue.Clear();
         }
         /// <summary>
         /// Writes data to certain block on tag
@@ -2031,7 +2043,7 @@ namespace UHFdevices
                             {
                                 int rssi = 0;
                                 toCheck = _devicehandle.read();
-                                if (!_checkCRC(toCheck) || toCheck.Length == 8 || toCheck.StartsWith("HBE "))
+                                if (!_checkCRC(toCheck) || toCheck.Length != 8)
                                 {
                                     if (AsynchronousExceptionEvent != null)
                                         AsynchronousExceptionEvent(this, new AsyncExceptionEventArgs(_errorToException(toCheck, false)));
@@ -2051,7 +2063,7 @@ namespace UHFdevices
                             }
                             // Queued only when an EPC is known, but the event is raised for every
                             // locked tag.
-                            if (_tagReporting) _LockedTagQueue.Enqueue(r);
+                            if (_tagReporting) lock (_LockedTagQueue) _LockedTagQueue.Enqueue(r);
                             if (TagBlockLockStateChangedEvent != null)
                             {
                                 TagBlockLockStateChangedEvent(this, new EventArgs());
@@ -2168,7 +2180,7 @@ namespace UHFdevices
                                     continue;
                                 }
                             }
-                            _ReadTagQueue.Enqueue(r);
+                            lock (_ReadTagQueue) _ReadTagQueue.Enqueue(r);
                             if (EPCReadEvent != null)
                             {
                                 EPCReadEvent(this, new EventArgs());
@@ -2338,7 +2350,7 @@ namespace UHFdevices
                                     continue;
                                 }
                             }
-                            _ReadTagQueue.Enqueue(r);
+                            lock (_ReadTagQueue) _ReadTagQueue.Enqueue(r);
                             if (DataReadEvent != null) DataReadEvent(this, new EventArgs());
                         }
                     }
@@ -2517,7 +2529,7 @@ namespace UHFdevices
                             }
                             // Queued only when an EPC is known, but the event is raised for every
                             // written tag.
-                            if (_tagReporting) _WrittenTagQueue.Enqueue(r);
+                            if (_tagReporting) lock (_WrittenTagQueue) _WrittenTagQueue.Enqueue(r);
                             if (DataWrittenEvent != null)
                             {
                                 DataWrittenEvent(this, new EventArgs());
@@ -2642,7 +2654,7 @@ namespace UHFdevices
                             }
                             // Queued only when an EPC is known, but the event is raised for every
                             // killed tag.
-                            if (_tagReporting) _KilledTagQueue.Enqueue(r);
+                            if (_tagReporting) lock (_KilledTagQueue) _KilledTagQueue.Enqueue(r);
                             if (TagKilledEvent != null)
                             {
                                 TagKilledEvent(this, new EventArgs());
