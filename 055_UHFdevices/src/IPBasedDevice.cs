@@ -179,11 +179,15 @@ namespace UHFdevices
                     // so, try to read incoming bytes into our buffer
                     _readBytes = socketStream.Read(_inputByte, 0, 1);
 
-                    // Read returns 0 when the peer has closed the connection; nothing is appended
-                    // and the loop keeps calling Read.
+                    // Read returns 0 when the peer has closed the connection; this is reported
+                    // as a lost connection.
                     if ( _readBytes == 1 ) // we got a character
                     {
                         _inputstring.Append(Encoding.UTF8.GetString(_inputByte));
+                    }
+                    else
+                    {
+                        throw new ObjectDisposedException("socketStream", "The device closed the connection");
                     }
                 }
                 catch (System.IO.IOException exc)
