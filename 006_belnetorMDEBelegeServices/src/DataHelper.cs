@@ -111,6 +111,11 @@ namespace belnetor.MDE.BelegeServices
 
             alias = Path.Combine(folderPath, machineID + ".sdf");
 
+            if (!isInsideFolder(folderPath, alias))
+            {
+                return string.Empty;
+            }
+
             if (File.Exists(alias))
             {
                 File.Delete(alias);
