@@ -348,6 +348,7 @@ namespace belnetor.MDE.SQLiteTools
       catch (Exception ex)
       {
         //Roll back the transaction. 
+        rows1 = 0;
         transaction.Rollback();
         // The log shows the failing table and filter; the filter here is already quoted and
         // joined.
