@@ -96,5 +96,17 @@ namespace GeplanteAufgaben.Tests
             if (DateTime.Now.TimeOfDay < new TimeSpan(23, 59, 0))
                 Assert.Equal(today.AddHours(23).AddMinutes(59), t.GetNextExecutionDate(today.AddHours(23).AddMinutes(58)));
         }
+
+        [Fact]
+        public void End_of_period_window_keeps_a_run_due_on_a_later_day()
+        {
+            var today = DateTime.Now.Date;
+            var t = trigger(TriggerTypeEnum.Daily);
+            t.StartDate = today;
+            t.EndDate = today.AddHours(23).AddMinutes(59);
+
+            // Daily at 00:00, window up to 23:59: after today's run the next one is tomorrow at 00:00, not now.
+            Assert.Equal(today.AddDays(1), t.GetNextExecutionDate(today));
+        }
     }
 }
