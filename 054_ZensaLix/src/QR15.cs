@@ -846,10 +846,12 @@ namespace ZensaLix
 						}
 						catch (System.Exception e)
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!", e);
 						}
 						if (answer2 != "OK! 9356")
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!");
 						}
 					}
@@ -949,10 +951,12 @@ namespace ZensaLix
 						}
 						catch (System.Exception e)
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!", e);
 						}
 						if (answer2 != "OK! 9356")
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!");
 						}
 					}
@@ -1111,10 +1115,12 @@ namespace ZensaLix
 						}
 						catch (System.Exception e)
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!", e);
 						}
 						if (answer2 != "OK! 9356")
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!");
 						}
 					}
@@ -1210,10 +1216,12 @@ namespace ZensaLix
 						}
 						catch (System.Exception e)
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!", e);
 						}
 						if (answer2 != "OK! 9356")
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!");
 						}
 					}
@@ -1655,10 +1663,12 @@ namespace ZensaLix
 						}
 						catch (System.Exception e)
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!", e);
 						}
 						if (answer2 != "OK! 9356")
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!");
 						}
 					}
@@ -1780,10 +1790,12 @@ namespace ZensaLix
 						}
 						catch (System.Exception e)
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!", e);
 						}
 						if (answer2 != "OK! 9356")
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!");
 						}
 					}
@@ -1900,10 +1912,12 @@ namespace ZensaLix
 						}
 						catch (System.Exception e)
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!", e);
 						}
 						if (answer2 != "OK! 9356")
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!");
 						}
 					}
@@ -2018,10 +2032,12 @@ namespace ZensaLix
 						}
 						catch (System.Exception e)
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!", e);
 						}
 						if (answer2 != "OK! 9356")
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!");
 						}
 					}
@@ -2276,10 +2292,12 @@ namespace ZensaLix
 						}
 						catch (System.Exception e)
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!", e);
 						}
 						if (answer2 != "OK! 9356")
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!");
 						}
 					}
@@ -2443,10 +2461,12 @@ namespace ZensaLix
 						}
 						catch (System.Exception e)
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!", e);
 						}
 						if (answer2 != "OK! 9356")
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!");
 						}
 					}
@@ -2620,10 +2640,12 @@ namespace ZensaLix
 						}
 						catch (System.Exception e)
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!", e);
 						}
 						if (answer2 != "OK! 9356")
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!");
 						}
 					}
@@ -2791,10 +2813,12 @@ namespace ZensaLix
 						}
 						catch (System.Exception e)
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!", e);
 						}
 						if (answer2 != "OK! 9356")
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!");
 						}
 					}
@@ -3014,10 +3038,12 @@ namespace ZensaLix
 						}
 						catch (System.Exception e)
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Communication error with reader!", e);
 						}
 						if (answer2 != "OK! 9356")
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!");
 						}
 					}
@@ -3157,10 +3183,12 @@ namespace ZensaLix
 						}
 						catch (System.Exception e)
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Communication error with reader!", e);
 						}
 						if (answer2 != "OK! 9356")
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!");
 						}
 					}
@@ -3345,10 +3373,12 @@ namespace ZensaLix
 						}
 						catch (System.Exception e)
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Communication error with reader!", e);
 						}
 						if (answer2 != "OK! 9356")
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!");
 						}
 					}
@@ -3481,10 +3511,12 @@ namespace ZensaLix
 						}
 						catch (System.Exception e)
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Communication error with reader!", e);
 						}
 						if (answer2 != "OK! 9356")
 						{
+							System.Threading.Monitor.Exit(_isBusy);
 							throw new System.InvalidOperationException("Couldn't turn off RF power!");
 						}
 					}
