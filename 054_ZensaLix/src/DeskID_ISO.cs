@@ -1199,7 +1199,7 @@ namespace ZensaLix
                 }
                 // The whole range goes into _BlockQueue as one UTF-8 string. ReadBlockEvent fires
                 // once for the call, after the last block, not once per block.
-                _BlockQueue.Enqueue(System.Text.Encoding.UTF8.GetString(buffer).Substring(0, byteCount));
+                lock (_BlockQueue) _BlockQueue.Enqueue(System.Text.Encoding.UTF8.GetString(buffer).Substring(0, byteCount));
                 if (ReadBlockEvent != null) ReadBlockEvent(this, new EventArgs());
             }
             catch (System.Exception exception)
@@ -1402,7 +1402,7 @@ namespace ZensaLix
                 }
                 // As in the tagged overload, the whole range becomes one queue entry and one
                 // ReadBlockEvent.
-                _BlockQueue.Enqueue(System.Text.Encoding.UTF8.GetString(buffer).Substring(0, byteCount));
+                lock (_BlockQueue) _BlockQueue.Enqueue(System.Text.Encoding.UTF8.GetString(buffer).Substring(0, byteCount));
                 if (ReadBlockEvent != null) ReadBlockEvent(this, new EventArgs());
             }
             catch (System.Exception exception)
@@ -1589,7 +1589,7 @@ namespace ZensaLix
             {
                 // Entries come out in the order they were queued. Dequeue on an empty queue
                 // throws, and the exception is rewrapped here.
-                return this._BlockQueue.Dequeue();
+                lock (_BlockQueue) return this._BlockQueue.Dequeue();
             }
             catch (System.Exception exception)
             {
@@ -1604,7 +1604,7 @@ namespace ZensaLix
         /// <exception cref="System.InvalidOperationException">Thrown if the reader is busy.</exception> 
         public void EmptyBlockQueue()
         {
-            this._BlockQueue.Clear();
+            lock (_BlockQueue) this._BlockQueue.Clear();
         }
 
         #endregion readBlockQueue
@@ -3741,7 +3741,7 @@ namespace ZensaLix
                             }
                             // One _BlockQueue entry and one ReadBlockEvent per accepted reply
                             // line; the entry's length is the decoded byte count.
-                            this._BlockQueue.Enqueue(System.Text.Encoding.UTF8.GetString(buffer).Substring(0, (response.Length - 11) / 2));
+                            lock (_BlockQueue) this._BlockQueue.Enqueue(System.Text.Encoding.UTF8.GetString(buffer).Substring(0, (response.Length - 11) / 2));
                             if (ReadBlockEvent != null) ReadBlockEvent(this, new EventArgs());
                         }
                     } while (this._continueReadData || firstBreakSent);
