@@ -1639,7 +1639,7 @@ namespace ZensaLix
 
 					// The bytes are decoded as UTF-8 and cut to byteindex characters. For ASCII
 					// data that equals the number of bytes read.
-					_BlockQueue.Enqueue(System.Text.Encoding.UTF8.GetString(allbytes).Substring(0, byteindex));
+					lock (_BlockQueue) { _BlockQueue.Enqueue(System.Text.Encoding.UTF8.GetString(allbytes).Substring(0, byteindex)); }
 
 					// Fired once per call after all blocks, not once per block.
 					if (_ReadBlockEvent != null)
@@ -1888,7 +1888,7 @@ namespace ZensaLix
 						}
 					}
 
-					_BlockQueue.Enqueue(System.Text.Encoding.UTF8.GetString(allbytes).Substring(0, byteindex));
+					lock (_BlockQueue) { _BlockQueue.Enqueue(System.Text.Encoding.UTF8.GetString(allbytes).Substring(0, byteindex)); }
 					
 					if (_ReadBlockEvent != null)
 					{
@@ -2113,7 +2113,7 @@ namespace ZensaLix
 			{
 				// An empty queue, like every other failure here, ends up as
 				// InvalidOperationException.
-				return _BlockQueue.Dequeue();
+				lock (_BlockQueue) { return _BlockQueue.Dequeue(); }
 			}
 			catch (System.Exception e)
 			{
@@ -2126,7 +2126,7 @@ namespace ZensaLix
 		/// </summary>
 		public void EmptyBlockQueue()
 		{
-			_BlockQueue.Clear();
+			lock (_BlockQueue) { _BlockQueue.Clear(); }
 		}
 		
 		
@@ -4816,7 +4816,7 @@ namespace ZensaLix
 								}
 								// Each matching line becomes one _BlockQueue entry of (length -
 								// 11) / 2 bytes, decoded as in ReadDataFromTag.
-								_BlockQueue.Enqueue(System.Text.Encoding.UTF8.GetString(allbytes).Substring(0, (answer.Length - 11) / 2));
+								lock (_BlockQueue) { _BlockQueue.Enqueue(System.Text.Encoding.UTF8.GetString(allbytes).Substring(0, (answer.Length - 11) / 2)); }
 								if (_ReadBlockEvent != null)
 								{
 									_ReadBlockEvent(this, new System.EventArgs());
