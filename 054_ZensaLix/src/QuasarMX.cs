@@ -2320,6 +2320,7 @@ namespace ZensaLix
 			try
 			{
 				_writeBlock = startBlock;
+				_TagType = tagType;
 				_AsyncWriteData = new Thread(this._AsyncWriteBlockMethod);
 				_AsyncWriteData.IsBackground = true;
 				_AsyncWriteData.Start();
@@ -3851,11 +3852,11 @@ namespace ZensaLix
 				{
 					_bytestr.Append(_byte[i].ToString("X2"));
 				}
-				if (!_RF_Flag)
+				if ((_TagType != _lastTagType) || !_RF_Flag)
 				{
 					try
 					{
-						_SetTagType(_lastTagType);
+						_SetTagType(_TagType);
 					}
 					catch (Exception _e)
 					{
