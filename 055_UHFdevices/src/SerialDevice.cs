@@ -119,10 +119,10 @@ namespace UHFdevices
         }
 
         /// <summary>
-        /// Static, so partial input is shared by all SerialDevice instances; it keeps bytes
-        /// received before a timeout so the next read continues the same reply.
+        /// Held per SerialDevice instance; it keeps bytes received before a timeout so the next
+        /// read on the same port continues the same reply.
         /// </summary>
-        private static string _remainsstring = "";
+        private string _remainsstring = "";
 
         /// <summary>
         /// reads a response to a command from the COM port
