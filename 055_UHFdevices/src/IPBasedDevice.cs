@@ -25,10 +25,10 @@ namespace UHFdevices
         /// <summary>the newline string we send to the device after our command (and expect after the response)</summary>
         private static string _newlinestring = "\r";
         /// <summary>
-        /// Static like the newline string, so all IPBasedDevice instances share both the terminator
-        /// and any leftover partial reply.
+        /// Kept per instance, unlike the newline string, so a leftover partial reply is continued
+        /// only by the next read on the same connection.
         /// </summary>
-        private static string _remainsstring = "";
+        private string _remainsstring = "";
 
         #endregion
 
