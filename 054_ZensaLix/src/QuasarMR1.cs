@@ -835,6 +835,7 @@ public class QuasarMR1 : IDisposable, IRfidReader
         try
         {
             this._TagType = tagType;
+            this._continueRead = true;
             this._AFIFlag = true;
             this._AFI_Async = afi;
             // _AsyncRead is replaced on every call. A second start while a worker still holds the
@@ -869,6 +870,7 @@ public class QuasarMR1 : IDisposable, IRfidReader
         try
         {
             this._TagType = tagType;
+            this._continueRead = true;
             this._AFIFlag = false;
             this._AFI_Async = 0x00;
             this._AsyncRead = new Thread(new ThreadStart(this._AsyncSCReaderMethod));
@@ -2083,7 +2085,6 @@ public class QuasarMR1 : IDisposable, IRfidReader
         {
             try
             {
-                this._continueRead = true;
                 bool _wasCancelled = true;
                 bool afiFlag = this._AFIFlag;
                 byte afi = this._AFI_Async;
@@ -2102,6 +2103,7 @@ public class QuasarMR1 : IDisposable, IRfidReader
                 asynch += 0x01;
                 string asynchB = asynch.ToString("X2");
                 string value = asynchB + "14" + _computeTagType(this._TagType) + (afiFlag ? afi.ToString("X2") : "");
+                if (!this._continueRead) { return; }
                 this._devicehandle.send("\r" + value + _computeCRC(value) + "\r");
                 string answer = "";
                 bool success = true;
