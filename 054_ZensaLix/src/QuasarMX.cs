@@ -1021,6 +1021,7 @@ namespace ZensaLix
 				_AFIFlag = true;
 				_AFIvalue = afi;
 				_TagType = tagType;
+				_continueRead = true;
 				_AsyncRead = new Thread(this._AsyncSCReaderMethod);
 				_AsyncRead.IsBackground = true;
 				_AsyncRead.Start();
@@ -1048,6 +1049,7 @@ namespace ZensaLix
 				_AFIFlag = false;
 				_AFIvalue = 0x00;
 				_TagType = tagType;
+				_continueRead = true;
 				_AsyncRead = new Thread(this._AsyncSCReaderMethod);
 				_AsyncRead.IsBackground = true;
 				_AsyncRead.Start();
@@ -3252,7 +3254,6 @@ namespace ZensaLix
 			}
 			try
 			{
-				this._continueRead = true;
 				byte _AFIvalue = this._AFIvalue;
 				bool _AFIFlag = this._AFIFlag;
 				bool _again = true;
