@@ -1257,6 +1257,7 @@ namespace ZensaLix
 					_AFIFlag = true;
 					_AFIvalue = afi;
 					_TagType = tagType;
+					_continueRead = true;
 					// _AsyncSCReaderMethod has the reader repeat a single-slot inventory until
 					// cancelled, so the same tag can be queued many times.
 					_AsyncRead = new System.Threading.Thread(_AsyncSCReaderMethod);
@@ -1295,6 +1296,7 @@ namespace ZensaLix
 					_AFIFlag = false;
 					_AFIvalue = 0;
 					_TagType = tagType;
+					_continueRead = true;
 					_AsyncRead = new System.Threading.Thread(_AsyncSCReaderMethod);
 					_AsyncRead.IsBackground = true;
 					_AsyncRead.Start();
@@ -4209,7 +4211,6 @@ namespace ZensaLix
 			{
 				try
 				{
-					_continueRead = true;
 					byte tAFIvalue = _AFIvalue;
 					bool tAFIFlag = _AFIFlag;
 					bool sendBreak = true;
