@@ -862,6 +862,7 @@ namespace ZensaLix
                this._AFIFlag = true;
                this._AFIvalue = afi;
                this._TagType = tagType;
+               this._continueRead = true;
                // Runs a CNR INV with SSL, repeated by the reader until cancelled. Each tag line
                // raises TagIdReadEvent and InventoryCompletedEvent.
                this._AsyncRead = new System.Threading.Thread(new System.Threading.ThreadStart(this._AsyncSCReaderMethod));
@@ -895,6 +896,7 @@ namespace ZensaLix
                 this._AFIFlag = false;
                 this._AFIvalue = 0;
                 this._TagType = tagType;
+                this._continueRead = true;
                 this._AsyncRead = new System.Threading.Thread(new System.Threading.ThreadStart(this._AsyncSCReaderMethod));
                 this._AsyncRead.IsBackground = true;
                 this._AsyncRead.Start();
@@ -3262,7 +3264,6 @@ namespace ZensaLix
 			bool localUseAfi = this._AFIFlag;
 			try
 			{
-				this._continueRead = true;
 				bool localFirstBreakSent = true;
 
 				if ((this._TagType != this._lastTagType) ||
