@@ -186,5 +186,26 @@ namespace Rfid.Tests
                 Assert.False(reader.IsBusy());
             }
         }
+
+        [Theory]
+        [InlineData("QuasarMR1")]
+        [InlineData("QuasarSR")]
+        [InlineData("QuasarMX")]
+        [InlineData("QR15")]
+        [InlineData("DeskID_ISO")]
+        public void Continuous_inventory_cancelled_right_after_the_start_ends(string readerClass)
+        {
+            var reader = Open(readerClass);
+            using ((IDisposable)reader)
+            {
+                var done = new System.Threading.ManualResetEventSlim();
+                reader.TagIdReadCompletedEvent += (s, e) => done.Set();
+                reader.ReadTagIdsContinuously(TypeFor(reader));
+                reader.CancelContinuousTagIdRead();
+                Assert.True(done.Wait(5000));
+                Assert.Equal("No exception has occurred", reader.AsyncronousException().Message);
+                Assert.Equal(Uid, ReadTag(reader).TagId);
+            }
+        }
     }
 }
