@@ -207,5 +207,27 @@ namespace Rfid.Tests
                 Assert.Equal(Uid, ReadTag(reader).TagId);
             }
         }
+
+        [Theory]
+        [InlineData("QuasarMX")]
+        [InlineData("DeskID_UHF")]
+        public void Opening_a_reader_that_hangs_up_fails_instead_of_hanging(string readerClass)
+        {
+            var device = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
+            device.Start();
+            int port = ((System.Net.IPEndPoint)device.LocalEndpoint).Port;
+            var open = System.Threading.Tasks.Task.Run(() => readerClass == "DeskID_UHF"
+                ? (IDisposable)new UHFdevices.DeskID_UHF("127.0.0.1", port, "ETSI") : new QuasarMX("127.0.0.1", port));
+            // the device takes the first command and closes the connection
+            using (var host = device.AcceptTcpClient())
+            {
+                var line = host.GetStream();
+                int b;
+                do b = line.ReadByte(); while (b != '\r' && b != -1);
+            }
+            device.Stop();
+            Assert.True(((IAsyncResult)open).AsyncWaitHandle.WaitOne(5000));
+            Assert.IsType<InvalidOperationException>(open.Exception.InnerException);
+        }
     }
 }
