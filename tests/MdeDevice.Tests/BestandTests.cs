@@ -29,7 +29,7 @@ namespace MdeDevice.Tests
             + " INSERT INTO KHKLagerorte (Mandant, Lagerkennung, Bezeichnung) VALUES (1, 'L01', 'Hauptlager')"
             + " INSERT INTO KHKLagerplaetze (Mandant, PlatzID, Lagerkennung, Kurzbezeichnung, IstGesperrt, IstGesperrtInventur) VALUES (1, 1, 'L01', 'Regal 1', 0, 0), (1, 2, 'L01', 'Regal 2', 0, 0), (1, 3, 'L01', 'Regal 3', -1, 0), (1, 4, 'L01', 'Regal 4', 0, -1)";
 
-        static void Run(DeviceFolder folder, Action<DBManager, Tools> job)
+        static void Run(DeviceFolder folder, Action<DBManager, Tools> job, string rows = Rows)
         {
             using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
             {
@@ -37,7 +37,7 @@ namespace MdeDevice.Tests
                     "Tables/KHKLagerplatzbestaende.sql", "Tables/KHKLagerorte.sql", "Tables/KHKLagerplaetze.sql", "Tables/KHKChargen.sql", "SqlFiles/abaMDEsp_getArtikelBestand.sql", "SqlFiles/abaMDEsp_getArtikelLagerBestand.sql",
                     "SqlFiles/abaMDEsp_getChargenBestand.sql", "SqlFiles/abaMDEsp_getChargenLagerBestand.sql", "SqlFiles/abaSync_abaMdeBelegerfassungCE35.sql", "SqlFiles/abaMdeBelege.sql", "SqlFiles/abaMdeGeraetDaten.sql",
                     "SqlFiles/abaMDEsp_getSeriennummernBestand.sql", "SqlFiles/abaMDEsp_getSeriennummernLagerBestand.sql");
-                using (var con = new SqlConnection(cs)) { con.Open(); new SqlCommand(Rows, con).ExecuteNonQuery(); }
+                using (var con = new SqlConnection(cs)) { con.Open(); new SqlCommand(rows, con).ExecuteNonQuery(); }
                 Konfigurator konfigurator = new Konfigurator();
                 konfigurator.DataBasePath = folder.CreateDatabase("mde.sdf", "Local.sql");
                 konfigurator.Server = "127.0.0.1," + server.Port;
@@ -101,6 +101,25 @@ namespace MdeDevice.Tests
                     Assert.Equal("C300", row["Artikelnummer"]);
                     Assert.Equal(300m, (decimal)row["Bestand"]);
                 });
+        }
+
+        [Fact]
+        public void TheGlobalShelfLifeRuleChecksTheBatchesOfTheArticleAskedFor()
+        {
+            // only the rule for every article, customer group and customer: 30 days left before the expiry date
+            string rows = Rows + " CREATE TABLE abaArtikelKundenRestlaufzeiten (Mandant smallint, Artikelnummer varchar(20), Kundengruppe varchar(20), Kundennummer varchar(20), MinRestlaufzeit int, RestlaufzeitModus smallint)"
+                + " INSERT INTO abaArtikelKundenRestlaufzeiten (Mandant, Artikelnummer, Kundengruppe, Kundennummer, MinRestlaufzeit, RestlaufzeitModus) VALUES (1, '*', '*', '*', 30, 3)"
+                + " INSERT INTO KHKChargen (Mandant, Artikel, AuspraegungID, Charge, Verfallsdatum, FreigabeStatus, Bestand) VALUES (1, 'B200', 0, 'CH-10', '" + DateTime.Today.AddDays(10).ToString("yyyy-MM-dd") + "', 1, 5),"
+                + " (1, 'B200', 0, 'CH-60', '" + DateTime.Today.AddDays(60).ToString("yyyy-MM-dd") + "', 1, 5)";
+            using (DeviceFolder folder = new DeviceFolder())
+                Run(folder, (db, tools) =>
+                {
+                    ArtikelRestlaufzeit restlaufzeit = new ArtikelRestlaufzeit(db, 1, -1);
+                    restlaufzeit.Read("B200", "G1", "K100");
+                    Assert.True(restlaufzeit.IsInitialize);
+                    Assert.False(restlaufzeit.CheckChargeRestlaufzeit("CH-10"));
+                    Assert.True(restlaufzeit.CheckChargeRestlaufzeit("CH-60"));
+                }, rows);
         }
 
         [Fact]
