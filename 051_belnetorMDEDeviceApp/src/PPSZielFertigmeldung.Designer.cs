@@ -114,6 +114,8 @@ namespace belnetor.MDE.Device.App
         {
             if (txt1.Text.Trim() == string.Empty)
             {
+                _belID = 0;
+                label2.Text = "";
                 return;
             }
 
@@ -142,6 +144,8 @@ namespace belnetor.MDE.Device.App
         {
             if (txt2.Text.Trim() == string.Empty)
             {
+                _lagerplatzID = 0;
+                label4.Text = "Lagerplatz";
                 return;
             }
 
