@@ -123,6 +123,23 @@ namespace MdeDevice.Tests
         }
 
         [Fact]
+        public void ABinReadAgainThroughTheSameObjectStaysThatBin()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+                Run(folder, (db, tools) =>
+                {
+                    Cash.Clear();
+                    // the second read finds the bin in the cache, where the first read put this very object
+                    Lager lager = new Lager(db, tools, 1, string.Empty);
+                    lager.ReadLagerPlatzID("2");
+                    lager.ReadLagerPlatzID("2");
+                    Assert.True(lager.IsInitialize);
+                    Assert.Equal(2, lager.PlatzID);
+                    Assert.Equal("Regal 2", lager.Kurzbezeichnung);
+                });
+        }
+
+        [Fact]
         public void AQuantityInSalesUnitsCountsTheirBaseUnits()
         {
             using (DeviceFolder folder = new DeviceFolder())
