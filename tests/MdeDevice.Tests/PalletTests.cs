@@ -1,6 +1,8 @@
 using System;
 using System.Data.SqlClient;
 using System.IO;
+using System.Reflection;
+using System.Runtime.Serialization;
 using belnetor.MDE.Device.App;
 using SqlServerStandIn;
 using Xunit;
@@ -81,6 +83,25 @@ namespace MdeDevice.Tests
                 Assert.Equal(5001, charge.USER_FaBelID);
                 db.CloseConnection();
                 SqlConnection.ClearAllPools();
+            }
+        }
+
+        [Fact]
+        public void AnAllDigitScanTooLongForAPalletIdLeavesThePalletModeOff()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+            {
+                Konfigurator konfigurator = new Konfigurator();
+                konfigurator.Settings.Online = true;
+                konfigurator.PaletteSucheEinstellungen.PaletteSucheBenutzerdefinierteSuche = true;
+                frmMain form = (frmMain)FormatterServices.GetUninitializedObject(typeof(frmMain));
+                typeof(frmMain).GetField("_konfigurator", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, konfigurator);
+                typeof(frmMain).GetField("_dbManager", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, new DBManager(konfigurator));
+
+                // a GS1 code (01 GTIN, 17 best-before date) is all digits but too long for a pallet id
+                typeof(frmMain).GetMethod("AutoSwitchMode", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { "0104012345678901172612" });
+
+                Assert.False(konfigurator.Settings.PalettenMode);
             }
         }
     }
