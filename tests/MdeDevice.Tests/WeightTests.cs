@@ -62,6 +62,36 @@ namespace MdeDevice.Tests
         }
 
         [Fact]
+        public void AShortCodeScannedInThePackageWeightFormDoesNotSpoilTheNextLabel()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+            {
+                Konfigurator konfigurator = new Konfigurator();
+                konfigurator.DataBasePath = folder.CreateDatabase("mde.sdf", "Local.sql");
+                DBManager db = new DBManager(konfigurator);
+                db.OpenConnectionCE();
+                Mandant mandant = new Mandant(1, 2026, db);
+                Beleg beleg = (Beleg)FormatterServices.GetUninitializedObject(typeof(Beleg));
+                beleg.Belegart = (Belegart)FormatterServices.GetUninitializedObject(typeof(Belegart));
+                beleg.Belegart.Kennzeichen = "WG";
+                typeof(Belegart).GetField("_eigenschaften", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(beleg.Belegart, new Eigenschaften(db, 1));
+                beleg.BelPosList = new List<BelegPosition>();
+                BelegPosition position = new BelegPosition(beleg, db, mandant, new Tools(db, 1));
+                position.Artikelnummer = "K500";
+                position.Typ = Enumerations.PositionTyp.Artikel;
+
+                // a count typed into the scan field by mistake, then a package label
+                using (frmPositionGewicht form = new frmPositionGewicht(null, beleg.Belegart, position, new Tools(db, 1), null))
+                {
+                    foreach (char c in "12\r3103007250\r")
+                        Handler(form, "txtScanFeld_KeyPress", new KeyPressEventArgs(c));
+                    Assert.Equal(7.25m, form.Gesamtgewicht);
+                }
+                db.CloseConnection();
+            }
+        }
+
+        [Fact]
         public void AScaleCodeWeighsOnTheScaleAndTheWeighingIsLoggedForTheDocument()
         {
             using (DeviceFolder folder = new DeviceFolder())
