@@ -1025,7 +1025,7 @@ namespace belnetor.MDE.Device.App
             bool found = false;
             string refNummer = "";
 
-            if (this._dtSollBelege.Rows.Count == 0)
+            if (this._dtSollBelege == null || this._dtSollBelege.Rows.Count == 0)
             {
                 this.txtEingabe.Text = "";
                 return;
@@ -1104,6 +1104,10 @@ namespace belnetor.MDE.Device.App
                 catch
                 {
                     this.Sollbeleg = null;
+                    if (found)
+                    {
+                        break;
+                    }
                 }
             }
             Cursor.Current = Cursors.Default;
