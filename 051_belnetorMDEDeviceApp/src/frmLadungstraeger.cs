@@ -653,6 +653,8 @@ namespace belnetor.MDE.Device.App
 		private void dgVerursacherManuellRueck_Click(object sender, System.EventArgs e)
 		{
 			this._currentRowIndexRuecknamhme = dgVerursacherManuellRueck.CurrentRowIndex;
+			if (this._currentRowIndexRuecknamhme < 0)
+				return;
 			dgVerursacherManuellRueck.Select(this._currentRowIndexRuecknamhme);
 
 			int iAnzahl;
