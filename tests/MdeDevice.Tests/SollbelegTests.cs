@@ -91,6 +91,23 @@ namespace MdeDevice.Tests
         }
 
         [Fact]
+        public void AfterAnUnknownDocumentNumberTheSameObjectStillReadsATargetDocument()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+            using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
+            {
+                DBManager db = Device(folder, server, ServerDatabase(server));
+                SollBeleg soll = NewSollBeleg(db);
+
+                Assert.False(soll.ReadBeleg("ERP", 1, 9999));
+                Assert.True(soll.ReadBeleg("ERP", 1, 9001));
+                Assert.Equal(2, soll.dtBelegePositionen.Rows.Count);
+                db.CloseConnection();
+                SqlConnection.ClearAllPools();
+            }
+        }
+
+        [Fact]
         public void LiveTheChosenTargetDocumentIsLockedForTheOperatorUntilHisListOpensAgain()
         {
             using (DeviceFolder folder = new DeviceFolder())
