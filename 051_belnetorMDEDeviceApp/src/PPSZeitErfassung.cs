@@ -512,20 +512,20 @@ namespace belnetor.MDE.Device.App
         /// <returns></returns>
         public bool IstArbeitsgangNummerExist(int faBelId, string arbeitsgangNummer)
         {
-            // The order is joined by BelID alone, so any row means the step number exists for this
+            // The order is joined by BelID and Mandant, so any row means the step number exists for this
             // order; positions are optional via the LEFT JOIN.
             string selectQuery =
                     "SELECT KHKPpsArbeitsgaenge.Arbeitsgangnummer, KHKPpsFaBelege.BelID, KHKPpsFaBelegePositionen.BelPosid, KHKPpsArbeitsgaenge.Arbeitsgangnummer AS RessourceNummer, COALESCE(KHKPpsFaBelegePositionen.Matchcode, KHKPpsFaBelege.Matchcode) AS Matchcode, KHKPpsFaBelegePositionen.Dimensionstext " +                    
                     "FROM KHKPpsArbeitsgaenge WITH(READUNCOMMITTED) " +
                     "INNER JOIN KHKPpsFaBelege WITH(READUNCOMMITTED) " +
-                    	"ON (KHKPpsFaBelege.BelID = " + faBelId + ") " +                    
+                    	"ON (KHKPpsFaBelege.BelID = " + faBelId + " AND KHKPpsFaBelege.Mandant = " + _mandant.MandantID + ") " +                    
                     "LEFT JOIN KHKPpsFaBelegePositionen WITH(READUNCOMMITTED) " +
 			            "ON (KHKPpsFaBelegePositionen.BelID = KHKPpsFaBelege.BelID AND " +
 				        "KHKPpsFaBelegePositionen.Mandant = KHKPpsFaBelege.Mandant AND " +
 				        "KHKPpsFaBelegePositionen.RessourceNummer = KHKPpsArbeitsgaenge.Arbeitsgangnummer AND " +
 				        "KHKPpsFaBelegePositionen.RessourceTyp = 'AG') " +
                     "WHERE " +                    
-                        " KHKPpsArbeitsgaenge.Arbeitsgangnummer = " + Tools.Str2Sql(arbeitsgangNummer);
+                        " KHKPpsArbeitsgaenge.Arbeitsgangnummer = " + Tools.Str2Sql(arbeitsgangNummer) + " AND KHKPpsArbeitsgaenge.Mandant = " + _mandant.MandantID;
 
             DataTable dataTable = _dbManager.GetDataTableFromPublisher(selectQuery, "KHKPpsFaBelegePositionen");
 
