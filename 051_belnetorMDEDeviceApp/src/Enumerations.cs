@@ -60,8 +60,8 @@ namespace belnetor.MDE.Device.App
             public const PositionTyp Abschreibung = PositionTyp.Abschreibung;
         }
 
-        // Values of abaMDEBelegarten.IstLagerBestandAnzeigeDialog: 0 is no stock dialog (frmMain.20); the form opens the
-        // pallet stock at 2 and the parent-pallet stock at 5 by their numbers (frmMain.10).
+        // Values of abaMDEBelegarten.IstLagerBestandAnzeigeDialog: 0 is no stock dialog (frmMain.BelPosMenu); the form opens the
+        // pallet stock at 2 and the parent-pallet stock at 5 by their numbers (frmMain.Pruefungen.Sollbeleg).
         public static class BestandAnzeigeDialog
         {
             public const int Automatisch = 8;

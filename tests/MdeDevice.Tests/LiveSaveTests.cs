@@ -37,7 +37,7 @@ namespace MdeDevice.Tests
                 Assert.True(session.NeuerBeleg(0, string.Empty, (MDEGeraet)FormatterServices.GetUninitializedObject(typeof(MDEGeraet))));
                 Beleg beleg = session.aktuellerBeleg;
 
-                // the live start as erzeuge_Beleg makes it (frmMain.3.cs): the header on the server is the parked copy
+                // the live start as erzeuge_Beleg makes it (frmMain.BelegErzeugen.cs): the header on the server is the parked copy
                 beleg.SperrStatus = 1;
                 beleg.SaveLiveBeleg();
                 beleg.IstGeparkteBeleg = true;
