@@ -61,7 +61,6 @@ Public Class ArtikelRueckmeldungSerienNr
         End Get
     End Property
 
-    '--- #5458
     Public ReadOnly Property BestandAktuell As Short Implements ArtikelRueckmeldungSn.BestandAktuell
         Get
             Return _realObject.BestandAktuell
@@ -116,7 +115,6 @@ Public Class ArtikelRueckmeldungSerienNr
         _realObject = New belnetor.OfficeLine.Wawi.RENROZO.PPS.ArtikelRueckmeldungSerienNr(CType(Parent, ArtikelRueckmeldung).GetRealObject, SerienNr)
     End Sub
 
-    '--- #5458
     Public ReadOnly Property MengeBasisRM As Short Implements ArtikelRueckmeldungSn.MengeBasisRM
         Get
             Return _realObject.MengeBasisRM

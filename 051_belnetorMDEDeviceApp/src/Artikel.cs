@@ -3271,7 +3271,7 @@ namespace belnetor.MDE.Device.App
 
         /// <summary>
         /// laut Artikel verbrauchen Chargen die innerhalb der Restlaufzeit verfallen (NICHT UM EINE STUFE BESSER WERDEN LASSEN) => VIOLETT
-        /// abgelaufen Chargen dürfen nicht verbracht werden (violett) (laut Ticket #2020110510000036)
+        /// abgelaufen Chargen dürfen nicht verbracht werden (violett)
         /// </summary>
         /// <param name="drLPbestand"></param>
         /// <param name="Item"></param>

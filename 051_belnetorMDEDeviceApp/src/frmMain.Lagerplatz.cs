@@ -91,7 +91,7 @@ namespace belnetor.MDE.Device.App
             else if (_session.aktuellerBeleg.Belegart.IstLagerbewegung)
             {
                 //LB Anpassung
-                //HerkunftsLPKennung immer setzen lt. TFS #16756
+                //HerkunftsLPKennung immer setzen
                 //wer LagerplatzID setzen will, setzt diese später im Datensatz
                 //gemäss der eingestellten Bestandswirkung
 
