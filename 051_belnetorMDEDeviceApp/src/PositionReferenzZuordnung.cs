@@ -93,26 +93,26 @@ namespace belnetor.MDE.Device.App
                 int key = (int)dataRow["MdeBelPosID"];
                 if (positionenList.Contains(key))
                 {
-                    int int32 = (int)dataRow["ReferenzBelPosID"];
-                    string str = dataRow.IsNull("Referenznummer") ? string.Empty : (string)dataRow["Referenznummer"];
+                    int referenzBelPosID = (int)dataRow["ReferenzBelPosID"];
+                    string referenznummer = dataRow.IsNull("Referenznummer") ? string.Empty : (string)dataRow["Referenznummer"];
                     // IstMenge is the quantity the current document already holds for this
                     // reference line.
-                    Decimal num1 = this._sesion.aktuellerBeleg.GetMenge2ReferenzBelPosID(int32);
+                    Decimal istMenge = this._sesion.aktuellerBeleg.GetMenge2ReferenzBelPosID(referenzBelPosID);
                     Decimal menge = dataRow.IsNull("Menge") ? new Decimal(0) : (Decimal)dataRow["Menge"];
-                    Decimal num2 = dataRow.IsNull("MengeVerarbeitet") ? new Decimal(0) : (Decimal)dataRow["MengeVerarbeitet"];
-                    int num3 = dataRow.IsNull("ReferenzBelPosStID") ? 0 : (int)dataRow["ReferenzBelPosStID"];
+                    Decimal mengeVerarbeitet = dataRow.IsNull("MengeVerarbeitet") ? new Decimal(0) : (Decimal)dataRow["MengeVerarbeitet"];
+                    int referenzBelPosStID = dataRow.IsNull("ReferenzBelPosStID") ? 0 : (int)dataRow["ReferenzBelPosStID"];
                     // SollMenge is the still-open order quantity, e.g. Menge 10 minus
                     // MengeVerarbeitet 3 gives 7.
                     this._restPosition.Add(new PositionReferenzZuordnung.RestPosition()
                     {
                         Index = index,
                         MdeBelPosID = key,
-                        ReferenzBelPosID = int32,
-                        Referenznummer = str,
-                        SollMenge = menge - num2,
-                        IstMenge = num1,
+                        ReferenzBelPosID = referenzBelPosID,
+                        Referenznummer = referenznummer,
+                        SollMenge = menge - mengeVerarbeitet,
+                        IstMenge = istMenge,
                         EingegebeneMenge = new Decimal(0),
-                        ReferenzBelPosStID = num3
+                        ReferenzBelPosStID = referenzBelPosStID
                     });
                 }
             }
@@ -123,7 +123,7 @@ namespace belnetor.MDE.Device.App
         /// </summary>
         private void loadListView()
         {
-            Decimal num2 = new Decimal(0);
+            Decimal summeRestmenge = new Decimal(0);
             this.lstView.Items.Clear();
             for (int index = 0; index < this._restPosition.Count; ++index)
             {
@@ -132,12 +132,12 @@ namespace belnetor.MDE.Device.App
                 Decimal restmenge = restPosition.SollMenge - restPosition.IstMenge - restPosition.EingegebeneMenge;
                 if (!(restmenge <= new Decimal(0)))
                 {
-                    num2 += restmenge;
+                    summeRestmenge += restmenge;
                     ListViewItem item = this.getItem(restPosition, restmenge);
                     this.lstView.Items.Add(item);
                 }
             }
-            this.label1.Text = num2.ToString("G0");
+            this.label1.Text = summeRestmenge.ToString("G0");
         }
 
         private List<int> getPositionenList()
@@ -147,9 +147,9 @@ namespace belnetor.MDE.Device.App
             for (int index = 0; index < dtBelegePositionen.Rows.Count; ++index)
             {
                 DataRow dataRow = dtBelegePositionen.Rows[index];
-                string str = dataRow.IsNull("Artikelnummer") ? string.Empty : (string)dataRow["Artikelnummer"];
-                int num = dataRow.IsNull("AuspraegungID") ? 0 : (int)dataRow["AuspraegungID"];
-                if (this._aktuellePositionSoll.Artikelnummer == str && this._aktuellePositionSoll.AuspraegungID == num)
+                string artikelnummer = dataRow.IsNull("Artikelnummer") ? string.Empty : (string)dataRow["Artikelnummer"];
+                int auspraegungID = dataRow.IsNull("AuspraegungID") ? 0 : (int)dataRow["AuspraegungID"];
+                if (this._aktuellePositionSoll.Artikelnummer == artikelnummer && this._aktuellePositionSoll.AuspraegungID == auspraegungID)
                 {
                     int key = (int)dataRow["MdeBelPosID"];
                     intList.Add(key);
@@ -178,7 +178,7 @@ namespace belnetor.MDE.Device.App
         private PositionReferenzZuordnung.RestPosition belegSuche(string referenzNummer)
         {
             PositionReferenzZuordnung.RestPosition restPosition = (PositionReferenzZuordnung.RestPosition)null;
-            bool flag = false;
+            bool gefunden = false;
             int index1 = -1;
             for (int index2 = 0; index2 < this._restPosition.Count; ++index2)
             {
@@ -186,11 +186,11 @@ namespace belnetor.MDE.Device.App
                 {
                     restPosition = this._restPosition[index2];
                     index1 = restPosition.Index;
-                    flag = true;
+                    gefunden = true;
                     break;
                 }
             }
-            if (!flag)
+            if (!gefunden)
                 return (PositionReferenzZuordnung.RestPosition)null;
             for (int index2 = 0; index2 < this.lstView.Items.Count; ++index2)
             {
@@ -229,16 +229,16 @@ namespace belnetor.MDE.Device.App
         /// </summary>
         private void erzeugePositionen()
         {
-            bool flag = true;
+            bool erstePosition = true;
             for (int index = 0; index < this._restPosition.Count; ++index)
             {
                 if (!(this._restPosition[index].EingegebeneMenge <= new Decimal(0)))
                 {
-                    if (flag)
+                    if (erstePosition)
                     {
                         this.setReferenyZuGescentePosition(this._restPosition[index].EingegebeneMenge, this._restPosition[index].ReferenzBelPosID, this._restPosition[index].ReferenzBelPosStID);
                         this.copyValues(this._aktuellePosition, this._restPosition[index].ReferenzBelPosID);
-                        flag = false;
+                        erstePosition = false;
                     }
                     else if (this._aktuellePosition.Typ == Enumerations.PositionTyp.Artikel)
                         this.erzeugePosition(this._aktuellePosition.Artikel, this._restPosition[index].EingegebeneMenge, this._restPosition[index].ReferenzBelPosID, this._restPosition[index].ReferenzBelPosStID);
@@ -296,7 +296,7 @@ namespace belnetor.MDE.Device.App
             belegPos.MengeBasis = belegPos.GetBasisMenge(menge);
             belegPos.BelPosReferenzListe[0].SetReferenzBelPosID(referenzBelPosID, referenzBelPosStID);
             // Batches are distributed in base units, not in the entered unit.
-            Decimal num = belegPos.MengeBasis;
+            Decimal restMengeBasis = belegPos.MengeBasis;
             if (this._aktuellePosition.ChargenListe.Count == 0)
             {
                 this.copyValues(belegPos, referenzBelPosID);
@@ -313,27 +313,27 @@ namespace belnetor.MDE.Device.App
                 // batches of 5, 5 and 5 against 8 give 5 and 3, and the loop stops.
                 for (int index = 0; index < this._aktuellePosition.ChargenListe.Count; ++index)
                 {
-                    if (num > new Decimal(0))
+                    if (restMengeBasis > new Decimal(0))
                     {
-                        if (this._aktuellePosition.ChargenListe[index].Menge <= num)
+                        if (this._aktuellePosition.ChargenListe[index].Menge <= restMengeBasis)
                         {
                             belegPos.BelPosReferenzListe[0].NewBelPosRefCh(referenzBelPosID, 0, this._aktuellePosition.ChargenListe[index].Charge, this._aktuellePosition.ChargenListe[index].Menge, new DateTime(), Enumerations.FreigabeStatus.Ungeprueft, referenzBelPosStID, true);
-                            num -= this._aktuellePosition.ChargenListe[index].Menge;
+                            restMengeBasis -= this._aktuellePosition.ChargenListe[index].Menge;
                         }
-                        else if (this._aktuellePosition.ChargenListe[index].Menge > num)
+                        else if (this._aktuellePosition.ChargenListe[index].Menge > restMengeBasis)
                         {
-                            belegPos.BelPosReferenzListe[0].NewBelPosRefCh(referenzBelPosID, 0, this._aktuellePosition.ChargenListe[index].Charge, num, new DateTime(), Enumerations.FreigabeStatus.Ungeprueft, referenzBelPosStID, true);
-                            num -= this._aktuellePosition.ChargenListe[index].Menge;
+                            belegPos.BelPosReferenzListe[0].NewBelPosRefCh(referenzBelPosID, 0, this._aktuellePosition.ChargenListe[index].Charge, restMengeBasis, new DateTime(), Enumerations.FreigabeStatus.Ungeprueft, referenzBelPosStID, true);
+                            restMengeBasis -= this._aktuellePosition.ChargenListe[index].Menge;
                             break;
                         }
                     }
                 }
                 // Any leftover goes onto the last batch entry. For example, batches of 3 and 2
                 // against 8 leave 3, so the last entry becomes 5.
-                if (num > new Decimal(0))
+                if (restMengeBasis > new Decimal(0))
                 {
                     int count = belegPos.BelPosReferenzListe[0].BelPosReferenzChListe.Count;
-                    belegPos.BelPosReferenzListe[0].BelPosReferenzChListe[count - 1].Menge += num;
+                    belegPos.BelPosReferenzListe[0].BelPosReferenzChListe[count - 1].Menge += restMengeBasis;
                 }
             }
             this.copyValues(belegPos, referenzBelPosID);
@@ -352,7 +352,7 @@ namespace belnetor.MDE.Device.App
             belegPositionPalette.Menge = menge;
             belegPositionPalette.MengeBasis = belegPositionPalette.GetBasisMenge(menge);
             belegPositionPalette.BelPosReferenzListe[0].SetReferenzBelPosID(referenzBelPosID, referenzBelPosStID);
-            Decimal num = belegPositionPalette.MengeBasis;
+            Decimal restMengeBasis = belegPositionPalette.MengeBasis;
             if (this._aktuellePosition.ChargenListe.Count == 0)
             {
                 this.copyValues(belegPositionPalette, referenzBelPosID);
@@ -367,17 +367,17 @@ namespace belnetor.MDE.Device.App
             {
                 for (int index = 0; index < this._aktuellePosition.ChargenListe.Count; ++index)
                 {
-                    if (num > new Decimal(0))
+                    if (restMengeBasis > new Decimal(0))
                     {
-                        if (this._aktuellePosition.ChargenListe[index].Menge <= num)
+                        if (this._aktuellePosition.ChargenListe[index].Menge <= restMengeBasis)
                         {
                             belegPositionPalette.BelPosReferenzListe[0].BelPosReferenzChListe[index].Menge = this._aktuellePosition.ChargenListe[index].Menge;
-                            num -= this._aktuellePosition.ChargenListe[index].Menge;
+                            restMengeBasis -= this._aktuellePosition.ChargenListe[index].Menge;
                         }
-                        else if (this._aktuellePosition.ChargenListe[index].Menge > num)
+                        else if (this._aktuellePosition.ChargenListe[index].Menge > restMengeBasis)
                         {
-                            belegPositionPalette.BelPosReferenzListe[0].BelPosReferenzChListe[index].Menge = num;
-                            num -= this._aktuellePosition.ChargenListe[index].Menge;
+                            belegPositionPalette.BelPosReferenzListe[0].BelPosReferenzChListe[index].Menge = restMengeBasis;
+                            restMengeBasis -= this._aktuellePosition.ChargenListe[index].Menge;
                             break;
                         }
                     }
@@ -388,10 +388,10 @@ namespace belnetor.MDE.Device.App
                 }
                 // A leftover after all batches is added to the last batch entry, as in the article
                 // case.
-                if (num > new Decimal(0))
+                if (restMengeBasis > new Decimal(0))
                 {
                     int count = belegPositionPalette.BelPosReferenzListe[0].BelPosReferenzChListe.Count;
-                    belegPositionPalette.BelPosReferenzListe[0].BelPosReferenzChListe[count - 1].Menge += num;
+                    belegPositionPalette.BelPosReferenzListe[0].BelPosReferenzChListe[count - 1].Menge += restMengeBasis;
                 }
             }
             this.copyValues(belegPositionPalette, referenzBelPosID);
@@ -430,8 +430,8 @@ namespace belnetor.MDE.Device.App
             }
             else
             {
-                Decimal num1 = restPosition.SollMenge - restPosition.IstMenge - restPosition.EingegebeneMenge;
-                this.txtScanFeld2.Text = num1.ToString("G0");
+                Decimal restmenge = restPosition.SollMenge - restPosition.IstMenge - restPosition.EingegebeneMenge;
+                this.txtScanFeld2.Text = restmenge.ToString("G0");
                 this.txtScanFeld2.Focus();
                 this.txtScanFeld2.SelectAll();
             }
@@ -441,12 +441,12 @@ namespace belnetor.MDE.Device.App
         {
             if (this.txtScanFeld2.Text.Trim() == string.Empty)
                 return;
-            Decimal num = new Decimal(0);
+            Decimal menge = new Decimal(0);
             // Parsing follows the device culture. Invalid text keeps the focus and selects the
             // text for correction.
             try
             {
-                num = Decimal.Parse(this.txtScanFeld2.Text);
+                menge = Decimal.Parse(this.txtScanFeld2.Text);
             }
             catch
             {
@@ -460,7 +460,7 @@ namespace belnetor.MDE.Device.App
                 return;
             // Clears both fields and redraws the list so the remainder and total reflect the new
             // entry.
-            this.setEingegebeneMenge(this.txtScanFeld.Text, num);
+            this.setEingegebeneMenge(this.txtScanFeld.Text, menge);
             this.txtScanFeld.Text = "";
             this.txtScanFeld2.Text = "";
             this.txtScanFeld.Focus();
@@ -476,16 +476,16 @@ namespace belnetor.MDE.Device.App
         {
             // If nothing was entered, confirmation 5298 is needed. Answering Yes still closes with
             // OK, but no position is changed.
-            bool flag = false;
+            bool mengeEingegeben = false;
             for (int index = 0; index < this._restPosition.Count; ++index)
             {
                 if (this._restPosition[index].EingegebeneMenge > new Decimal(0))
                 {
-                    flag = true;
+                    mengeEingegeben = true;
                     break;
                 }
             }
-            if (!flag)
+            if (!mengeEingegeben)
             {
                 DialogResult messageAusgeben = Messages.ZeigeMeldung(5298);
                 if (messageAusgeben != DialogResult.Yes)
