@@ -28,30 +28,30 @@ namespace belnetor.MDE.Device.App
             {
                 return;
             }
-            bool flag1 = false;
-            bool flag2 = false;
+            bool geraetDefiniert = false;
+            bool neueVersion = false;
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor;
-            flag1 = this.istMdeFuerDieserGeraeteDefeniert();
-            if (flag1)
+            geraetDefiniert = this.istMdeFuerDieserGeraeteDefeniert();
+            if (geraetDefiniert)
             {
-                bool flag = this.istDiefenierteVersionRichtig();
-                if (!flag)
+                bool versionRichtig = this.istDiefenierteVersionRichtig();
+                if (!versionRichtig)
                 {
-                    flag2 = this.istVersionExist();
+                    neueVersion = this.istVersionExist();
                 }
             }
             else
             {
-                flag2 = this.istAndereVersionExist();
+                neueVersion = this.istAndereVersionExist();
             }
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default;
-            if (!flag2)
+            if (!neueVersion)
             {
                 return;
             }
             System.Windows.Forms.MessageBox.Show("Neue MDE-Version verfügbar - automatische Installation wird gestartet.\nBitte starten Sie danach die MDE-Software erneut.", "Contoso MDE", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk, System.Windows.Forms.MessageBoxDefaultButton.Button1);
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor;
-            if (flag1)
+            if (geraetDefiniert)
             {
                 this.downloadCABFuerDieserGeraet("mde_belege.cab");
             }
@@ -109,43 +109,43 @@ namespace belnetor.MDE.Device.App
             {
                 return flag;
             }
-            string a = dataTableFromPublisher.Rows[0].IsNull("CabRevision") ? "*" : (string)dataTableFromPublisher.Rows[0]["CabRevision"];
-            if (a == "*")
+            string cabRevisionText = dataTableFromPublisher.Rows[0].IsNull("CabRevision") ? "*" : (string)dataTableFromPublisher.Rows[0]["CabRevision"];
+            if (cabRevisionText == "*")
             {
                 return flag;
             }
-            if (a == "0")
+            if (cabRevisionText == "0")
             {
                 return flag;
             }
-            short result = 0;
+            short cabRevision = 0;
             try
             {
-                result = short.Parse(a);
+                cabRevision = short.Parse(cabRevisionText);
             }
             catch
             {
-                result = (short)0;
+                cabRevision = (short)0;
             }
-            if (result == (short)0)
+            if (cabRevision == (short)0)
             {
                 return flag;
             }
-            short num = dataTableFromPublisher.Rows[0].IsNull("CabMajor") ? (short)0 : (short)dataTableFromPublisher.Rows[0]["CabMajor"];
-            short num2 = dataTableFromPublisher.Rows[0].IsNull("CabMinor") ? (short)0 : (short)dataTableFromPublisher.Rows[0]["CabMinor"];
-            short num3 = dataTableFromPublisher.Rows[0].IsNull("CabBuild") ? (short)0 : (short)dataTableFromPublisher.Rows[0]["CabBuild"];
-            if (num == (short)0 && num2 == (short)0 && num3 == (short)0)
+            short cabMajor = dataTableFromPublisher.Rows[0].IsNull("CabMajor") ? (short)0 : (short)dataTableFromPublisher.Rows[0]["CabMajor"];
+            short cabMinor = dataTableFromPublisher.Rows[0].IsNull("CabMinor") ? (short)0 : (short)dataTableFromPublisher.Rows[0]["CabMinor"];
+            short cabBuild = dataTableFromPublisher.Rows[0].IsNull("CabBuild") ? (short)0 : (short)dataTableFromPublisher.Rows[0]["CabBuild"];
+            if (cabMajor == (short)0 && cabMinor == (short)0 && cabBuild == (short)0)
             {
                 return flag;
             }
-            if (num != (short)0 || num2 != (short)0 || num3 != (short)0)
+            if (cabMajor != (short)0 || cabMinor != (short)0 || cabBuild != (short)0)
             {
                 flag = true;
             }
-            this._cabMajor = num;
-            this._cabMinor = num2;
-            this._cabBuild = num3;
-            this._cabRevision = result;
+            this._cabMajor = cabMajor;
+            this._cabMinor = cabMinor;
+            this._cabBuild = cabBuild;
+            this._cabRevision = cabRevision;
             this._istMdeFuerDieserGeraeteDefeniert = flag;
             return flag;
         }
@@ -172,18 +172,18 @@ namespace belnetor.MDE.Device.App
             if (dataTableFromPublisher != null && dataTableFromPublisher.Rows.Count > 0 && dataTableFromPublisher.Rows[0].Table.Columns.Contains("ID"))
             {
                 System.Data.DataRow row = dataTableFromPublisher.Rows[0];
-                short num1 = row.IsNull("CabMajor") ? (short)0 : (short)row["CabMajor"];
-                short num2 = row.IsNull("CabMinor") ? (short)0 : (short)row["CabMinor"];
-                short num3 = row.IsNull("CabBuild") ? (short)0 : (short)row["CabBuild"];
-                short num4 = row.IsNull("CabRevision") ? (short)0 : (short)row["CabRevision"];
+                short cabMajor = row.IsNull("CabMajor") ? (short)0 : (short)row["CabMajor"];
+                short cabMinor = row.IsNull("CabMinor") ? (short)0 : (short)row["CabMinor"];
+                short cabBuild = row.IsNull("CabBuild") ? (short)0 : (short)row["CabBuild"];
+                short cabRevision = row.IsNull("CabRevision") ? (short)0 : (short)row["CabRevision"];
                 if (dataTableFromPublisher.Rows[0].IsNull("GueltigBis"))
                 {
-                    if (num1 > name.Version.Major || (num1 == name.Version.Major && (num2 > name.Version.Minor || (num2 == name.Version.Minor && (num3 > name.Version.Build || (num3 == name.Version.Build && num4 > name.Version.Revision))))))
+                    if (cabMajor > name.Version.Major || (cabMajor == name.Version.Major && (cabMinor > name.Version.Minor || (cabMinor == name.Version.Minor && (cabBuild > name.Version.Build || (cabBuild == name.Version.Build && cabRevision > name.Version.Revision))))))
                     {
                         flag = true;
                     }
                 }
-                else if ((int)num1 != (int)name.Version.Major || (int)num2 != (int)name.Version.Minor || (int)num3 != (int)name.Version.Build || (int)num4 != (int)name.Version.Revision)
+                else if ((int)cabMajor != (int)name.Version.Major || (int)cabMinor != (int)name.Version.Minor || (int)cabBuild != (int)name.Version.Build || (int)cabRevision != (int)name.Version.Revision)
                 {
                     flag = true;
                 }
@@ -299,12 +299,12 @@ namespace belnetor.MDE.Device.App
             {
                 CurrentDirectory = CurrentDirectory + "\\";
             }
-            string str2 = CurrentDirectory + "MDE Install.exe";
-            if (!System.IO.File.Exists(str2))
+            string installerPfad = CurrentDirectory + "MDE Install.exe";
+            if (!System.IO.File.Exists(installerPfad))
             {
                 return;
             }
-            belnetor.MDE.Device.App.InstallCAB.execute(str2);
+            belnetor.MDE.Device.App.InstallCAB.execute(installerPfad);
         }
     }
     public class SortWrapper
