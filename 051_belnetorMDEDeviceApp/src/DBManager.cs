@@ -210,18 +210,18 @@ namespace belnetor.MDE.Device.App
                 return isValid;
             }
             AssemblyName myAssemblyName = Assembly.GetExecutingAssembly().GetName();
-            int a1 = myAssemblyName.Version.Major;
-            int a2 = myAssemblyName.Version.Minor;
-            int a3 = myAssemblyName.Version.Build;
-            int a4 = myAssemblyName.Version.Revision;
+            int appMajor = myAssemblyName.Version.Major;
+            int appMinor = myAssemblyName.Version.Minor;
+            int appBuild = myAssemblyName.Version.Build;
+            int appRevision = myAssemblyName.Version.Revision;
             string currVersion = myAssemblyName.Version.Major + "." + myAssemblyName.Version.Minor + "." + myAssemblyName.Version.Build + "." + myAssemblyName.Version.Revision;
             string[] pubversion_arr = publisherSyncVersion.Split('.');
-            int b1 = int.Parse(pubversion_arr[0]);
-            int b2 = int.Parse(pubversion_arr[1]);
-            int b3 = int.Parse(pubversion_arr[2]);
-            int b4 = int.Parse(pubversion_arr[3]);
+            int pubMajor = int.Parse(pubversion_arr[0]);
+            int pubMinor = int.Parse(pubversion_arr[1]);
+            int pubBuild = int.Parse(pubversion_arr[2]);
+            int pubRevision = int.Parse(pubversion_arr[3]);
 
-            if (a1 != b1 || a2 != b2 || a3 != b3)
+            if (appMajor != pubMajor || appMinor != pubMinor || appBuild != pubBuild)
             {
                 isValid = false;
             }
