@@ -983,8 +983,8 @@ namespace belnetor.MDE.Device.App
             posRef.Menge = belPos.Menge;
             posRef.MengeBasis = belPos.MengeBasis;
 
-            decimal fi1 = (decimal)belPos.Menge;
-            decimal fi2 = (decimal)belPos.MengeBasis;
+            decimal menge = (decimal)belPos.Menge;
+            decimal mengeBasis = (decimal)belPos.MengeBasis;
 
             //trägt die Werte zur Artikelchargenstruktur ein
             //dann aber nur, wenn die Position nur eine Charge hat, denn die aufrufende Routine baut die Felder auf
@@ -996,11 +996,11 @@ namespace belnetor.MDE.Device.App
                 if (posRef.BelPosReferenzChListe.Count == 1)
                 {
                     BelegPositionReferenzCh posRefCh = posRef.BelPosReferenzChListe[0];
-                    posRef.Menge = fi1;
-                    posRef.MengeBasis = fi2;
+                    posRef.Menge = menge;
+                    posRef.MengeBasis = mengeBasis;
 
                     // The batch entry holds the base quantity, not the quantity.
-                    posRefCh.Menge = fi2;
+                    posRefCh.Menge = mengeBasis;
 
                     posRefCh = null;
                 }
@@ -1020,7 +1020,7 @@ namespace belnetor.MDE.Device.App
 
             //zeigt die Chargenstrukutr an, wenn die Position noch nicht im Stack ist
             //Das Detailform zeigen und die Eingaben holen
-            if (belPos.ShowDetailsForm(fi1, fi2))
+            if (belPos.ShowDetailsForm(menge, mengeBasis))
             {
                 loadBelegPosDetailsForm();
             }
@@ -1035,8 +1035,8 @@ namespace belnetor.MDE.Device.App
             BelegPositionReferenz posRef = null;
 
             //re-init Menge und MengeBasis in BelpPosReferenz
-            decimal fi1 = belPos.Menge;
-            decimal fi2 = belPos.MengeBasis;
+            decimal menge = belPos.Menge;
+            decimal mengeBasis = belPos.MengeBasis;
             posRef = (BelegPositionReferenz)belPos.BelPosReferenzListe[0];
             posRef.Menge = belPos.Menge;
             posRef.MengeBasis = belPos.MengeBasis;
@@ -1050,7 +1050,7 @@ namespace belnetor.MDE.Device.App
 
             //zeigt die Chargenstrukutr an, wenn die Position noch nicht im Stack ist
             //Das Detailform zeigen und die Eingaben holen
-            if (belPos.ShowDetailsForm(fi1, fi2))
+            if (belPos.ShowDetailsForm(menge, mengeBasis))
             {
                 loadBelegPosDetailsForm();
             }
