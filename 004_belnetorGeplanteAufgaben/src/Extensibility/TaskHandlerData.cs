@@ -56,8 +56,8 @@ namespace belnetor.GeplanteAufgaben.Extensibility {
 				// The key is assembly name, comma, full type name, e.g. "belnetor.GeplanteAufgaben,
 				// belnetor.GeplanteAufgaben.Jobs.EmailSenderJob". The same type found in two folders
 				// is listed twice.
-				string taskHanlderKey = t.Assembly.GetName().Name + ", " + t.FullName;
-				list.Add(new TaskHandlerItem() { Handler = taskHanlderKey, Name = attribute.UserFriendlyName, Description = attribute.Description});
+				string taskHandlerKey = t.Assembly.GetName().Name + ", " + t.FullName;
+				list.Add(new TaskHandlerItem() { Handler = taskHandlerKey, Name = attribute.UserFriendlyName, Description = attribute.Description});
 			}
 
 			return list;
