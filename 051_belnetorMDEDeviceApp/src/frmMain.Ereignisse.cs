@@ -962,7 +962,7 @@ namespace belnetor.MDE.Device.App
             mischpaletteErstellen();
         }
 
-        private Artikel tets(string artikelnummer)
+        private Artikel ladeArtikelAusPublisher(string artikelnummer)
         {
             Artikel artikel = new Artikel(_dbManager, _tools, _mandant.MandantID, false);
             artikel.GetKHKArtikel(_konfigurator.ArtikelSucheEinstellungen.ArtikelSucheBereichInPublisherDB, artikelnummer);
