@@ -119,8 +119,8 @@ namespace belnetor.MDE.Device.App
          if (_abaSysStrings.DefaultView.Count > 0)
          {
             DataRow dr = _abaSysStrings.DefaultView[0].Row;
-            resource = dr.IsNull("Resource") ? "" : (string)(object)dr["Resource"];
-            str = dr.IsNull("String") ? "" : (string)(object)dr["String"]; 
+            resource = dr.IsNull("Resource") ? "" : (string)dr["Resource"];
+            str = dr.IsNull("String") ? "" : (string)dr["String"]; 
 
             if ((_htStrings == null) && (_language != string.Empty))
                _htStrings = new Hashtable();
