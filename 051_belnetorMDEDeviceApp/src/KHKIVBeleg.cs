@@ -47,7 +47,7 @@ namespace belnetor.MDE.Device.App
             this.Clear();
             // Only lists that are not yet booked are loaded. A NULL IstVerbucht counts as not
             // booked.
-            string query = "SELECT * FROM KHKIVBelege WHERE Mandant = " + (object)this._mandant.MandantID + " AND zaehllisteID = " + (object)zaehllisteID + " AND COALESCE(IstVerbucht, 0) = 0 ";
+            string query = "SELECT * FROM KHKIVBelege WHERE Mandant = " + this._mandant.MandantID + " AND zaehllisteID = " + zaehllisteID + " AND COALESCE(IstVerbucht, 0) = 0 ";
             DataTable dataTable = _dbManager.GetDataTable(query, "KHKIVBelege");
             // If nothing is found, the object stays cleared with IsInitialize false. Callers must
             // check IsInitialize rather than rely on earlier values.
@@ -96,7 +96,7 @@ namespace belnetor.MDE.Device.App
         internal bool IstLagerInIVLagerplatzeExistiert(int PlatzID)
         {
             bool flag = false;
-            string query = "SELECT PlatzID FROM abaMdeIVLagerplaetze WHERE Mandant = " + (object)this.MandantID + " AND ZaehllisteID = " + (object)this.ZaehllisteID + " AND Jahr = " + (object)this.Jahr + " AND PlatzID = " + (object)PlatzID;
+            string query = "SELECT PlatzID FROM abaMdeIVLagerplaetze WHERE Mandant = " + this.MandantID + " AND ZaehllisteID = " + this.ZaehllisteID + " AND Jahr = " + this.Jahr + " AND PlatzID = " + PlatzID;
             DataTable dataTable = _dbManager.GetDataTable(query, "abaMdeIVLagerplaetze");
             if (dataTable.Rows.Count > 0)
                 flag = true;
@@ -109,7 +109,7 @@ namespace belnetor.MDE.Device.App
             // The WHERE clause filters on abaMdeIVLagerplaetze. Locations without an entry for
             // this list are therefore dropped despite the LEFT JOIN. Rows are ordered by PlatzID,
             // then Lagerkennung.
-            string query = "SELECT KHKLagerplaetze.PlatzID,KHKLagerplaetze.Lagerkennung,KHKLagerplaetze.Kurzbezeichnung, KHKLagerorte.IstSperrlager, KHKLagerplaetze.IstGesperrt, KHKLagerplaetze.IstGesperrtInventur, KHKLagerorte.USER_IstPalettenlager FROM KHKLagerplaetze INNER JOIN KHKLagerorte ON(KHKLagerplaetze.Lagerkennung = KHKLagerorte.Lagerkennung AND KHKLagerplaetze.Mandant = KHKLagerorte.Mandant) LEFT JOIN abaMdeIVLagerplaetze ON (abaMdeIVLagerplaetze.PlatzID = KHKLagerplaetze.PlatzID AND abaMdeIVLagerplaetze.Mandant = KHKLagerplaetze.Mandant) WHERE abaMdeIVLagerplaetze.Mandant = " + (object)this.MandantID + " AND abaMdeIVLagerplaetze.ZaehllisteID = " + (object)zaehllisteID + " ORDER BY KHKLagerplaetze.PlatzID, KHKLagerplaetze.Lagerkennung";
+            string query = "SELECT KHKLagerplaetze.PlatzID,KHKLagerplaetze.Lagerkennung,KHKLagerplaetze.Kurzbezeichnung, KHKLagerorte.IstSperrlager, KHKLagerplaetze.IstGesperrt, KHKLagerplaetze.IstGesperrtInventur, KHKLagerorte.USER_IstPalettenlager FROM KHKLagerplaetze INNER JOIN KHKLagerorte ON(KHKLagerplaetze.Lagerkennung = KHKLagerorte.Lagerkennung AND KHKLagerplaetze.Mandant = KHKLagerorte.Mandant) LEFT JOIN abaMdeIVLagerplaetze ON (abaMdeIVLagerplaetze.PlatzID = KHKLagerplaetze.PlatzID AND abaMdeIVLagerplaetze.Mandant = KHKLagerplaetze.Mandant) WHERE abaMdeIVLagerplaetze.Mandant = " + this.MandantID + " AND abaMdeIVLagerplaetze.ZaehllisteID = " + zaehllisteID + " ORDER BY KHKLagerplaetze.PlatzID, KHKLagerplaetze.Lagerkennung";
             DataTable table = _dbManager.GetDataTable(query, "KHKLagerplaetze");
             return lager.Getlagercollection(table);
         }
@@ -223,10 +223,10 @@ namespace belnetor.MDE.Device.App
             if (grundlage1.Exist)
             {
                 Structurs.Grundlage grundlage2 = this._tools.Grundlage(1018);
-                str = string.Format(grundlage2.Wert, (object)this._mandant.MandantID);
+                str = string.Format(grundlage2.Wert, this._mandant.MandantID);
             }
             else
-                str = "SELECT * FROM KHKIVBelege WHERE Mandant = " + (object)this._mandant.MandantID + " AND COALESCE(IstVerbucht, 0) = 0 ";
+                str = "SELECT * FROM KHKIVBelege WHERE Mandant = " + this._mandant.MandantID + " AND COALESCE(IstVerbucht, 0) = 0 ";
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor;
             DataTable dataTable = _dbManager.GetDataTable(str + " " + filter, "KHKIVBelege");
             for (int index = 0; index < dataTable.Rows.Count; ++index)

@@ -409,7 +409,7 @@ namespace belnetor.MDE.Device.App
 
                 // Irgendwo muss der Wert hoch gefahren werden, 
                 // weil FormAuftragspostion.doResumPositionProtokoll das nicht macht!
-                _belPos.UserFeldes.SetValue("USER_ColliAnzahl", (object)anzahl);
+                _belPos.UserFeldes.SetValue("USER_ColliAnzahl", anzahl);
             }
 
             return res;
