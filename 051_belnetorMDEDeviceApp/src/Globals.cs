@@ -72,19 +72,19 @@ namespace belnetor.MDE.Device.App
         {
             bool flag = true;
             System.Reflection.AssemblyName name = System.Reflection.Assembly.GetExecutingAssembly().GetName();
-            if ((int)this._cabMajor != (int)name.Version.Major)
+            if (this._cabMajor != name.Version.Major)
             {
                 flag = false;
             }
-            if ((int)this._cabMinor != (int)name.Version.Minor)
+            if (this._cabMinor != name.Version.Minor)
             {
                 flag = false;
             }
-            if ((int)this._cabBuild != (int)name.Version.Build)
+            if (this._cabBuild != name.Version.Build)
             {
                 flag = false;
             }
-            if ((int)this._cabRevision != (int)name.Version.Revision)
+            if (this._cabRevision != name.Version.Revision)
             {
                 flag = false;
             }
@@ -127,18 +127,18 @@ namespace belnetor.MDE.Device.App
             {
                 cabRevision = (short)0;
             }
-            if (cabRevision == (short)0)
+            if (cabRevision == 0)
             {
                 return flag;
             }
             short cabMajor = dataTableFromPublisher.Rows[0].IsNull("CabMajor") ? (short)0 : (short)dataTableFromPublisher.Rows[0]["CabMajor"];
             short cabMinor = dataTableFromPublisher.Rows[0].IsNull("CabMinor") ? (short)0 : (short)dataTableFromPublisher.Rows[0]["CabMinor"];
             short cabBuild = dataTableFromPublisher.Rows[0].IsNull("CabBuild") ? (short)0 : (short)dataTableFromPublisher.Rows[0]["CabBuild"];
-            if (cabMajor == (short)0 && cabMinor == (short)0 && cabBuild == (short)0)
+            if (cabMajor == 0 && cabMinor == 0 && cabBuild == 0)
             {
                 return flag;
             }
-            if (cabMajor != (short)0 || cabMinor != (short)0 || cabBuild != (short)0)
+            if (cabMajor != 0 || cabMinor != 0 || cabBuild != 0)
             {
                 flag = true;
             }
@@ -154,7 +154,7 @@ namespace belnetor.MDE.Device.App
         private bool istVersionExist()
         {
             bool flag = false;
-            string sql = " IF EXISTS (SELECT dbo.sysobjects.name AS Name FROM dbo.sysobjects WHERE (dbo.sysobjects.name = 'abaMdeGeraeteSetup')) BEGIN SELECT TOP(1) ID FROM abaMdeGeraeteSetup WHERE  CabMajor = " + (int)this._cabMajor + " AND CabMinor = " + (int)this._cabMinor + " AND CabBuild = " + (int)this._cabBuild + " AND CabRevision = " + (int)this._cabRevision + " END ELSE SELECT NULL;";
+            string sql = " IF EXISTS (SELECT dbo.sysobjects.name AS Name FROM dbo.sysobjects WHERE (dbo.sysobjects.name = 'abaMdeGeraeteSetup')) BEGIN SELECT TOP(1) ID FROM abaMdeGeraeteSetup WHERE  CabMajor = " + this._cabMajor + " AND CabMinor = " + this._cabMinor + " AND CabBuild = " + this._cabBuild + " AND CabRevision = " + this._cabRevision + " END ELSE SELECT NULL;";
             System.Data.DataTable dataTableFromPublisher = this._dbManager.GetDataTableFromPublisher(sql, "abaMdeGeraeteSetup");
             if (dataTableFromPublisher != null && dataTableFromPublisher.Rows.Count > 0 && dataTableFromPublisher.Rows[0].Table.Columns.Contains("ID"))
             {
@@ -183,7 +183,7 @@ namespace belnetor.MDE.Device.App
                         flag = true;
                     }
                 }
-                else if ((int)cabMajor != (int)name.Version.Major || (int)cabMinor != (int)name.Version.Minor || (int)cabBuild != (int)name.Version.Build || (int)cabRevision != (int)name.Version.Revision)
+                else if (cabMajor != name.Version.Major || cabMinor != name.Version.Minor || cabBuild != name.Version.Build || cabRevision != name.Version.Revision)
                 {
                     flag = true;
                 }
@@ -241,7 +241,7 @@ namespace belnetor.MDE.Device.App
 
         private void downloadCABFuerDieserGeraet(string fileName)
         {
-            string sqlSelect = "SELECT TOP(1) CabFile FROM abaMdeGeraeteSetup WHERE  CabMajor = " + (int)this._cabMajor + " AND CabMinor = " + (int)this._cabMinor + " AND CabBuild = " + (int)this._cabBuild + " AND CabRevision = " + (int)this._cabRevision + " ORDER BY ID DESC";
+            string sqlSelect = "SELECT TOP(1) CabFile FROM abaMdeGeraeteSetup WHERE  CabMajor = " + this._cabMajor + " AND CabMinor = " + this._cabMinor + " AND CabBuild = " + this._cabBuild + " AND CabRevision = " + this._cabRevision + " ORDER BY ID DESC";
             System.Data.DataTable dataTableFromPublisher = null;
             dataTableFromPublisher = this._dbManager.GetDataTableFromPublisher(sqlSelect, "abaMdeGeraeteSetup");
             if (dataTableFromPublisher == null)
