@@ -983,8 +983,8 @@ namespace belnetor.MDE.Device.App
             posRef.Menge = belPos.Menge;
             posRef.MengeBasis = belPos.MengeBasis;
 
-            decimal menge = (decimal)belPos.Menge;
-            decimal mengeBasis = (decimal)belPos.MengeBasis;
+            decimal menge = belPos.Menge;
+            decimal mengeBasis = belPos.MengeBasis;
 
             //trägt die Werte zur Artikelchargenstruktur ein
             //dann aber nur, wenn die Position nur eine Charge hat, denn die aufrufende Routine baut die Felder auf
