@@ -38,7 +38,7 @@ namespace belnetor.MDE.Device.App
             sql += " AND abaMdeIVLagerplaetze.Mandant = {1}";
             sql += " AND abaMdeIVLagerplaetze.PlatzId = {2}";
 
-            sql = String.Format(sql, (int)Enumerations.MDEInventurmethode.Permanent, _mandantId.ToString(), zielLP.ToString());
+            sql = String.Format(sql, Enumerations.MDEInventurmethode.Permanent, _mandantId.ToString(), zielLP.ToString());
             DataTable table = null;
 
             // A null result from GetDataTable means the query failed, and false is returned.
@@ -85,7 +85,7 @@ namespace belnetor.MDE.Device.App
                 if (Bestand == 0)
                 {
 
-                    DialogResult dlgResult = Messages.ZeigeMeldung((int)Enumerations.MessageNr.FrageLagerplaetzeBestatdNull);
+                    DialogResult dlgResult = Messages.ZeigeMeldung(Enumerations.MessageNr.FrageLagerplaetzeBestatdNull);
                     if (dlgResult == DialogResult.Yes)
                     {
                         sql = "UPDATE KHKLagerplaetze set LetztesInventurUebernahmedatum = getdate() , LetztesInventurZaehldatum = getdate(), LetztesInventurjahr = {2} " +
@@ -150,7 +150,7 @@ namespace belnetor.MDE.Device.App
             bool retVal = false;
             if (lager.IstGesperrt)
             {
-                Messages.ZeigeMeldung((int)Enumerations.MessageNr.LagerIstGesperrt);
+                Messages.ZeigeMeldung(Enumerations.MessageNr.LagerIstGesperrt);
                 retVal = true;
             }
             else if (lager.IstGesperrtInventur)
@@ -158,7 +158,7 @@ namespace belnetor.MDE.Device.App
                 retVal = (_session.aktuellerBeleg.Belegart.IstInventur == false);
                 if (retVal == true)
                 {
-                    Messages.ZeigeMeldung((int)Enumerations.MessageNr.LagerIstGesperrtInventur);
+                    Messages.ZeigeMeldung(Enumerations.MessageNr.LagerIstGesperrtInventur);
                 }
             }
             return retVal;
@@ -189,7 +189,7 @@ namespace belnetor.MDE.Device.App
             // then returns 0, so a non-empty list reports the place as forbidden.
             if (verboteneLagerorte.IndexOf(lagerkennung) != -1)
             {
-                Messages.ZeigeMeldung((int)Enumerations.MessageNr.UmbuchungInVerbotesLager, lagerkennung);
+                Messages.ZeigeMeldung(Enumerations.MessageNr.UmbuchungInVerbotesLager, lagerkennung);
                 retVal = true;
             }
 
@@ -241,7 +241,7 @@ namespace belnetor.MDE.Device.App
             // Skipped when the document type turns the check off, when the document is not a
             // collective one, when the target place is 0 or not found, or when the document has no
             // positions.
-            if (_session.aktuellerBeleg.Belegart.MitPalettenlagerInZiellLagerPruefen == (int)Enumerations.MitPruefungLagerInZiel.None) { return retVal; }
+            if (_session.aktuellerBeleg.Belegart.MitPalettenlagerInZiellLagerPruefen == Enumerations.MitPruefungLagerInZiel.None) { return retVal; }
             if (_session.aktuellerBeleg.Belegart.IstSammelbeleg == false) { return retVal; }
             if (zeilLager == 0) { return retVal; }
             Lager zielLager = new Lager(_dbManager, _tools, _mandantId, string.Empty);
@@ -304,7 +304,7 @@ namespace belnetor.MDE.Device.App
             bool retval = true;
             if (lagerId == 0) { return retval; }
             if (_dbManager.Konfiguration.Settings.Online == false) { return retval; }
-            if (_session.aktuellerBeleg.Belegart.MitPruefBestandAufZielLager == (int)Enumerations.MitPruefungBestandAufZielLager.MitPruefNone) { return retval; }
+            if (_session.aktuellerBeleg.Belegart.MitPruefBestandAufZielLager == Enumerations.MitPruefungBestandAufZielLager.MitPruefNone) { return retval; }
             if (_session.aktuellerBeleg.Belegart.Bestandswirkung != (int)Enumerations.Bestandswirkung.Ausfassung) { return retval; }
             // A target that is the same as the current position's own place is not checked.
             if (_aktuelleBelegPosition != null && _aktuelleBelegPosition.LagerplatzID == lagerId) { return retval; }
@@ -353,7 +353,7 @@ namespace belnetor.MDE.Device.App
             int rowscount = (int)table.Rows[0]["COUNT"];
             if (rowscount == 0)
             {
-                DialogResult dResult = Messages.ZeigeMeldung((int)Enumerations.MessageNr.FrageArtikelKeineAktiveFARegistiert, pos.Artikelnummer);
+                DialogResult dResult = Messages.ZeigeMeldung(Enumerations.MessageNr.FrageArtikelKeineAktiveFARegistiert, pos.Artikelnummer);
                 if (dResult != DialogResult.Yes)
                 {
                     _session.aktuellerBeleg.DeleteBelegPosition(pos.Index);
@@ -372,7 +372,7 @@ namespace belnetor.MDE.Device.App
         /// </summary>
         private void chekMaximalAnzahlVerschiedenenArtikel(BelegPosition pos)
         {
-            if (_session.aktuellerBeleg.Belegart.MaxAnzahlArtikelProLagerplatz == (int)Enumerations.AnzahlArtikelProLagerplatz.KeinCheck) { return; }
+            if (_session.aktuellerBeleg.Belegart.MaxAnzahlArtikelProLagerplatz == Enumerations.AnzahlArtikelProLagerplatz.KeinCheck) { return; }
             if (_konfigurator.Settings.Online == false) { return; }
             if (pos == null) { return; }
             if (pos.Artikel == null) { return; }
@@ -413,20 +413,20 @@ namespace belnetor.MDE.Device.App
                 // What happens next depends on the mode. A plain message always removes the
                 // position. A yes/no question removes it only on No. The "not allowed" mode shows
                 // a message and removes the position.
-                if ((_session.aktuellerBeleg.Belegart.MaxAnzahlArtikelProLagerplatz == (int)Enumerations.AnzahlArtikelProLagerplatz.mitMeldung))
+                if ((_session.aktuellerBeleg.Belegart.MaxAnzahlArtikelProLagerplatz == Enumerations.AnzahlArtikelProLagerplatz.mitMeldung))
                 {
-                    Messages.ZeigeMeldung((int)Enumerations.MessageNr.FrageKeineArtikelviehfaltInAnLagerplatz);
+                    Messages.ZeigeMeldung(Enumerations.MessageNr.FrageKeineArtikelviehfaltInAnLagerplatz);
                     mussEntferntWerden = true;
                 }
-                else if ((_session.aktuellerBeleg.Belegart.MaxAnzahlArtikelProLagerplatz == (int)Enumerations.AnzahlArtikelProLagerplatz.mitJaNeinFrage))
+                else if ((_session.aktuellerBeleg.Belegart.MaxAnzahlArtikelProLagerplatz == Enumerations.AnzahlArtikelProLagerplatz.mitJaNeinFrage))
                 {
-                    DialogResult dlgResult = Messages.ZeigeMeldung((int)Enumerations.MessageNr.NachFrageKeineArtikelviehfaltAnLagerplatz);
+                    DialogResult dlgResult = Messages.ZeigeMeldung(Enumerations.MessageNr.NachFrageKeineArtikelviehfaltAnLagerplatz);
                     if (dlgResult == DialogResult.No) { mussEntferntWerden = true; }
 
                 }
-                else if (_session.aktuellerBeleg.Belegart.MaxAnzahlArtikelProLagerplatz == (int)Enumerations.AnzahlArtikelProLagerplatz.mitUnzulässig)
+                else if (_session.aktuellerBeleg.Belegart.MaxAnzahlArtikelProLagerplatz == Enumerations.AnzahlArtikelProLagerplatz.mitUnzulässig)
                 {
-                    Messages.ZeigeMeldung((int)Enumerations.MessageNr.KeineArtikelviehfaltAnLagerplatz);
+                    Messages.ZeigeMeldung(Enumerations.MessageNr.KeineArtikelviehfaltAnLagerplatz);
                     mussEntferntWerden = true;
                 }
                 if (mussEntferntWerden)
@@ -468,7 +468,7 @@ namespace belnetor.MDE.Device.App
             if (table == null) { return; }
             if (table.Rows.Count == 0) { return; }
             string mdeFehler = (table.Rows[0].IsNull("MdeFehler")) ? string.Empty : (String)table.Rows[0]["MdeFehler"] ;
-            Messages.ZeigeMeldung((int)Enumerations.MessageNr.MeldungUnverarbeitetBelegeMitFehler, mdeFehler);
+            Messages.ZeigeMeldung(Enumerations.MessageNr.MeldungUnverarbeitetBelegeMitFehler, mdeFehler);
             _session.aktuellerBeleg.IstMeldungUnverarbeiteBelegeMDEGeraet = false;
 
         }
@@ -482,7 +482,7 @@ namespace belnetor.MDE.Device.App
             if (System.IO.Directory.Exists(path) == false) { return; }
             string[] files = System.IO.Directory.GetFiles(path);
             if (files.Length == 0) { return; }
-            Messages.ZeigeMeldung((int)Enumerations.MessageNr.MeldungFailQueries);
+            Messages.ZeigeMeldung(Enumerations.MessageNr.MeldungFailQueries);
         }
         /// <summary>
         /// Asks a stored procedure to remove temporarily scanned positions for this client and
@@ -514,7 +514,7 @@ namespace belnetor.MDE.Device.App
             if (pos.Artikel == null) { return; }
             if (pos.Artikel.IsInitialize == false) { return; }
             if (pos.Typ != Enumerations.PositionTyp.Ware) { return; }
-            if (_session.aktuellerBeleg.Belegart.RestlaufzeitPruefen == (int) Enumerations.RestLaufzeitPruefen.None) { return; }
+            if (_session.aktuellerBeleg.Belegart.RestlaufzeitPruefen == Enumerations.RestLaufzeitPruefen.None) { return; }
             if (pos.Artikel.ArtikelRestlaufzeit == null) { return; }
             if (pos.Artikel.ArtikelRestlaufzeit.IsInitialize == false) { return; }
 
@@ -533,7 +533,7 @@ namespace belnetor.MDE.Device.App
                 }
             }
             if (artikelOK) { return; }
-            DialogResult dlgResult = Messages.ZeigeMeldung((int)Enumerations.MessageNr.NachFragePositionBeibehaltenOderEntfernen, chargenfuerUngueltig);
+            DialogResult dlgResult = Messages.ZeigeMeldung(Enumerations.MessageNr.NachFragePositionBeibehaltenOderEntfernen, chargenfuerUngueltig);
             if (dlgResult == DialogResult.Yes) { return; }
             _session.aktuellerBeleg.DeleteBelegPosition(pos.Index);
             _aktuelleBelegPosition = null;
@@ -546,7 +546,7 @@ namespace belnetor.MDE.Device.App
         private bool chekFAZuUnverarbeitetenBelegen(Beleg beleg)
         {
             bool retVal = true;
-            if (_session.Belegart.FAZuUnverarbeitetenBelegenPruefen == (int)Enumerations.FAZuUnverarbeitetenBelegenPruefen.none) { return retVal; }
+            if (_session.Belegart.FAZuUnverarbeitetenBelegenPruefen == Enumerations.FAZuUnverarbeitetenBelegenPruefen.none) { return retVal; }
             if (beleg.FaBelID == 0) { return retVal; }
 
             if (_konfigurator.Settings.Online == false)
@@ -568,13 +568,13 @@ namespace belnetor.MDE.Device.App
             if (count == 0) { return true; }
             if (count > 0)
             {
-                if (_session.Belegart.FAZuUnverarbeitetenBelegenPruefen == (int) Enumerations.FAZuUnverarbeitetenBelegenPruefen.withMessage)
+                if (_session.Belegart.FAZuUnverarbeitetenBelegenPruefen == Enumerations.FAZuUnverarbeitetenBelegenPruefen.withMessage)
                 {
                     string message = "Der Fertigungauftrag\n'" + beleg.FaBelID.ToString() + "'\nist noch in unverarbeiteten MDE-Belegen vorhanden.";
                     System.Windows.Forms.MessageBox.Show(message, "belnetor MDE");
                     retVal = false;
                 }
-                else if (_session.Belegart.FAZuUnverarbeitetenBelegenPruefen == (int) Enumerations.FAZuUnverarbeitetenBelegenPruefen.withJaNeinFrage)
+                else if (_session.Belegart.FAZuUnverarbeitetenBelegenPruefen == Enumerations.FAZuUnverarbeitetenBelegenPruefen.withJaNeinFrage)
                 {
                     // This string is shown directly by MessageBox, so the "|" separators and the
                     // "{0}" are not replaced.
@@ -598,7 +598,7 @@ namespace belnetor.MDE.Device.App
         {
             if (pos == null) { return; }
             if (pos.Typ != Enumerations.PositionTyp.Ware && pos.Typ != Enumerations.PositionTyp.MischPalette) { return; }
-            if (_session.Belegart.VeZuUnverarbeitetenBelegenPruefen == (int)Enumerations.VeZuUnverarbeitetenBelegenPruefen.none) { return; }
+            if (_session.Belegart.VeZuUnverarbeitetenBelegenPruefen == Enumerations.VeZuUnverarbeitetenBelegenPruefen.none) { return; }
             if (_konfigurator.Settings.Online == false) { return; }
             if (pos.NVE == 0) { return; }
 
@@ -639,7 +639,7 @@ namespace belnetor.MDE.Device.App
             DataSet dataset = _dbManager.GetDataSetFromPublisher(sql, "abaMdeBelegePositionenReferenzPal");
             if (dataset == null)
             {
-                Messages.ZeigeMeldung((int)Enumerations.MessageNr.MeldungKeinCheckMoeglich);
+                Messages.ZeigeMeldung(Enumerations.MessageNr.MeldungKeinCheckMoeglich);
                 _session.aktuellerBeleg.DeleteBelegPosition(pos.Index);
                 _aktuelleBelegPosition = null;
                 return;
@@ -653,14 +653,14 @@ namespace belnetor.MDE.Device.App
             bool mussEntferntWerden = false;
             if (count > 0)
             {
-                if (_session.Belegart.VeZuUnverarbeitetenBelegenPruefen == (int)Enumerations.VeZuUnverarbeitetenBelegenPruefen.withMessage)
+                if (_session.Belegart.VeZuUnverarbeitetenBelegenPruefen == Enumerations.VeZuUnverarbeitetenBelegenPruefen.withMessage)
                 {
-                    Messages.ZeigeMeldung((int)Enumerations.MessageNr.VeZuUnverarbeitetenBelegenMitFehler, pos.NVE.ToString());
+                    Messages.ZeigeMeldung(Enumerations.MessageNr.VeZuUnverarbeitetenBelegenMitFehler, pos.NVE.ToString());
                     mussEntferntWerden = true;
                 }
-                else if (_session.Belegart.VeZuUnverarbeitetenBelegenPruefen == (int)Enumerations.VeZuUnverarbeitetenBelegenPruefen.withJaNeinFrage)
+                else if (_session.Belegart.VeZuUnverarbeitetenBelegenPruefen == Enumerations.VeZuUnverarbeitetenBelegenPruefen.withJaNeinFrage)
                 {
-                    DialogResult dlgResult = Messages.ZeigeMeldung((int)Enumerations.MessageNr.NachFrageVeZuUnverarbeitetenBelegenMitFehler, pos.NVE.ToString());
+                    DialogResult dlgResult = Messages.ZeigeMeldung(Enumerations.MessageNr.NachFrageVeZuUnverarbeitetenBelegenMitFehler, pos.NVE.ToString());
                     if (dlgResult != DialogResult.Yes) { mussEntferntWerden = true; }
                 }
             }
@@ -668,14 +668,14 @@ namespace belnetor.MDE.Device.App
             // remove the position, so the user gets at most one question for each reason.
             if (mussEntferntWerden == false && countExtern > 0)
             {
-                if (_session.Belegart.VeZuUnverarbeitetenBelegenPruefen == (int)Enumerations.VeZuUnverarbeitetenBelegenPruefen.withMessage)
+                if (_session.Belegart.VeZuUnverarbeitetenBelegenPruefen == Enumerations.VeZuUnverarbeitetenBelegenPruefen.withMessage)
                 {
-                    Messages.ZeigeMeldung((int)Enumerations.MessageNr.VeZuUnverarbeitetenExtern, pos.NVE.ToString());
+                    Messages.ZeigeMeldung(Enumerations.MessageNr.VeZuUnverarbeitetenExtern, pos.NVE.ToString());
                     mussEntferntWerden = true;
                 }
-                else if (_session.Belegart.VeZuUnverarbeitetenBelegenPruefen == (int)Enumerations.VeZuUnverarbeitetenBelegenPruefen.withJaNeinFrage)
+                else if (_session.Belegart.VeZuUnverarbeitetenBelegenPruefen == Enumerations.VeZuUnverarbeitetenBelegenPruefen.withJaNeinFrage)
                 {
-                    DialogResult dlgResult = Messages.ZeigeMeldung((int)Enumerations.MessageNr.NachFrageVeZuUnverarbeitetenExtern, pos.NVE.ToString());
+                    DialogResult dlgResult = Messages.ZeigeMeldung(Enumerations.MessageNr.NachFrageVeZuUnverarbeitetenExtern, pos.NVE.ToString());
                     if (dlgResult != DialogResult.Yes) { mussEntferntWerden = true; }
                 }
             }
@@ -701,7 +701,7 @@ namespace belnetor.MDE.Device.App
             if (pos.Palette == null) { return; }
             if (pos.Palette.IsInitialize == false) { return; }
             if (_session.aktuellerBeleg.FaBelID == 0) { return; }
-            if (_session.Belegart.VeZuFertigungsauftragReservierungPruefen == (int)Enumerations.VeZuFertigungsauftragReservierungPruefen.None) { return; }
+            if (_session.Belegart.VeZuFertigungsauftragReservierungPruefen == Enumerations.VeZuFertigungsauftragReservierungPruefen.None) { return; }
             if (pos.NVE == 0) { return; }
 
             string sql = "SELECT COUNT(*) FROM  abaReservierungen ";
@@ -710,7 +710,7 @@ namespace belnetor.MDE.Device.App
             DataTable table = _dbManager.GetDataTableFromPublisher(sql, "abaMdeBelegePositionenReferenzPal");
             if (table == null) 
             {
-                Messages.ZeigeMeldung((int)Enumerations.MessageNr.MeldungKeinCheckMoeglich);
+                Messages.ZeigeMeldung(Enumerations.MessageNr.MeldungKeinCheckMoeglich);
                 _session.aktuellerBeleg.DeleteBelegPosition(pos.Index);
                 _aktuelleBelegPosition = null;
                 return;
@@ -720,14 +720,14 @@ namespace belnetor.MDE.Device.App
             if (count != 0) { return; }
             
             bool mussEntferntWerden = false;
-            if (_session.Belegart.VeZuFertigungsauftragReservierungPruefen == (int)Enumerations.VeZuFertigungsauftragReservierungPruefen.WitMeldung)
+            if (_session.Belegart.VeZuFertigungsauftragReservierungPruefen == Enumerations.VeZuFertigungsauftragReservierungPruefen.WitMeldung)
             {
-                Messages.ZeigeMeldung((int)Enumerations.MessageNr.VeZuFertigungsauftragOhneReservierungMitMeldung, new string[] { pos.NVE.ToString(), _session.aktuellerBeleg.FaBelID.ToString() });
+                Messages.ZeigeMeldung(Enumerations.MessageNr.VeZuFertigungsauftragOhneReservierungMitMeldung, new string[] { pos.NVE.ToString(), _session.aktuellerBeleg.FaBelID.ToString() });
                 mussEntferntWerden = true;
             }
-            else if (_session.Belegart.VeZuFertigungsauftragReservierungPruefen == (int)Enumerations.VeZuFertigungsauftragReservierungPruefen.WitJaNeinFrage)
+            else if (_session.Belegart.VeZuFertigungsauftragReservierungPruefen == Enumerations.VeZuFertigungsauftragReservierungPruefen.WitJaNeinFrage)
             {
-                DialogResult dlgResult = Messages.ZeigeMeldung((int)Enumerations.MessageNr.VeZuFertigungsauftragOhneReservierungNachFrage, new string[] { pos.NVE.ToString(), _session.aktuellerBeleg.FaBelID.ToString() });
+                DialogResult dlgResult = Messages.ZeigeMeldung(Enumerations.MessageNr.VeZuFertigungsauftragOhneReservierungNachFrage, new string[] { pos.NVE.ToString(), _session.aktuellerBeleg.FaBelID.ToString() });
                 if (dlgResult != DialogResult.Yes) { mussEntferntWerden = true; }
             }
 
@@ -749,7 +749,7 @@ namespace belnetor.MDE.Device.App
             if (pos.Typ != Enumerations.PositionTyp.Ware && pos.Typ != Enumerations.PositionTyp.MischPalette) { return; }
             if (pos.Palette == null) { return; }
             if (pos.Palette.IsInitialize == false) { return; }
-            if (_session.Belegart.VeReservierungPruefen == (int)Enumerations.VeReservierungPruefen.none) { return; }
+            if (_session.Belegart.VeReservierungPruefen == Enumerations.VeReservierungPruefen.none) { return; }
             if (pos.Typ == Enumerations.PositionTyp.MischPalette)
             {
                 checkVeReservierungMischPalette(pos);
@@ -764,7 +764,7 @@ namespace belnetor.MDE.Device.App
             if (pos.Typ != Enumerations.PositionTyp.Ware) { return; }
             if (pos.Palette == null) { return; }
             if (pos.Palette.IsInitialize == false) { return; }
-            if (_session.Belegart.VeReservierungPruefen == (int)Enumerations.VeReservierungPruefen.none) { return; }
+            if (_session.Belegart.VeReservierungPruefen == Enumerations.VeReservierungPruefen.none) { return; }
             // Reservations for the document's own production order are left out, so only
             // reservations held by other documents are found.
             string belFilter = string.Empty;
