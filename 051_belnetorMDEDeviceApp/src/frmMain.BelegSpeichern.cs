@@ -201,11 +201,11 @@ namespace belnetor.MDE.Device.App
 					}
 					if (zielbelegdrucken)
 					{
-						_session.aktuellerBeleg.ZielbelegDrucken = (int) Enumerations.ZielbelegDrucken.Bearbeitung;
+						_session.aktuellerBeleg.ZielbelegDrucken = Enumerations.ZielbelegDrucken.Bearbeitung;
 					}
 					else
 					{
-						_session.aktuellerBeleg.ZielbelegDrucken = (int) Enumerations.ZielbelegDrucken.Abschluss;
+						_session.aktuellerBeleg.ZielbelegDrucken = Enumerations.ZielbelegDrucken.Abschluss;
 					}
 				}
 			}
@@ -219,8 +219,8 @@ namespace belnetor.MDE.Device.App
                 // picking must get a load carrier; an empty barcode or cancel sends the user back
                 // to the position tab and stops the save.
                 if ((blnReturn) && _session.aktuellerBeleg.Belegart.IstSonderBeleg && 
-				    _session.aktuellerBeleg.Belegart.OnlineKommissionierungModus == (int) Enumerations.OnlineKommissionierungModus.KeinModus &&
-					_session.aktuellerBeleg.Belegart.PalInPalWirkung == (int) Enumerations.PalInPalWirkung.AufZiel)
+				    _session.aktuellerBeleg.Belegart.OnlineKommissionierungModus == Enumerations.OnlineKommissionierungModus.KeinModus &&
+					_session.aktuellerBeleg.Belegart.PalInPalWirkung == Enumerations.PalInPalWirkung.AufZiel)
 				{
 					BelegLadungstraeger objBelegLadungstraeger = new BelegLadungstraeger(_dbManager, _mandant, _tools);
 					string barCode;
@@ -228,7 +228,7 @@ namespace belnetor.MDE.Device.App
 					DialogResult dlgResult = objBelegLadungstraeger.GetLadungstraegerDialog(out barCode, out barCodeTyp);
 					if (dlgResult != DialogResult.Cancel && barCode != "")
 					{
-						objBelegLadungstraeger.InitBelegLadungstraeger(0, 0, barCode, barCodeTyp, 0, (int)  Enumerations.LadungstraegerTyp.Palette);
+						objBelegLadungstraeger.InitBelegLadungstraeger(0, 0, barCode, barCodeTyp, 0, Enumerations.LadungstraegerTyp.Palette);
 						_session.aktuellerBeleg.AddLadungstraeger(objBelegLadungstraeger);
 					}
 					else
@@ -245,7 +245,7 @@ namespace belnetor.MDE.Device.App
 			{
 				if (_session.aktuellerBeleg != null)
 				{
-					if (_session.aktuellerBeleg.Belegart.LadungstraegerAbfrageModus != (int) Enumerations.Modus.Aus && (! _session.aktuellerBeleg.Belegart.IstKommissionierung))
+					if (_session.aktuellerBeleg.Belegart.LadungstraegerAbfrageModus != Enumerations.Modus.Aus && (! _session.aktuellerBeleg.Belegart.IstKommissionierung))
 					{
 						this.openLadungstraegerForm(Enumerations.MDELadungstraegerVerursacher.ManuellLief);
 					}
@@ -410,8 +410,8 @@ namespace belnetor.MDE.Device.App
 			{
 				return;
 			}
-			if (_session.aktuellerBeleg.Belegart.OnlineKommissionierungModus != (int) Enumerations.OnlineKommissionierungModus.Startet && 
-				_session.aktuellerBeleg.Belegart.OnlineKommissionierungModus != (int) Enumerations.OnlineKommissionierungModus.StarteSimulation)
+			if (_session.aktuellerBeleg.Belegart.OnlineKommissionierungModus != Enumerations.OnlineKommissionierungModus.Startet && 
+				_session.aktuellerBeleg.Belegart.OnlineKommissionierungModus != Enumerations.OnlineKommissionierungModus.StarteSimulation)
 			{
 				return;
 			}
@@ -556,7 +556,7 @@ namespace belnetor.MDE.Device.App
 			//'Modus Seriennummern Wareneinsatz nur für Bestelldispo Begleitschein
 			//'Wareneinsatzmodus des Artikels wirkt
 			if (_session.aktuellerBeleg.Belegart.SeriennummernWareneinsatzModus !=
-			    (int) Enumerations.SeriennummernWareneinsatzModus.BelegKopfAnzeigen)
+			    Enumerations.SeriennummernWareneinsatzModus.BelegKopfAnzeigen)
 			{
 				return true;
 			}
@@ -611,7 +611,7 @@ namespace belnetor.MDE.Device.App
 			//'Modus Seriennummern Wareneinsatz nur für Bestelldispo Begleitschein
 			//'Wareneinsatzmodus des Artikels wirkt
 			if (_session.aktuellerBeleg.Belegart.SeriennummernWareneinsatzModus !=
-			    (int) Enumerations.SeriennummernWareneinsatzModus.BelegPosAnzeigen)
+			    Enumerations.SeriennummernWareneinsatzModus.BelegPosAnzeigen)
 			{
 				return true;
 			}
@@ -668,7 +668,7 @@ namespace belnetor.MDE.Device.App
 				return blnReturn;
 			}
 			if (_session.aktuellerBeleg.Belegart.FertigungsauftragIDAbfrageModus !=
-				 (int) Enumerations.FertigungsauftragIDAbfrageModus.KopfEingabe)
+				 Enumerations.FertigungsauftragIDAbfrageModus.KopfEingabe)
 			{
 				return blnReturn;
 			}
@@ -721,7 +721,7 @@ namespace belnetor.MDE.Device.App
 			{
 				return;
 			}
-			if (_session.aktuellerBeleg.Belegart.LadungstraegerAbfrageModus == (int) Enumerations.Modus.Aus)
+			if (_session.aktuellerBeleg.Belegart.LadungstraegerAbfrageModus == Enumerations.Modus.Aus)
 			{
 				return;
 			}
@@ -1153,7 +1153,7 @@ namespace belnetor.MDE.Device.App
 			//'with 1::Pal und Pos am Ziel plus Vorledureigänge schreiben
 			//'OnlineKommissionierungModus 0
 			else if (_session.aktuellerBeleg.Belegart.IstSonderBeleg 
-				&& _session.aktuellerBeleg.Belegart.PalInPalWirkung == (int) Enumerations.PalInPalWirkung.AufZiel && _session.aktuellerBeleg.Belegart.OnlineKommissionierungModus == (int) Enumerations.OnlineKommissionierungModus.KeinModus)
+				&& _session.aktuellerBeleg.Belegart.PalInPalWirkung == Enumerations.PalInPalWirkung.AufZiel && _session.aktuellerBeleg.Belegart.OnlineKommissionierungModus == Enumerations.OnlineKommissionierungModus.KeinModus)
 			{
 				//'SONDER
 				//' Berechnen und Setzen TransporteinheitsLagerplatzID,HerkunftLP,ZielLP des Wareneinganges
@@ -1199,7 +1199,7 @@ namespace belnetor.MDE.Device.App
 		    //'Bestand auf Ziellager prüfen
 			if (!blnReturn)
 		    {
-			    if (_session.aktuellerBeleg.Belegart.MitPruefBestandAufZielLager != (int) Enumerations.Modus.Aus)
+			    if (_session.aktuellerBeleg.Belegart.MitPruefBestandAufZielLager != Enumerations.Modus.Aus)
 			    {
 				    if (iTransporteinheitLP > 0)
 				    {

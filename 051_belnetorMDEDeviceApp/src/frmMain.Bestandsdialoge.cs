@@ -503,23 +503,23 @@ namespace belnetor.MDE.Device.App
                     }
                 }
 
-                if (this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == (int) Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandPalette
+                if (this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandPalette
                     ||
-                    this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == (int) Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandPaletteMitFreigabestatus)
+                    this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandPaletteMitFreigabestatus)
                 {
                     dialogResult = showPaletteBestandDialog(pos);
                 }
-                else if (this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == (int) Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandVaterpalette
+                else if (this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandVaterpalette
                     ||
-                         this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == (int) Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandVaterpaletteMitFreigabestatus)
+                         this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandVaterpaletteMitFreigabestatus)
                 {
                     dialogResult = showVaterPaletteBestandDialog(pos);
                 }
-                else if (this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == (int) Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandArtikelJestMitSeriennummer
+                else if (this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandArtikelJestMitSeriennummer
                     ||
-                         this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == (int) Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandArtikelJestMitFreigabestatus
+                         this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandArtikelJestMitFreigabestatus
                     ||
-                         this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == (int) Enumerations.LagerBestandAnzeigeKey.Lagerpltazbestand)
+                         this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == Enumerations.LagerBestandAnzeigeKey.Lagerpltazbestand)
                 {
                       // An article that could not be read is queried by client, article number and
                       // variant. The 0 here requests the stock across all storage places.
@@ -611,26 +611,26 @@ namespace belnetor.MDE.Device.App
                 }
 
                 // Articles without batch handling get no batch dialog, and None is returned.
-                if (pos.Artikel.Chargenpflicht == (int) Enumerations.ChargenPflicht.Nein)
+                if (pos.Artikel.Chargenpflicht == Enumerations.ChargenPflicht.Nein)
                 {
                     return dialogResult;
                 }
 
-                if (this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == (int) Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandPalette
+                if (this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandPalette
                     ||
-                    this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == (int) Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandPaletteMitFreigabestatus)
+                    this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandPaletteMitFreigabestatus)
                 {
                     dialogResult = showPaletteChargeBestandDialog(pos);
                 }
-                else if (this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == (int) Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandVaterpalette
+                else if (this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandVaterpalette
                     ||
-                    this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == (int) Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandVaterpaletteMitFreigabestatus)
+                    this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandVaterpaletteMitFreigabestatus)
                 {
                     dialogResult = showVaterPaletteBestandDialog(pos);
                 }
-                else if (this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == (int) Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandArtikelJestMitSeriennummer
+                else if (this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandArtikelJestMitSeriennummer
                     ||
-                    this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == (int) Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandArtikelJestMitFreigabestatus)
+                    this._session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog == Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandArtikelJestMitFreigabestatus)
                         {
                            dialogResult = showChargeBestandDialog(pos.Artikel);
                         }
@@ -817,7 +817,7 @@ namespace belnetor.MDE.Device.App
                 return;
             }
 
-            if (_session.aktuellerBeleg.Belegart.OnlineProduktionModus != (int) Enumerations.OnlineModus.ArbeitsauftragsPositionAufloesen)
+            if (_session.aktuellerBeleg.Belegart.OnlineProduktionModus != Enumerations.OnlineModus.ArbeitsauftragsPositionAufloesen)
             {
                 return;
             }
@@ -1177,7 +1177,7 @@ namespace belnetor.MDE.Device.App
                 return;
             }
 
-            if (this._session.aktuellerBeleg.Belegart.OnlineKommissionierungModus == (int)Enumerations.OnlineModus.Keine)
+            if (this._session.aktuellerBeleg.Belegart.OnlineKommissionierungModus == Enumerations.OnlineModus.Keine)
             {
                 return;
             }
@@ -1185,7 +1185,7 @@ namespace belnetor.MDE.Device.App
             // A special position marks the start of order picking. It is not kept as a normal
             // position and gets an empty reference with all ids set to 0.
             BelegPosition position = this._session.aktuellerBeleg.InitBelegPosition();
-            position.PosType = (int) Enumerations.POSType.Kommisionierungbeginn;
+            position.PosType = Enumerations.POSType.Kommisionierungbeginn;
             position.Artikel = new Artikel(_dbManager, _tools, _mandant.MandantID, false);
             position.BelegJahr = this._mandant.BelegIahr;
             position.IstPositionNichtBeibehalten = true;
@@ -1208,7 +1208,7 @@ namespace belnetor.MDE.Device.App
             // document. Target documents keep their flag unless all conditions below are met.
             if (! this._session.aktuellerBeleg.Belegart.IstSollBeleg)
             {
-                this._session.aktuellerBeleg.ZielbelegDrucken = (int) Enumerations.ZielbelegDrucken.Nein;
+                this._session.aktuellerBeleg.ZielbelegDrucken = Enumerations.ZielbelegDrucken.Nein;
             }
 
             if (this._session.aktuellerBeleg.Belegart.ZielbelegFortsetzenModus == (int) Const.ZielbelegfortsetzenMomosKonst.Keiner)
@@ -1216,7 +1216,7 @@ namespace belnetor.MDE.Device.App
                 return;
             }
 
-            if (this._session.aktuellerBeleg.Belegart.OnlineKommissionierungModus == (int)Enumerations.OnlineModus.Keine)
+            if (this._session.aktuellerBeleg.Belegart.OnlineKommissionierungModus == Enumerations.OnlineModus.Keine)
             {
                 return;
             }
@@ -1228,7 +1228,7 @@ namespace belnetor.MDE.Device.App
 
             // Printing is switched on only for target documents that have a continue mode and
             // order picking enabled.
-            this._session.aktuellerBeleg.ZielbelegDrucken = (int) Enumerations.ZielbelegDrucken.Ja;
+            this._session.aktuellerBeleg.ZielbelegDrucken = Enumerations.ZielbelegDrucken.Ja;
         }
         #endregion --- KOMMISSIONIERUNG
         // *******************************************************************************
