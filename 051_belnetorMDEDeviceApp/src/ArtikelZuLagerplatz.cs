@@ -447,7 +447,7 @@ namespace belnetor.MDE.Device.App
             // nur auf Sollbelege beim Nachweis prüfen
             if (_session.aktuellerBeleg.Belegart.IstSollBeleg == true && result.Chargenpflicht != 0)
             {
-                if (result.Chargenpflicht == (int)Enumerations.BelegArt_Chargenpflicht.FremdeChargeMitVorschlag)
+                if (result.Chargenpflicht == Enumerations.BelegArt_Chargenpflicht.FremdeChargeMitVorschlag)
                 {
                     if (_session.aktuellerBeleg.Belegart.IstVKBeleg ||
                         _session.aktuellerBeleg.Belegart.IstEKBeleg ||
@@ -461,7 +461,7 @@ namespace belnetor.MDE.Device.App
                     }
                 }
 
-                if (result.Chargenpflicht != 0 && result.Chargenpflicht == (int)Enumerations.BelegArt_Chargenpflicht.ChargeEigener)
+                if (result.Chargenpflicht != 0 && result.Chargenpflicht == Enumerations.BelegArt_Chargenpflicht.ChargeEigener)
                 {
                     if (_session.aktuellerBeleg.Belegart.IstVKBeleg ||
                         _session.aktuellerBeleg.Belegart.IstEKBeleg)

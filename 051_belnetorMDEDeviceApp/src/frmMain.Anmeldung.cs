@@ -29,7 +29,7 @@ namespace belnetor.MDE.Device.App
         private bool chekBestandAufZielLagerFuerBeleg(int lagerplatzID)
         {
             bool resultat = true;
-            if (_session.aktuellerBeleg.Belegart.MitPruefBestandAufZielLager == (int)Enumerations.PruefeBestandAufZielLager.Keine)
+            if (_session.aktuellerBeleg.Belegart.MitPruefBestandAufZielLager == Enumerations.PruefeBestandAufZielLager.Keine)
                 return resultat;
             // Without automatic sync the stock table is not queried, so the check is skipped and
             // the bin is accepted.
@@ -72,18 +72,18 @@ namespace belnetor.MDE.Device.App
             // The three modes are checked in sequence, and only one of them can match. Abbrechen
             // rejects the bin outright, Rueckfragen rejects it only when the user answers No, and
             // Hinweis shows the same message as Abbrechen but still accepts the bin.
-            if (_session.aktuellerBeleg.Belegart.MitPruefBestandAufZielLager == (int)Enumerations.PruefeBestandAufZielLager.Abbrechen)
+            if (_session.aktuellerBeleg.Belegart.MitPruefBestandAufZielLager == Enumerations.PruefeBestandAufZielLager.Abbrechen)
             {
                 Messages.ZeigeMeldung(5216, lagerplatzID.ToString());
                 resultat = false;
             }
-            if (_session.aktuellerBeleg.Belegart.MitPruefBestandAufZielLager == (int)Enumerations.PruefeBestandAufZielLager.Rueckfragen)
+            if (_session.aktuellerBeleg.Belegart.MitPruefBestandAufZielLager == Enumerations.PruefeBestandAufZielLager.Rueckfragen)
             {
                 result = Messages.ZeigeMeldung(5215, lagerplatzID.ToString());
                 if(result == DialogResult.No)
                     resultat = false;
             }
-            if (_session.aktuellerBeleg.Belegart.MitPruefBestandAufZielLager == (int)Enumerations.PruefeBestandAufZielLager.Hinweis)
+            if (_session.aktuellerBeleg.Belegart.MitPruefBestandAufZielLager == Enumerations.PruefeBestandAufZielLager.Hinweis)
             {
                 Messages.ZeigeMeldung(5216, lagerplatzID.ToString());
                 resultat = true;
@@ -460,7 +460,7 @@ namespace belnetor.MDE.Device.App
             // to a fixed text.
             if (_nveCaption == String.Empty && _artikelCaption == String.Empty)
             {
-                _nveCaption = _mandant.MandantEigenschaft(Enumerations.MandantEigenschaftBDE.Standardwert, (int)Enumerations.PaletteApplikatorMDE.LnvName).Wert;
+                _nveCaption = _mandant.MandantEigenschaft(Enumerations.MandantEigenschaftBDE.Standardwert, Enumerations.PaletteApplikatorMDE.LnvName).Wert;
                 if (_nveCaption == "")
                     _nveCaption = Strings.String("*", 7).String;
                 _artikelCaption = Strings.String("*", 8).String;

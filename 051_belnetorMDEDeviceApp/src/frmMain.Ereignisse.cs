@@ -205,14 +205,14 @@ namespace belnetor.MDE.Device.App
                 }
                 if (_dbManager.Konfiguration.Settings.Online == true
                     && _session.aktuellerBeleg.Belegart.Bestandswirkung <= 0
-                    && _aktuelleBelegPosition.Chargenpflicht == (int)Enumerations.ChargeStockTaking_Values.UserCharge
+                    && _aktuelleBelegPosition.Chargenpflicht == Enumerations.ChargeStockTaking_Values.UserCharge
                     )
                 {
                     getArtikelLagerBestandChargen2(_aktuelleBelegPosition.Artikel);
                 }
                 if (_dbManager.Konfiguration.Settings.Online == true
                     && _session.aktuellerBeleg.Belegart.Bestandswirkung <= 0
-                    && _aktuelleBelegPosition.Nachweispflicht == (int)Enumerations.ChargeStockTaking_Values.UserCharge
+                    && _aktuelleBelegPosition.Nachweispflicht == Enumerations.ChargeStockTaking_Values.UserCharge
                     )
                 {
                     getArtikelLagerBestandSeriennummer2(_aktuelleBelegPosition.Artikel);
@@ -306,7 +306,7 @@ namespace belnetor.MDE.Device.App
                 }
                 // A reservation or batch-reservation check that fails keeps focus in the field.
                 // Temporary scans are saved only when nothing cancelled the entry.
-                if (_session.aktuellerBeleg.Belegart.ReservierungPruefen > (int)Enumerations.ReservationCheck.No)
+                if (_session.aktuellerBeleg.Belegart.ReservierungPruefen > Enumerations.ReservationCheck.No)
                 {
                     bool bReservierung = checkReservierungMenge(_aktuelleBelegPosition);
                     if (bReservierung == false)
@@ -315,7 +315,7 @@ namespace belnetor.MDE.Device.App
                     }
                 }
 
-                if (_session.aktuellerBeleg.Belegart.MitFAChargenReservierungPruefen > (int)Enumerations.ChargeCheck.No)
+                if (_session.aktuellerBeleg.Belegart.MitFAChargenReservierungPruefen > Enumerations.ChargeCheck.No)
                 {
                     bool bReservierung = checkReservierungChargen(_aktuelleBelegPosition);
                     if (bReservierung == false)
@@ -397,7 +397,7 @@ namespace belnetor.MDE.Device.App
             {
                 return;
             }
-            if (_aktuelleBelegPosition.Artikel.Chargenpflicht != (int)Enumerations.ChargeStockTaking_Values.UserCharge)
+            if (_aktuelleBelegPosition.Artikel.Chargenpflicht != Enumerations.ChargeStockTaking_Values.UserCharge)
             {
                 return;
             }
@@ -411,7 +411,7 @@ namespace belnetor.MDE.Device.App
 
             bAddChargeZuArtikelPositionAusLagerbestand = true;
 
-            if (_session.aktuellerBeleg.Belegart.IstSollBeleg && _session.aktuellerBeleg.Belegart.SollChargenModus != (int)Enumerations.SollChargenMode.Optional)
+            if (_session.aktuellerBeleg.Belegart.IstSollBeleg && _session.aktuellerBeleg.Belegart.SollChargenModus != Enumerations.SollChargenMode.Optional)
             {
                 // A target position with more than one batch leaves the choice to the user, so no
                 // stock batch is added automatically. Only the batch stock is loaded.

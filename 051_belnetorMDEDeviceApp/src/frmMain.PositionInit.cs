@@ -680,18 +680,18 @@ namespace belnetor.MDE.Device.App
 
             // Batch receiving types return true here and skip all later checks. This also
             // overrides a false set by the two checks above.
-            if (_aktuelleBelegPosition.PosType == (int)Enumerations.Stuecklistentyp.EingangBatch)
+            if (_aktuelleBelegPosition.PosType == Enumerations.Stuecklistentyp.EingangBatch)
             {
                 ret = true;
                 return ret;
             }
 
-            if (_aktuelleBelegPosition.PosType == (int)Enumerations.Stuecklistentyp.EingangBatchEinlagerung)
+            if (_aktuelleBelegPosition.PosType == Enumerations.Stuecklistentyp.EingangBatchEinlagerung)
             {
                 ret = true;
                 return ret;
             }
-            if (_aktuelleBelegPosition.PosType == (int)Enumerations.Stuecklistentyp.EingangBatchAuslagerung)
+            if (_aktuelleBelegPosition.PosType == Enumerations.Stuecklistentyp.EingangBatchAuslagerung)
             {
                 ret = true;
                 return ret;
@@ -966,11 +966,11 @@ namespace belnetor.MDE.Device.App
                             SetMenge2PositionReferenzArtikel(belPos);
                         }
                     }
-                    else if (belPos.StuecklistenTyp == (int)Enumerations.Stuecklistentyp.Ressorcenliste)
+                    else if (belPos.StuecklistenTyp == Enumerations.Stuecklistentyp.Ressorcenliste)
                     {
                         SetMenge2PpsRessourcenliste(belPos);
                     }
-                    else if (belPos.StuecklistenTyp == (int)Enumerations.Stuecklistentyp.Fertigungsliste) //AN-20214
+                    else if (belPos.StuecklistenTyp == Enumerations.Stuecklistentyp.Fertigungsliste) //AN-20214
                     {
                         SetMenge2PpsRessourcenliste(belPos);
                     }

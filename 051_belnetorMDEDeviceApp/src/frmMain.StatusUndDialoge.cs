@@ -220,7 +220,7 @@ namespace belnetor.MDE.Device.App
             if (this._session.aktuellerBeleg == null) { return; }
             // The line is only used in the online production mode from a BDE document type; in
             // other modes the label is left unchanged.
-            if (this._session.aktuellerBeleg.Belegart.OnlineProduktionModus != (int) Enumerations.OnlineProduktionsModus.AbBDEBelegtyp ) { return; }
+            if (this._session.aktuellerBeleg.Belegart.OnlineProduktionModus != Enumerations.OnlineProduktionsModus.AbBDEBelegtyp ) { return; }
 
             if (_session.aktuellerBeleg.ResourcePosition == null)
             {
@@ -668,7 +668,7 @@ namespace belnetor.MDE.Device.App
                     }
                 }
             
-                if (this._session.aktuellerBeleg.Belegart.MitPalettenlagerInZiellLagerPruefen != (int)Enumerations.PalettenlagerInZielPruefung.Nein) 
+                if (this._session.aktuellerBeleg.Belegart.MitPalettenlagerInZiellLagerPruefen != Enumerations.PalettenlagerInZielPruefung.Nein) 
                 {
                     if (this._session.aktuellerBeleg.Belegart.IstSammelbeleg)
                     {
@@ -765,11 +765,11 @@ namespace belnetor.MDE.Device.App
                 }
                 // Signature and packaging-unit organisation positions carry no quantities or bins,
                 // so they always pass.
-                if (this._aktuelleBelegPosition.PosType == (int)Enumerations.StammTyp.LIVEUnterschrift)
+                if (this._aktuelleBelegPosition.PosType == Enumerations.StammTyp.LIVEUnterschrift)
                 {
                     return bOk;
                 }
-                if (this._aktuelleBelegPosition.PosType == (int)Enumerations.StammTyp.LIVEVeOrganisation)
+                if (this._aktuelleBelegPosition.PosType == Enumerations.StammTyp.LIVEVeOrganisation)
                 {
                     return bOk; 
                 }
@@ -871,11 +871,11 @@ namespace belnetor.MDE.Device.App
                     _istPositionAutoInitCancel = true;
                     if (_aktuelleBelegPosition != null)
                     {
-                        if (_aktuelleBelegPosition.PosType == (int)Enumerations.StammTyp.LIVEUnterschrift)
+                        if (_aktuelleBelegPosition.PosType == Enumerations.StammTyp.LIVEUnterschrift)
                         {
                             _showControllOnlineKommissionierung = Enumerations.ShowControllOnlineKommissionierung.ShowSpeichern;
                         }
-                        else if (_aktuelleBelegPosition.PosType == (int)Enumerations.StammTyp.LIVEVeOrganisation)
+                        else if (_aktuelleBelegPosition.PosType == Enumerations.StammTyp.LIVEVeOrganisation)
                         {
                             _showControllOnlineKommissionierung = Enumerations.ShowControllOnlineKommissionierung.ShowVEEnde;
                         }
@@ -891,7 +891,7 @@ namespace belnetor.MDE.Device.App
                             // When positions are always locked, the reference position is unlocked
                             // on the server before the local position is removed. Otherwise it
                             // would stay locked for other devices.
-                            if (this._session.aktuellerBeleg.Belegart.SollbelegSperrModus == (int)Enumerations.SollbelegSperrArt.PositionImmerSperren)
+                            if (this._session.aktuellerBeleg.Belegart.SollbelegSperrModus == Enumerations.SollbelegSperrArt.PositionImmerSperren)
                             {
                                 if (this._aktuelleBelegPosition != null)
                                 {
