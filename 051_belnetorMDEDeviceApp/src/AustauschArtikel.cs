@@ -95,9 +95,9 @@ namespace belnetor.MDE.Device.App
             int hkl = istPosition.HerkunftsLPKennung;
             int zlk = istPosition.ZielLPKennung;
             int lpi = istPosition.LagerplatzID;
-            if (mitArtikelTausch == (short)Enumerations.AbaBoolean.Ja)
+            if (mitArtikelTausch == Enumerations.AbaBoolean.Ja)
             {
-                if (mitMeldung == (short)Enumerations.AbaBoolean.Ja)
+                if (mitMeldung == Enumerations.AbaBoolean.Ja)
                 {
                    DialogResult abfragen = Messages.ZeigeMeldung(5272 , new string[] {austauschArtikelnummer  , istPosition.Artikelnummer});
                     if (abfragen == DialogResult.No) { return null; }

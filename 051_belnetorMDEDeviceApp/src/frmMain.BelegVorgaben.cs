@@ -153,7 +153,7 @@ namespace belnetor.MDE.Device.App
                     // No unit and no physical values configured: this creates a plain end position
                     // that is not kept. The continue ends the loop, because the flag is false, and
                     // the user exit below the loop handles it, since its NVE is 0.
-                    neuBelPos.PosType = (short)Enumerations.MDEPositionsArt.mdeKornikommmisionierung;
+                    neuBelPos.PosType = Enumerations.MDEPositionsArt.mdeKornikommmisionierung;
                     neuBelPos.Artikel = new Artikel(_dbManager, _tools, _mandant.MandantID, false);
                     neuBelPos.BelegJahr = _mandant.BelegIahr;
                     //Position nicht beibehalten
@@ -168,7 +168,7 @@ namespace belnetor.MDE.Device.App
                 {
                     //Endemeldung und keine Abfrage NVE, Physikalische Größen
                     neuBelPos = _session.aktuellerBeleg.InitBelegPosition();
-                    neuBelPos.PosType = (short)Enumerations.MDEPositionsArt.mdeKornikommmisionierung;
+                    neuBelPos.PosType = Enumerations.MDEPositionsArt.mdeKornikommmisionierung;
                     neuBelPos.Artikel = new Artikel(_dbManager, _tools, _mandant.MandantID, false);
                     neuBelPos.BelegJahr = _mandant.BelegIahr;
                     //Position nicht beibehalten
@@ -292,7 +292,7 @@ namespace belnetor.MDE.Device.App
 
                         //Neue Position erzeugen
                         neuBelPos = _session.aktuellerBeleg.InitBelegPosition();
-                        neuBelPos.PosType = (short)Enumerations.MDEPositionsArt.mdeKornikommmisionierung;
+                        neuBelPos.PosType = Enumerations.MDEPositionsArt.mdeKornikommmisionierung;
                         neuBelPos.Artikel = new Artikel(_dbManager, _tools, _mandant.MandantID, false);
                         // The position takes the pallet's business year rather than the client's
                         // document year used for end positions.

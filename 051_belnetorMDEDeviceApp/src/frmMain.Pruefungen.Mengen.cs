@@ -511,7 +511,7 @@ namespace belnetor.MDE.Device.App
             // The quantity-level reservation check runs only for articles without batch
             // requirement. For other articles both flags stay true, so the first block does
             // nothing.
-            if (belPos.Artikel.Chargenpflicht == (short)Enumerations.ChargenPflicht.KeineCharge)
+            if (belPos.Artikel.Chargenpflicht == Enumerations.ChargenPflicht.KeineCharge)
             {
                 belPos.Reservirung.CheckReservierungenMenge(out lagerExist, out lagerplatzExist);
             }
@@ -708,7 +708,7 @@ namespace belnetor.MDE.Device.App
             if (_session == null) { return; }
             if (_session.aktuellerBeleg == null) { return; }
             if (_session.aktuellerBeleg.Belegart.IstSollBeleg == false) { return; }
-            if (_session.aktuellerBeleg.Belegart.VorschlagSollPosition == (short)Enumerations.VorschlagAufSollPosition.Nein) { return; }
+            if (_session.aktuellerBeleg.Belegart.VorschlagSollPosition == Enumerations.VorschlagAufSollPosition.Nein) { return; }
             if (belpos == null) { return; }
             if (belpos.ReferenzBelegPositionSoll == null) { return; }
 
