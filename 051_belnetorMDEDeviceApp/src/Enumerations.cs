@@ -61,7 +61,7 @@ namespace belnetor.MDE.Device.App
         }
 
         // Values of abaMDEBelegarten.IstLagerBestandAnzeigeDialog: 0 is no stock dialog (frmMain.BelPosMenu); the form opens the
-        // pallet stock at 2 and the parent-pallet stock at 5 by their numbers (frmMain.Pruefungen.Sollbeleg).
+        // pallet stock at 2 and the parent-pallet stock at 5, named in LagerBestandAnzeigeKey (frmMain.Pruefungen.Sollbeleg).
         public static class BestandAnzeigeDialog
         {
             public const int Automatisch = 8;

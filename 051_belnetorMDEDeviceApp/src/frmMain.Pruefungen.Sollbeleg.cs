@@ -991,7 +991,7 @@ namespace belnetor.MDE.Device.App
             if (pos == null) return;
             if (_session.aktuellerBeleg.Belegart.IstSollBeleg) return;
 
-            if (_session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog != 2) return;
+            if (_session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog != Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandPalette) return;
 
             DialogResult antw = this.showBestandDialog(pos);
             if (antw == DialogResult.Cancel)
@@ -1011,7 +1011,7 @@ namespace belnetor.MDE.Device.App
             if (pos == null) return;
             if (_session.aktuellerBeleg.Belegart.IstSollBeleg) return;
 
-            if (_session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog != 5) return;
+            if (_session.aktuellerBeleg.Belegart.IstLagerBestandAnzeigeDialog != Enumerations.LagerBestandAnzeigeKey.LagerpltazbestandVaterpalette) return;
 
             DialogResult antw = this.showBestandDialog(pos);
             if (antw == DialogResult.Cancel)
