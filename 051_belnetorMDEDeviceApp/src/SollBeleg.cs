@@ -1560,7 +1560,7 @@ namespace belnetor.MDE.Device.App
             if(this.BelPosList.Count == 0)
                 return null;
 
-            if(this.Belegart.SollChargenModus == 0) return null;
+            if(this.Belegart.SollChargenModus == (int)Sollbeleg.EnumSollChargenModus.keine_Eingabe_vorhanden) return null;
 
             List<string> chargen = new List<string>();
             BelegPosition pos = null;

@@ -1201,11 +1201,11 @@ namespace belnetor.MDE.Device.App
             // and a non-zero SollChargenModus. Mode 1 asks whether to continue, mode 2 refuses,
             // and mode 3 only shows a message.
             if (this._belPosRef.ParentPosition.ParentBeleg.Belegart.IstSollBeleg == true
-                && this._belPosRef.ParentPosition.ParentBeleg.Belegart.SollChargenModus != 0
+                && this._belPosRef.ParentPosition.ParentBeleg.Belegart.SollChargenModus != (int)Sollbeleg.EnumSollChargenModus.keine_Eingabe_vorhanden
                 && this._belPosRef.ParentPosition.ReferenzBelegPositionSoll != null)
             {
                 //SollChargenModus = 1
-                if (this._belPosRef.ParentPosition.ParentBeleg.Belegart.SollChargenModus == 1)
+                if (this._belPosRef.ParentPosition.ParentBeleg.Belegart.SollChargenModus == (int)Sollbeleg.EnumSollChargenModus.komplette_Eingabe)
                 {
                     if (this._belPosRef.ParentPosition.ReferenzBelegPositionSoll.IsChargeExist(charge) == false)
                     {
@@ -1217,7 +1217,7 @@ namespace belnetor.MDE.Device.App
                     }
                 }
                 //SollChargenModus = 2
-                else if (this._belPosRef.ParentPosition.ParentBeleg.Belegart.SollChargenModus == 2)
+                else if (this._belPosRef.ParentPosition.ParentBeleg.Belegart.SollChargenModus == (int)Sollbeleg.EnumSollChargenModus.verteilte_Eingabe)
                 {
                     if (this._belPosRef.ParentPosition.ReferenzBelegPositionSoll.IsChargeExist(charge) == false)
                     {

@@ -334,7 +334,7 @@ namespace belnetor.MDE.Device.App
             // accepted.
             if (_session.aktuellerBeleg.Belegart.IstSollBeleg)
             {
-                if (_session.aktuellerBeleg.Belegart.SollChargenModus != 0)
+                if (_session.aktuellerBeleg.Belegart.SollChargenModus != (int)Sollbeleg.EnumSollChargenModus.keine_Eingabe_vorhanden)
                 {
                     if (pos.ReferenzBelegPositionSoll != null)
                     {

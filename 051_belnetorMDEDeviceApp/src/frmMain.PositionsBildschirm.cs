@@ -762,7 +762,7 @@ namespace belnetor.MDE.Device.App
 			{
 				postionTabPositionInfoTextAdd(belPos.Artikel.ArtikelVarianten.ArtikelVariant.Bezeichnung);
 			}
-			if (_session.aktuellerBeleg.Belegart.IstSollBeleg && _session.aktuellerBeleg.Belegart.SollChargenModus != 0 && belPos.ReferenzBelegPositionSoll !=null)
+			if (_session.aktuellerBeleg.Belegart.IstSollBeleg && _session.aktuellerBeleg.Belegart.SollChargenModus != (int)Sollbeleg.EnumSollChargenModus.keine_Eingabe_vorhanden && belPos.ReferenzBelegPositionSoll !=null)
 			{
 				string zusatzInfo = getChargenString2Dysplay(belPos.ReferenzBelegPositionSoll,true); //sollBelegChargenliste
 				if (zusatzInfo != string.Empty)
@@ -820,7 +820,7 @@ namespace belnetor.MDE.Device.App
 				decimal restmenge2 = _session.Sollbeleg.GetRestMenge2Position(_session.aktuellerBeleg, sollBelPos);
 				// With lot mode active, the remaining quantity shown is capped at the target
 				// line's quantity.
-				if (_session.aktuellerBeleg.Belegart.SollChargenModus != 0 && restmenge2 > sollBelPos.Menge)
+				if (_session.aktuellerBeleg.Belegart.SollChargenModus != (int)Sollbeleg.EnumSollChargenModus.keine_Eingabe_vorhanden && restmenge2 > sollBelPos.Menge)
 				{
 					restmenge2 = sollBelPos.Menge;
 				}

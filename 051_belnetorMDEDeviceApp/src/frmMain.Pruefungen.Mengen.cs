@@ -31,7 +31,7 @@ namespace belnetor.MDE.Device.App
             if (_session == null) { return; }
             if (_session.Sollbeleg == null) { return; }
             // Target batches are shown only in target batch modes 1 and 2 and in pallet mode.
-            if (_session.aktuellerBeleg.Belegart.SollChargenModus != 1 && _session.aktuellerBeleg.Belegart.SollChargenModus != 2) { return; }
+            if (_session.aktuellerBeleg.Belegart.SollChargenModus != (int)Sollbeleg.EnumSollChargenModus.komplette_Eingabe && _session.aktuellerBeleg.Belegart.SollChargenModus != (int)Sollbeleg.EnumSollChargenModus.verteilte_Eingabe) { return; }
             if (pos == null) { return; }
             if (!this.IsPalettenMode()) { return; }
             

@@ -573,7 +573,7 @@ namespace belnetor.MDE.Device.App
         {
 
             if (_aktuelleBelegPosition == null) return;
-            if (_session.aktuellerBeleg.Belegart.SollChargenModus == 0) return;
+            if (_session.aktuellerBeleg.Belegart.SollChargenModus == (int)Sollbeleg.EnumSollChargenModus.keine_Eingabe_vorhanden) return;
             if (!(_session.aktuellerBeleg.Belegart.MitNachweispflicht)) return;
             if (pos == null) return;
             if (pos.Artikel == null) return;
@@ -625,7 +625,7 @@ namespace belnetor.MDE.Device.App
 
             // Mode 1 prompts and deletes unless the user answers Yes. Mode 2 always deletes. Mode
             // 3 only warns.
-            if (_session.aktuellerBeleg.Belegart.SollChargenModus == 1)
+            if (_session.aktuellerBeleg.Belegart.SollChargenModus == (int)Sollbeleg.EnumSollChargenModus.komplette_Eingabe)
             {
                 DialogResult antw = Messages.ZeigeMeldung(5310, "'" + notInSollChargenList + "'");
 
@@ -636,7 +636,7 @@ namespace belnetor.MDE.Device.App
                     return;
                 }
             }
-            else if (_session.aktuellerBeleg.Belegart.SollChargenModus == 2)
+            else if (_session.aktuellerBeleg.Belegart.SollChargenModus == (int)Sollbeleg.EnumSollChargenModus.verteilte_Eingabe)
             {
                 Messages.ZeigeMeldung(5166, "'" + notInSollChargenList + "'");
                 _session.aktuellerBeleg.DeleteBelegPosition(pos.Index);
@@ -658,7 +658,7 @@ namespace belnetor.MDE.Device.App
         {
             bool retResult = true;
             if (_aktuelleBelegPosition == null) return retResult;
-            if (_session.aktuellerBeleg.Belegart.SollChargenModus == 0) return retResult;
+            if (_session.aktuellerBeleg.Belegart.SollChargenModus == (int)Sollbeleg.EnumSollChargenModus.keine_Eingabe_vorhanden) return retResult;
             if (!(_session.aktuellerBeleg.Belegart.MitNachweispflicht)) return retResult;
             if (pos == null) return retResult;
             if (pos.Artikel == null) return retResult;
@@ -709,7 +709,7 @@ namespace belnetor.MDE.Device.App
 
             if (toMuchMenge == string.Empty) return retResult;
 
-            if (_session.aktuellerBeleg.Belegart.SollChargenModus == 1)
+            if (_session.aktuellerBeleg.Belegart.SollChargenModus == (int)Sollbeleg.EnumSollChargenModus.komplette_Eingabe)
             {
                 DialogResult antw = Messages.ZeigeMeldung(5259, toMuchMenge);
 
@@ -719,7 +719,7 @@ namespace belnetor.MDE.Device.App
                     _aktuelleBelegPosition = null;
                 }
             }
-            else if (_session.aktuellerBeleg.Belegart.SollChargenModus == 2)
+            else if (_session.aktuellerBeleg.Belegart.SollChargenModus == (int)Sollbeleg.EnumSollChargenModus.verteilte_Eingabe)
             {
                 Messages.ZeigeMeldung(5260, toMuchMenge);
                 _session.aktuellerBeleg.DeleteBelegPosition(_aktuelleBelegPosition.Index);
