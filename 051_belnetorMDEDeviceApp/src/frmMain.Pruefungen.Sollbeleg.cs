@@ -739,7 +739,7 @@ namespace belnetor.MDE.Device.App
             bool ableschen = false;
             bool respDialog = true;
 
-            if (_session.aktuellerBeleg.Belegart.SollVersandeinheitenModus == 0) return;
+            if (_session.aktuellerBeleg.Belegart.SollVersandeinheitenModus == (int)Sollbeleg.EnumSollVersandeinheitenModus.keine_Eingabe_vorhanden) return;
             if (!_session.aktuellerBeleg.Belegart.IstSollBeleg) return;
             if (pos == null) return;
             if (pos.ReferenzBelegPositionSoll == null) return;
