@@ -1611,7 +1611,7 @@ namespace belnetor.MDE.Device.App
                 return erg;
 
             if(!_dbManager.Konfiguration.Settings.Online) return erg;
-            if(this.Belegart.SollbelegSperrModus == 0) return erg;
+            if(this.Belegart.SollbelegSperrModus == (int)Sollbeleg.EnumSollbelegSperrmodus.keine_Sperrung) return erg;
 
             List<System.Data.SqlClient.SqlParameter> parameters = new List<System.Data.SqlClient.SqlParameter>();
             System.Data.SqlClient.SqlParameter ParaScanerMachineID = new System.Data.SqlClient.SqlParameter("@ScanerMachineID", System.Data.SqlDbType.VarChar);

@@ -836,7 +836,7 @@ namespace belnetor.MDE.Device.App
         {
             cancel = false;
             
-            if(sollBeleg.Belegart.SollbelegSperrModus == 0)
+            if(sollBeleg.Belegart.SollbelegSperrModus == (int)belnetor.MDE.Device.App.Sollbeleg.EnumSollbelegSperrmodus.keine_Sperrung)
             {
                 return;
             }

@@ -663,7 +663,7 @@ namespace belnetor.MDE.Device.App
         private void IstSollBelegGespert(SollBeleg sollBeleg, ref bool cancel)
         {
             cancel = false;
-            if (sollBeleg.Belegart.SollbelegSperrModus == 0)
+            if (sollBeleg.Belegart.SollbelegSperrModus == (int)belnetor.MDE.Device.App.Sollbeleg.EnumSollbelegSperrmodus.keine_Sperrung)
             {
                 return;
             }
