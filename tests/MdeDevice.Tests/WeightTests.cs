@@ -28,20 +28,13 @@ namespace MdeDevice.Tests
                 DBManager db = new DBManager(konfigurator);
                 db.OpenConnectionCE();
                 Mandant mandant = new Mandant(1, 2026, db);
-                Beleg beleg = (Beleg)FormatterServices.GetUninitializedObject(typeof(Beleg));
-                beleg.Belegart = (Belegart)FormatterServices.GetUninitializedObject(typeof(Belegart));
-                beleg.Belegart.Kennzeichen = "WG";
-                typeof(Belegart).GetField("_eigenschaften", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(beleg.Belegart, new Eigenschaften(db, 1));
-                beleg.BelPosList = new List<BelegPosition>();
-                BelegPosition position = new BelegPosition(beleg, db, mandant, new Tools(db, 1));
-                position.Artikelnummer = "K500";
-                position.Typ = Enumerations.PositionTyp.Artikel;
+                BelegPosition position = ArticlePosition(db, mandant);
                 BelegPositionReferenz referenz = new BelegPositionReferenz(db, position, mandant);
                 referenz.InitBelegPosition(new Structurs.BelegPositionRefStructur());
                 position.BelPosReferenzListe.Add(referenz);
 
                 // the label scanned into the quantity field comes with the form, a second one is scanned in it, then OK
-                using (frmPositionGewicht form = new frmPositionGewicht(null, beleg.Belegart, position, new Tools(db, 1), new StringBuilder("01040000000000193103012500")))
+                using (frmPositionGewicht form = new frmPositionGewicht(null, position.ParentBeleg.Belegart, position, new Tools(db, 1), new StringBuilder("01040000000000193103012500")))
                 {
                     Assert.Equal(12.5m, form.Gesamtgewicht);
                     foreach (char c in "3103007250\r")
@@ -71,17 +64,10 @@ namespace MdeDevice.Tests
                 DBManager db = new DBManager(konfigurator);
                 db.OpenConnectionCE();
                 Mandant mandant = new Mandant(1, 2026, db);
-                Beleg beleg = (Beleg)FormatterServices.GetUninitializedObject(typeof(Beleg));
-                beleg.Belegart = (Belegart)FormatterServices.GetUninitializedObject(typeof(Belegart));
-                beleg.Belegart.Kennzeichen = "WG";
-                typeof(Belegart).GetField("_eigenschaften", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(beleg.Belegart, new Eigenschaften(db, 1));
-                beleg.BelPosList = new List<BelegPosition>();
-                BelegPosition position = new BelegPosition(beleg, db, mandant, new Tools(db, 1));
-                position.Artikelnummer = "K500";
-                position.Typ = Enumerations.PositionTyp.Artikel;
+                BelegPosition position = ArticlePosition(db, mandant);
 
                 // a count typed into the scan field by mistake, then a package label
-                using (frmPositionGewicht form = new frmPositionGewicht(null, beleg.Belegart, position, new Tools(db, 1), null))
+                using (frmPositionGewicht form = new frmPositionGewicht(null, position.ParentBeleg.Belegart, position, new Tools(db, 1), null))
                 {
                     foreach (char c in "12\r3103007250\r")
                         Handler(form, "txtScanFeld_KeyPress", new KeyPressEventArgs(c));
@@ -138,6 +124,20 @@ namespace MdeDevice.Tests
                 }
                 SqlConnection.ClearAllPools();
             }
+        }
+
+        /// <summary>A position of article K500 in a goods-receipt (WG) document, as the form gets it.</summary>
+        static BelegPosition ArticlePosition(DBManager db, Mandant mandant)
+        {
+            Beleg beleg = (Beleg)FormatterServices.GetUninitializedObject(typeof(Beleg));
+            beleg.Belegart = (Belegart)FormatterServices.GetUninitializedObject(typeof(Belegart));
+            beleg.Belegart.Kennzeichen = "WG";
+            typeof(Belegart).GetField("_eigenschaften", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(beleg.Belegart, new Eigenschaften(db, 1));
+            beleg.BelPosList = new List<BelegPosition>();
+            BelegPosition position = new BelegPosition(beleg, db, mandant, new Tools(db, 1));
+            position.Artikelnummer = "K500";
+            position.Typ = Enumerations.PositionTyp.Artikel;
+            return position;
         }
 
         static void Handler(Form form, string name, EventArgs e)
