@@ -147,8 +147,11 @@ Public Class abaPalette
 
     Public ReadOnly Property oHauptPalette() As lorroNix.abaPalette Implements lorroNix.abaPalette.oHauptPalette
         Get
-            ' Unlike oVaterPalette, this always returns a wrapper, even when HauptPalette is
-            ' Nothing. Is Nothing therefore cannot detect a missing main pallet here.
+            ' Like oVaterPalette, this returns Nothing rather than a wrapper around Nothing, so
+            ' clients can test for a missing main pallet with Is Nothing.
+            If _realObject.HauptPalette Is Nothing Then
+                Return Nothing
+            End If
             Return New abaPalette(_realObject.HauptPalette)
         End Get
     End Property
@@ -289,10 +292,10 @@ Public Class abaPalette
 
     Public Property dtGescanntDatum() As Date Implements lorroNix.abaPalette.dtGescanntDatum
         Get
-            Return _realObject.GedrucktDatum
+            Return _realObject.GescanntDatum
         End Get
         Set(ByVal value As Date)
-            _realObject.GedrucktDatum = value
+            _realObject.GescanntDatum = value
         End Set
     End Property
 

@@ -16,6 +16,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
         Public Property IstVerarbeitet2Fertigmeldung As Boolean
         Public Property Freigabedatum As Date = #1/1/1900#
         Public Property GedrucktDatum As Date = #1/1/1900#
+        Public Property GescanntDatum As Date = #1/1/1900#
         Public Property Herstellungsdatum As Date = #1/1/1900#
         Public Property StatusDatum As Date = #1/1/1900#
         Public Property BelIdEk As Integer
