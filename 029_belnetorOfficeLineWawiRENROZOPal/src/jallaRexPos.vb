@@ -51,7 +51,10 @@ Public Class jallaRexPos
 
     Public ReadOnly Property nBelegjahr() As Short Implements lorroNix.jallaRexPos.nBelegjahr
         Get
-            Return _realObject.Palette.Belegjahr
+            If Not _realObject.Palette Is Nothing Then
+                Return _realObject.Palette.Belegjahr
+            End If
+            Return 0
         End Get
     End Property
 
