@@ -191,7 +191,7 @@ Public Class PalettenInventurManager : Implements lorroNix.IPalInvManager
 
         ' CType to an enum does not check range, so a Short with no matching TrackingEventType
         ' member still converts without error. This replaces any real object set earlier.
-        Me._realObject = New PalettenManagerInventur(CType(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, zaehllisteId, CType(verursacherTyp, belnetor.OfficeLine.Integration.TrackingEventType), verursacherTypDetaliert, verursacheId, mashineId, True)
+        Me._realObject = New PalettenManagerInventur(CType(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, zaehllisteId, CType(verursacherTyp, belnetor.OfficeLine.Integration.TrackingEventType), verursacherTypDetaliert, verursacheId, mashineId, silentMode)
     End Sub
 
     Public Sub AddPalette(ByVal palette As lorroNix.abaPalette) Implements lorroNix.IPalInvManager.AddPalette
