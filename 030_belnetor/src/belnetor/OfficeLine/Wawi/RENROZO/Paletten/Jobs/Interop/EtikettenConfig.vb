@@ -1091,8 +1091,9 @@ Public Class EtikettenConfig
             Return _realObject.VaterPalettenEtikettLadungstraegerKz
         End Get
         Set(value As String)
-            ' This string setter stores the value as received, without the HandleString step used
-            ' by the other string setters.
+            ' This string setter applies the same HandleString step used by the other string
+            ' setters.
+            Sagede.Core.Tools.COMInteropHelper.HandleString(value)
             _realObject.VaterPalettenEtikettLadungstraegerKz = value
         End Set
     End Property
