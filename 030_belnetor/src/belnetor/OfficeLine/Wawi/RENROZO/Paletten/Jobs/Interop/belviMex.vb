@@ -536,13 +536,13 @@ Implements IPalRueckmeldung
             Return _realObject.lPalettenRueckmeldungID
         End Get
         Set(ByVal value As System.Int32)
-            _realObject.lRueckmeldungID = value
+            _realObject.lPalettenRueckmeldungID = value
         End Set
     End Property
 
     Public ReadOnly Property lParentFaBelId() As System.Int32 Implements belviMex.IPalRueckmeldung.lParentFaBelId
         Get
-            Return _realObject.lPalettenRueckmeldungID
+            Return _realObject.lParentFaBelId
         End Get
     End Property
 
