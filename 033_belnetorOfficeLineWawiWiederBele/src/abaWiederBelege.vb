@@ -414,7 +414,7 @@ Public Class abaWiederBelege
       ' Failures are returned as False with code 25020 instead of being thrown. The log row then
       ' carries the document's error summary in Bemerkung.
       errors.AppendError(25020, ex.Message)
-      writeProtokoll(man, newBeleg, quellBeleg.Handle, jobID)
+      writeProtokoll(man, newBeleg, If(quellBeleg Is Nothing, quellBelID, quellBeleg.Handle), jobID)
       Return False
     Finally
     End Try
@@ -704,7 +704,7 @@ Public Class abaWiederBelege
             ' The current period gets a text only for a one-unit interval; for larger intervals
             ' the string stays empty.
             If detail1 = 1 Then
-              sbPostext.Append(lastPrintDate.ToString)
+              sbPostext.Append(lastPrintDate.ToString(_date_FORMAT_COMPLETE))
             End If
           Case abaEnum.ZEIT_BEGIN.ZT_BEG_ZUKUNFT
             sbPostext.Append(DateAdd(sbCalculationIntervall.ToString, 1, lastPrintDate).ToString(_date_FORMAT_COMPLETE))
@@ -850,7 +850,7 @@ Public Class abaWiederBelege
             sbCalculationIntervall = New System.Text.StringBuilder
             sbCalculationIntervall.Append(_date_FORMAT_MONTH)
             sbPostext.Append(MonthName(Month(DateAdd(sbCalculationIntervall.ToString, 1, DateAdd(_date_FORMAT_YEAR, -1, lastPrintDate))), False).ToString)
-            sbPostext.AppendFormat(" {0}", Month(DateAdd(sbCalculationIntervall.ToString, 1, DateAdd(_date_FORMAT_YEAR, -1, lastPrintDate))).ToString)
+            sbPostext.AppendFormat(" {0}", Year(DateAdd(sbCalculationIntervall.ToString, 1, DateAdd(_date_FORMAT_YEAR, -1, lastPrintDate))).ToString)
             sbPostext.Append(_default_DAY_BIS)
             sbPostext.Append(MonthName(Month(lastPrintDate), False).ToString)
             sbPostext.AppendFormat(" {0}", Year(lastPrintDate))
@@ -858,8 +858,8 @@ Public Class abaWiederBelege
             sbPostext.Append(MonthName(Month(lastPrintDate), False).ToString)
             sbPostext.AppendFormat(" {0}", Year(lastPrintDate))
             sbPostext.Append(_default_DAY_BIS)
-            sbPostext.Append(MonthName(Month(DateAdd(sbCalculationIntervall.ToString, -1, DateAdd(_date_FORMAT_YEAR, 1, lastPrintDate))), False).ToString)
-            sbPostext.AppendFormat(" {0}", Month(DateAdd(sbCalculationIntervall.ToString, -1, DateAdd(_date_FORMAT_YEAR, 1, lastPrintDate))).ToString)
+            sbPostext.Append(MonthName(Month(DateAdd(_date_FORMAT_MONTH, -1, DateAdd(_date_FORMAT_YEAR, 1, lastPrintDate))), False).ToString)
+            sbPostext.AppendFormat(" {0}", Year(DateAdd(_date_FORMAT_MONTH, -1, DateAdd(_date_FORMAT_YEAR, 1, lastPrintDate))).ToString)
         End Select
 
       Case abaEnum.INTERVALL_INDEX.INT_IND_TAG_JEDE_WOCHE
@@ -910,8 +910,8 @@ Public Class abaWiederBelege
             sbPostext.Append(MonthName(Month(DateAdd(sbCalculationIntervall.ToString, 1, lastPrintDate)), False).ToString)
             sbPostext.AppendFormat(" {0}", Year(DateAdd(sbCalculationIntervall.ToString, 1, lastPrintDate)))
             sbPostext.Append(_default_DAY_BIS)
-            sbPostext.Append(MonthName(Month(DateAdd(sbCalculationIntervall.ToString, (detail3) * -1, DateAdd(sbCalculationIntervall.ToString, 1, lastPrintDate))), False).ToString)
-            sbPostext.AppendFormat(" {0}", Year(DateAdd(sbCalculationIntervall.ToString, (detail3) * -1, DateAdd(sbCalculationIntervall.ToString, 1, lastPrintDate))))
+            sbPostext.Append(MonthName(Month(DateAdd(sbCalculationIntervall.ToString, (detail3) - 1, DateAdd(sbCalculationIntervall.ToString, 1, lastPrintDate))), False).ToString)
+            sbPostext.AppendFormat(" {0}", Year(DateAdd(sbCalculationIntervall.ToString, (detail3) - 1, DateAdd(sbCalculationIntervall.ToString, 1, lastPrintDate))))
           Case abaEnum.ZEIT_BEGIN.ZT_BEG_ENDE
             sbPostext.Append(MonthName(Month(DateAdd(sbCalculationIntervall.ToString, (detail3) * -1 + 1, lastPrintDate)), False).ToString)
             sbPostext.AppendFormat(" {0}", Year(DateAdd(sbCalculationIntervall.ToString, (detail3) * -1 + 1, lastPrintDate)))
@@ -1379,10 +1379,10 @@ Public Class abaWiederBelege
         End If
         summeMeng4 = summeMeng4 + vPosRef.Menge
       ElseIf vPosRef.ReferenzEbene5 <> 0 Then
-        menge = menge + vPosRef.Menge
         If menge + vPosRef.Menge > pos.Menge Then
           vPosRef.Menge = pos.Menge - menge
         End If
+        menge = menge + vPosRef.Menge
       End If
     Next
   End Sub
