@@ -63,7 +63,9 @@ Public Class TypeLibEntry
             Dim regkey As Microsoft.Win32.RegistryKey = _
                 Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(Path & "\" & Version)
             If regkey IsNot Nothing Then
-                Return regkey.GetValue("")
+                Dim value As Object = regkey.GetValue("")
+                regkey.Close()
+                Return value
             Else
                 Return ""
             End If
@@ -139,6 +141,7 @@ Public Class TypeLibEntry
         If _regkeyRoot IsNot Nothing Then
 
             _sName = _regkeyRoot.GetValue("")
+            _regkeyRoot.Close()
         End If
         ' In VB, an empty string also equals Nothing here, so a missing key and an empty default
         ' value both fall back to the GUID.
