@@ -57,6 +57,7 @@ Public Class ConsoleAutoDel
             Console.WriteLine("Keine TypLibraries vorhanden. Programm wird beendet.")
             ' Pause so the message can be read before the window closes.
             Thread.Sleep(3000)
+            FreeConsole()
             Exit Sub
         End If
 
@@ -132,8 +133,8 @@ Public Class ConsoleAutoDel
 
     ''' <summary>
     ''' Same flow as callSearchReferenzes_NEW, but without prompts. The architecture comes from
-    ''' checkOsArchitectureConsole, and exceptions are swallowed, so deletion proceeds with whatever
-    ''' was collected.
+    ''' checkOsArchitectureConsole. An exception discards everything collected, so nothing is
+    ''' deleted afterwards.
     ''' </summary>
     Sub callSearchReferenzes(ByVal lstTypeLibEntryCol As TypeLibEntryCol)
 
@@ -160,7 +161,9 @@ Public Class ConsoleAutoDel
                         Case basEnum.ReturnValueOsArchitecture.Bit32
                             'Fall für TypeLibraries mit der zweiten Abfrage!!!!!!!!!!!!!!!!!!!!!!!!!!!!!
                             'In Interface suchen
-                            searchReferenzes(RegB.OpenSubKey("Interface"), TypeLibEntry)
+                            Using RegInterface As RegistryKey = RegB.OpenSubKey("Interface")
+                                searchReferenzes(RegInterface, TypeLibEntry)
+                            End Using
                         Case basEnum.ReturnValueOsArchitecture.undefined
                             Exit Sub
                     End Select
@@ -178,6 +181,8 @@ Public Class ConsoleAutoDel
                 Exit Sub
             End If
         Catch ex As Exception
+            Console.WriteLine("{0}", ex.Message)
+            RegSubKeyCol = New RegistrySubKeyCol
         End Try
     End Sub
 #Region "Neu"
@@ -240,7 +245,8 @@ Public Class ConsoleAutoDel
                         RegistrySubKey.Id = RegSubKeyCol.Count
                         sb.AppendLine(regObj.Name)
                         If regLABEL IsNot Nothing Then
-                            RegistrySubKey.Name = regLABEL.GetValue("").ToString    'aus der GUID den Namen auslesen
+                            RegistrySubKey.Name = regLABEL.GetValue("", String.Empty).ToString    'aus der GUID den Namen auslesen
+                            regLABEL.Close()
                         End If
                         RegistrySubKey.IsSelected = True    'auf true setzen
                         RegSubKeyCol.Add(RegistrySubKey)  'Objekt in Collection schreiben
@@ -248,6 +254,7 @@ Public Class ConsoleAutoDel
                         Console.WriteLine("{0}", RegistrySubKey.Key.ToString())
                     End If
                 End If
+                regObj.Close()
             Next
         Catch ex As Exception
             writeLog(ex.Message)
