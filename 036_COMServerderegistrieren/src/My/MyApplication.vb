@@ -74,9 +74,9 @@ Namespace My
                             End SyncLock
                             frmInfo.Show()
                     End Select
+                Else
+                    basFunctions.abaMessage(My.Resources.m013, "", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                 End If
-            Else
-                basFunctions.abaMessage(My.Resources.m013, "", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
             End If
         End Sub
 
@@ -124,7 +124,7 @@ Namespace My
                 End If
             ElseIf e.CommandLine.Count = 0 Then
                 ' A plain restart without arguments just keeps the main output form.
-                My.Application.MainForm = Me.frmAusgabe
+                If Me.frmAusgabe IsNot Nothing Then My.Application.MainForm = Me.frmAusgabe
                 Exit Sub
             End If
 
