@@ -134,6 +134,7 @@ Module basFunctions
         Else
             MessageBox.Show("Bis jetzt ist nur das registrieren über die 'regsvr32.exe' möglich)", "TODO")
         End If
+        regsvr.Dispose()
 
     End Sub
 
@@ -153,6 +154,7 @@ Module basFunctions
         Else
             MessageBox.Show("Bis jetzt ist nur das deregistrieren über die 'regsvr32.exe' möglich)", "TODO")
         End If
+        regsvr.Dispose()
 
     End Sub
 
@@ -182,12 +184,16 @@ Module basFunctions
             If rc = MsgBoxResult.Yes Then
                 ' All six verb keys must exist here. DeleteSubKeyTree throws on a missing key, and
                 ' the remaining deletes are then skipped.
-                regClasses.OpenSubKey(ocx & "\Shell", True).DeleteSubKeyTree("infoCOMServer")
-                regClasses.OpenSubKey(ocx & "\Shell", True).DeleteSubKeyTree("regCOMServer")
-                regClasses.OpenSubKey(ocx & "\Shell", True).DeleteSubKeyTree("unregCOMServer")
-                regClasses.OpenSubKey(dll & "\Shell", True).DeleteSubKeyTree("infoCOMServer")
-                regClasses.OpenSubKey(dll & "\Shell", True).DeleteSubKeyTree("regCOMServer")
-                regClasses.OpenSubKey(dll & "\Shell", True).DeleteSubKeyTree("unregCOMServer")
+                Using ocxShell As Microsoft.Win32.RegistryKey = regClasses.OpenSubKey(ocx & "\Shell", True)
+                    ocxShell.DeleteSubKeyTree("infoCOMServer")
+                    ocxShell.DeleteSubKeyTree("regCOMServer")
+                    ocxShell.DeleteSubKeyTree("unregCOMServer")
+                End Using
+                Using dllShell As Microsoft.Win32.RegistryKey = regClasses.OpenSubKey(dll & "\Shell", True)
+                    dllShell.DeleteSubKeyTree("infoCOMServer")
+                    dllShell.DeleteSubKeyTree("regCOMServer")
+                    dllShell.DeleteSubKeyTree("unregCOMServer")
+                End Using
                 If bUser Then abaMessage(My.Resources.m009, "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return True
             End If
@@ -288,7 +294,7 @@ Module basFunctions
             regClasses.OpenSubKey(sOCXinfo, True).SetValue("", "Dateiinformationen")
             ' Explorer replaces %1 with the clicked file. The quotes keep paths with spaces as one
             ' argument for the "/k /i" call of this executable.
-            regClasses.OpenSubKey(sOCXinfo & "\command", True).SetValue("", Application.ExecutablePath & " /k /i " & """%1""")
+            regClasses.OpenSubKey(sOCXinfo & "\command", True).SetValue("", """" & Application.ExecutablePath & """ /k /i " & """%1""")
             If bOCXreg = True Then regClasses.OpenSubKey(sOCX & "\Shell", True).DeleteSubKeyTree("regCOMServer")
             regClasses.CreateSubKey(sOCXreg & "\command")
             regClasses.OpenSubKey(sOCXreg, True).SetValue("", "COM-Server registrieren")
@@ -308,7 +314,7 @@ Module basFunctions
             If bDLLinfo = True Then regClasses.OpenSubKey(sDLL & "\Shell", True).DeleteSubKeyTree("infoCOMServer")
             regClasses.CreateSubKey(sDLLinfo & "\command")
             regClasses.OpenSubKey(sDLLinfo, True).SetValue("", "Dateiinformationen")
-            regClasses.OpenSubKey(sDLLinfo & "\command", True).SetValue("", Application.ExecutablePath & " /k /i " & """%1""")
+            regClasses.OpenSubKey(sDLLinfo & "\command", True).SetValue("", """" & Application.ExecutablePath & """ /k /i " & """%1""")
             If bDLLreg = True Then regClasses.OpenSubKey(sDLL & "\Shell", True).DeleteSubKeyTree("regCOMServer")
             regClasses.CreateSubKey(sDLLreg & "\command")
             regClasses.OpenSubKey(sDLLreg, True).SetValue("", "COM-Server registrieren")
@@ -414,9 +420,9 @@ Module basFunctions
 
         If bRegistryKeyExitst(regLocalMachine, "SOFTWARE\belnetor GmbH\COM-Server") = False Then Return False
 
-        ' Returns False only when both sUser and sPath are missing or empty. One set value is
-        ' enough for True.
-        If bIsRegistryValueSet(regLocalMachine.OpenSubKey("SOFTWARE\belnetor GmbH\COM-Server"), "sUser") = False And _
+        ' Returns False when sUser or sPath is missing or empty. Both values are needed for
+        ' True.
+        If bIsRegistryValueSet(regLocalMachine.OpenSubKey("SOFTWARE\belnetor GmbH\COM-Server"), "sUser") = False Or _
             bIsRegistryValueSet(regLocalMachine.OpenSubKey("SOFTWARE\belnetor GmbH\COM-Server"), "sPath") = False Then Return False
 
         Return True
@@ -547,9 +553,8 @@ Module basFunctions
         Else
             If bInfo Then
                 For Each itm As COMFileInfo In My.Application.frmInfo.cboDLLs.Items
-                    ' Like compares against each listed file's full path. Any ?, *, # or [ in
-                    ' sFilename acts as a pattern character.
-                    If sFilename Like My.Computer.FileSystem.GetFileInfo(itm.File).FullName Then
+                    ' Compares against each listed file's full path, ignoring case.
+                    If String.Compare(sFilename, My.Computer.FileSystem.GetFileInfo(itm.File).FullName, True) = 0 Then
                         bFileExists = True
                     End If
                 Next
@@ -559,7 +564,7 @@ Module basFunctions
                 End If
             Else
                 For Each itm As COMFileInfo In My.Application.frmRegisterDialog.cboDLLs.Items
-                    If sFilename Like My.Computer.FileSystem.GetFileInfo(itm.File).FullName Then
+                    If String.Compare(sFilename, My.Computer.FileSystem.GetFileInfo(itm.File).FullName, True) = 0 Then
                         bFileExists = True
                     End If
                 Next
