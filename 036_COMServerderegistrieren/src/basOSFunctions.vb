@@ -46,6 +46,7 @@ Module basOSFunctions
                 Select Case abaMessage(sMessage, "", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
                     Case DialogResult.Yes
                         bOs32Bit = True
+                        bOs64Bit = False
                         checkOsArchitecture = ReturnValueArchitectureQuestion.ok
                     Case DialogResult.No
                         bOs64Bit = True
