@@ -105,6 +105,9 @@ Module basRegistryFunctions
     ''' </summary>
     Sub searchGuid(reg As RegistryKey, guid As String, searchNode As String, searchValue As String, ByRef RegSubKeyCol As RegistrySubKeyCol)
         Dim sb As New System.Text.StringBuilder
+        If reg Is Nothing Then
+            Return
+        End If
         Try
             For Each sTypeLibGUID As String In reg.GetSubKeyNames()
                 Dim regObj As RegistryKey = reg.OpenSubKey(String.Format("{0}\{1}", sTypeLibGUID, searchNode))
@@ -128,13 +131,14 @@ Module basRegistryFunctions
                         sb.AppendLine(regObj.Name)
 
                         If regLABEL IsNot Nothing Then
-                            RegistrySubKey.Name = regLABEL.GetValue("").ToString    'aus der GUID den Namen auslesen
-
+                            RegistrySubKey.Name = regLABEL.GetValue("", "").ToString    'aus der GUID den Namen auslesen
+                            regLABEL.Close()
                         End If
                         RegistrySubKey.IsSelected = True    'auf true setzen
                         RegSubKeyCol.Add(RegistrySubKey)  'Objekt in Collection schreiben
                     End If
                 End If
+                regObj.Close()
             Next
             ' One log entry per searched root, listing all matched keys.
             writeLog(sb.ToString)
