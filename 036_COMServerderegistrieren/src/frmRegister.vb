@@ -41,9 +41,9 @@ Public Class frmRegister
             End Select
         End If
 
-        ' This needs at least one item, because index 0 on an empty list throws. In info mode the
-        ' caller must fill cboDLLs before the form loads.
-        cboDLLs.SelectedIndex = 0
+        ' Index 0 is only set when there is at least one item, because index 0 on an empty list
+        ' throws. In info mode the caller must fill cboDLLs before the form loads.
+        If cboDLLs.Items.Count > 0 Then cboDLLs.SelectedIndex = 0
     End Sub
 
 
