@@ -105,7 +105,7 @@ Enum VS_OS
     ''' NT based windows-32
     ''' </summary>
     ''' <remarks></remarks>
-    os_nt_win32 = 262156
+    os_nt_win32 = 262148
     ''' <summary>
     ''' (PM-16 based) windows-32
     ''' </summary>
