@@ -161,7 +161,7 @@ Public Class MdeProtokoll
             Throw New ArgumentException("mdeBelegID")
         End If
 
-        Dim item = _realObject.AddItem(mdeMachineID, mdeSessionID, longMdeBelegID, mdeBelegArt, mdeBelegKennzeichen, wkz, betrag1, betrag2, anzahl1, anzahl2, empfaenger, matchcode, belegjahr, belegdatum, belegID, belegnummer, belegkennzeichen, belegart, fehlerText)
+        Dim item = _realObject.AddItem(mdeMachineID, mdeSessionID, longMdeBelegID, mdeBelegArt, mdeBelegKennzeichen, wkz, betrag1, betrag2, anzahl1, anzahl2, empfaenger, matchcode, belegjahr, belegdatum, belegID, belegnummer, belegkennzeichen, belegart, fehlerText, key)
 
         ' AddItem may return Nothing. A COM caller then gets Nothing and no empty wrapper.
         If item Is Nothing Then
