@@ -97,9 +97,12 @@ Namespace belnetor.OfficeLine.Wawi.UI.Basic.Interop
                 Return New abaUIProtokoll(_realObject.Parent)
             End Get
             Set(ByVal value As drareLia.abaUIProtokoll)
-                ' Value must be an abaUIProtokoll from this assembly. Nothing throws
-                ' NullReferenceException on GetRealObject, so this setter cannot clear the parent.
-                _realObject.Parent = CType(value, abaUIProtokoll).GetRealObject
+                ' Value must be an abaUIProtokoll from this assembly. Nothing clears the parent.
+                If value Is Nothing Then
+                    _realObject.Parent = Nothing
+                Else
+                    _realObject.Parent = CType(value, abaUIProtokoll).GetRealObject
+                End If
             End Set
         End Property
 
