@@ -102,8 +102,8 @@ Namespace belnetor.OfficeLine.Wawi.UI.Basic.Interop
             Dim sKey As String = String.Empty
             Dim nIndex As Integer = 0
 
-            ' A Nothing Index throws NullReferenceException here. Only String and Integer (Int32)
-            ' are handled. Any other type, including Short, Long or Double, is ignored without
+            ' A Nothing Index throws NullReferenceException here. A String is handled as a key and
+            ' any numeric type as an index. Any other type is ignored without
             ' error.
             If Index.GetType = GetType(String) Then
                 sKey = CType(Index, String)
@@ -111,7 +111,7 @@ Namespace belnetor.OfficeLine.Wawi.UI.Basic.Interop
                 Call COMInteropHelper.HandleString(sKey)
 
                 _realObject.Remove(sKey)
-            ElseIf Index.GetType = GetType(Integer) Then
+            ElseIf IsNumeric(Index) Then
                 nIndex = CType(Index, Integer)
 
                 ' The index is passed on unchanged, with no one-based adjustment.
