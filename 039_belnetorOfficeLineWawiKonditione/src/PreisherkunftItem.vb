@@ -258,7 +258,7 @@ Public Class PreisherkunftItem
 
     Public ReadOnly Property oKonditionen() As fenvaTor.clsKonditionen Implements _PreisherkunftItem.oKonditionen
         Get
-            If (_realObject.Kondition Is Nothing) Then
+            If (_realObject.Konditionen Is Nothing) Then
                 Return Nothing
             Else
                 Return New Konditionen(_realObject.Konditionen)
