@@ -62,7 +62,7 @@ Public Class [IRmGroupKostenCol]
 
     Public ReadOnly Property Count As Integer Implements _IRmGroupKostenCol.Count
         Get
-            Return _realobject.Count
+            Return GetRealList.Count
         End Get
     End Property
 
