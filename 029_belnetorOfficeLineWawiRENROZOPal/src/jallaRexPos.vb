@@ -44,7 +44,10 @@ Public Class jallaRexPos
     Public ReadOnly Property oParent() As lorroNix.abaPalette Implements lorroNix.jallaRexPos.oParent
         Get
             ' Every read builds a new wrapper, so two reads never return the same COM object. When
-            ' the carrier has no pallet, the wrapper holds Nothing.
+            ' the carrier has no pallet, this returns Nothing, as sVersandeinheit and nBelegjahr guard.
+            If _realObject.Palette Is Nothing Then
+                Return Nothing
+            End If
             Return New abaPalette(_realObject.Palette)
         End Get
     End Property
