@@ -85,4 +85,16 @@ Public Class EtikettenTests
         Assert.Equal(1, rueck.Errors.Count)
     End Sub
 
+    <Fact>
+    Public Sub Rueckmeldung_wird_unter_ihrer_ID_unverbucht_gespeichert()
+        Dim item = _f.Erzeugen(Of belviMex.IPalRueckmeldung)("belviMex.IPalRueckmeldung")
+        item.Initialize(_f.Man, 901, 801, 0, 0)
+        Assert.True(item.bSetArtikel("A-100", 0))
+        item.cMengeBasis = 50D
+        item.lPalettenRueckmeldungID = 4711
+        Assert.True(item.bSave())
+        Assert.Equal(801, item.lParentFaBelId)
+        Assert.Equal(801, ConversionHelper.ToInt32(_f.Wert("SELECT ParentFaBelID FROM abaPalettenRueckmeldungen WHERE Mandant = 1 AND PalettenRueckmeldungID = 4711 AND RueckmeldungID = 0")))
+    End Sub
+
 End Class

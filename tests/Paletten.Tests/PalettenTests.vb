@@ -77,6 +77,24 @@ Public Class PalettenTests
     End Sub
 
     <Fact>
+    Public Sub Palette_ohne_Vater_hat_keine_Hauptpalette()
+        Dim pal = NeuerManager().GetNewPalette("", 0)
+        Assert.Null(pal.oVaterPalette)
+        Assert.Null(pal.oHauptPalette)
+    End Sub
+
+    <Fact>
+    Public Sub Ladungstraeger_ohne_Palette()
+        Dim lt = _f.Erzeugen(Of lorroNix.jallaRexPos)("lorroNix.jallaRexPos")
+        lt.Initialize(_f.Man, Nothing)
+        lt.bInitFromStammdaten("EUR", lorroNix.Ladungstraegertyp.Ladungstraeger)
+        Assert.Equal("Europalette", lt.sBezeichnung)
+        Assert.Equal("", lt.sVersandeinheit)
+        Assert.Equal(0S, lt.nBelegjahr)
+        Assert.Null(lt.oParent)
+    End Sub
+
+    <Fact>
     Public Sub Chargen_muessen_die_Menge_der_Position_ergeben()
         Dim manager = NeuerManager()
         Dim pal = manager.GetNewPalette("", 0)
