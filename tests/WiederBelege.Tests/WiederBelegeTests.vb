@@ -82,11 +82,15 @@ Public Class WiederBelegeTests
     <InlineData(abaEnum.INTERVALL_INDEX.INT_IND_TAG, abaEnum.ZEIT_BEGIN.ZT_BEG_ANFANG, "2027-01-10", 7, 0, "10.01.2027 bis 16.01.2027")>
     <InlineData(abaEnum.INTERVALL_INDEX.INT_IND_TAG, abaEnum.ZEIT_BEGIN.ZT_BEG_VERGANGEN, "2027-01-10", 3, 0, "07.01.2027 bis 09.01.2027")>
     <InlineData(abaEnum.INTERVALL_INDEX.INT_IND_TAG, abaEnum.ZEIT_BEGIN.ZT_BEG_ZUKUNFT, "2027-01-10", 3, 0, "11.01.2027 bis 13.01.2027")>
+    <InlineData(abaEnum.INTERVALL_INDEX.INT_IND_TAG, abaEnum.ZEIT_BEGIN.ZT_BEG_AKTUELL, "2027-01-10", 1, 0, "10.01.2027")>
     <InlineData(abaEnum.INTERVALL_INDEX.INT_IND_WOCHE, abaEnum.ZEIT_BEGIN.ZT_BEG_AKTUELL, "2026-12-14", 1, 0, "KW 51")>
     <InlineData(abaEnum.INTERVALL_INDEX.INT_IND_WOCHE, abaEnum.ZEIT_BEGIN.ZT_BEG_ENDE, "2026-12-14", 2, 0, "KW 50 bis KW 51")>
     <InlineData(abaEnum.INTERVALL_INDEX.INT_IND_WOCHE, abaEnum.ZEIT_BEGIN.ZT_BEG_ZUKUNFT, "2026-12-28", 1, 0, "KW 1")>
     <InlineData(abaEnum.INTERVALL_INDEX.INT_IND_MONAT, abaEnum.ZEIT_BEGIN.ZT_BEG_ANFANG, "2027-01-15", 3, 0, "Januar 2027 bis März 2027")>
+    <InlineData(abaEnum.INTERVALL_INDEX.INT_IND_JAHR, abaEnum.ZEIT_BEGIN.ZT_BEG_ENDE, "2027-03-10", 1, 0, "April 2026 bis März 2027")>
+    <InlineData(abaEnum.INTERVALL_INDEX.INT_IND_JAHR, abaEnum.ZEIT_BEGIN.ZT_BEG_ANFANG, "2027-03-10", 1, 0, "März 2027 bis Februar 2028")>
     <InlineData(abaEnum.INTERVALL_INDEX.INT_IND_TAG_NACH_MONAT, abaEnum.ZEIT_BEGIN.ZT_BEG_VERGANGEN, "2027-04-10", 0, 3, "Januar 2027 bis März 2027")>
+    <InlineData(abaEnum.INTERVALL_INDEX.INT_IND_TAG_NACH_MONAT, abaEnum.ZEIT_BEGIN.ZT_BEG_ZUKUNFT, "2027-04-10", 0, 3, "Mai 2027 bis Juli 2027")>
     Public Sub PeriodText(intervall As abaEnum.INTERVALL_INDEX, zeit As abaEnum.ZEIT_BEGIN, last As String, d1 As Integer, d3 As Integer, expected As String)
         Dim culture = Thread.CurrentThread.CurrentCulture
         Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
