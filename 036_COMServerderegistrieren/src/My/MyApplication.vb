@@ -129,7 +129,7 @@ Namespace My
             End If
 
             basFunctions.abaMessage(My.Resources.m013, "", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
-            My.Application.MainForm = Me.frmAusgabe
+            If Me.frmAusgabe IsNot Nothing Then My.Application.MainForm = Me.frmAusgabe
         End Sub
 
         ''' <summary>
