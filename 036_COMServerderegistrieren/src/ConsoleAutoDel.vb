@@ -229,6 +229,9 @@ Public Class ConsoleAutoDel
     ''' </summary>
     Sub searchGuid(reg As RegistryKey, guid As String, searchNode As String, searchValue As String)
         Dim sb As New System.Text.StringBuilder
+        If reg Is Nothing Then
+            Return
+        End If
         Try
             For Each sTypeLibGUID As String In reg.GetSubKeyNames()
                 Dim regObj As RegistryKey = reg.OpenSubKey(String.Format("{0}\{1}", sTypeLibGUID, searchNode))
