@@ -32,7 +32,9 @@ Module basRegistryFunctions
                             ' bOs64Bit/bOs32Bit, not from the key passed here.
                             searchReferenzes_NEW(Nothing, TypeLibEntry, RegSubKeyColReturn)  'in CLSID suchen
                         Case basEnum.ReturnValueArchitectureQuestion.problem
-                            searchReferenzes_NEW(RegB.OpenSubKey("Interface"), TypeLibEntry, RegSubKeyColReturn)  'in CLSID suchen
+                            Using RegInterface As RegistryKey = RegB.OpenSubKey("Interface")
+                                searchReferenzes_NEW(RegInterface, TypeLibEntry, RegSubKeyColReturn)  'in CLSID suchen
+                            End Using
                         Case basEnum.ReturnValueArchitectureQuestion.cancel
                             Return Nothing
                     End Select
