@@ -216,7 +216,9 @@ Public Class ConsoleAutoDel
         End Select
         Try
             For Each key As String In sSubKeys
-                searchGuid(rk.OpenSubKey(key), guid, "TypeLib", "")
+                Using regRoot As RegistryKey = rk.OpenSubKey(key)
+                    searchGuid(regRoot, guid, "TypeLib", "")
+                End Using
             Next
         Catch ex As Exception
             Throw

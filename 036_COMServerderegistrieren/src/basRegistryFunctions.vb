@@ -94,7 +94,9 @@ Module basRegistryFunctions
 
         Try
             For Each key As String In sSubKeys
-                searchGuid(rk.OpenSubKey(key), guid, "TypeLib", "", RegSubKeyCol)
+                Using regRoot As RegistryKey = rk.OpenSubKey(key)
+                    searchGuid(regRoot, guid, "TypeLib", "", RegSubKeyCol)
+                End Using
             Next
         Catch ex As Exception
             Throw
