@@ -59,16 +59,19 @@ Public Class ComServerToolTests
         End Try
     End Sub
 
-    <Fact>
-    Sub SearchFindsReferencesInBothViewsAndDeletingThemLeavesOtherLibraries()
+    Shared Function SearchDemoLib() As RegistrySubKeyCol
         Dim col As TypeLibEntryCol = New ConsoleAutoDel().getTypeLibraries4Console()
         For Each entry As TypeLibEntry In col
             entry.IsSelected = entry.ToString().StartsWith("DemoLib")
         Next
         basGlobalDefs.bOs64Bit = True
         basGlobalDefs.bOs32Bit = False
+        Return callSearchReferenzes_NEW(col, basEnum.ReturnValueArchitectureQuestion.ok)
+    End Function
 
-        Dim found As RegistrySubKeyCol = callSearchReferenzes_NEW(col, basEnum.ReturnValueArchitectureQuestion.ok)
+    <Fact>
+    Sub SearchFindsReferencesInBothViewsAndDeletingThemLeavesOtherLibraries()
+        Dim found As RegistrySubKeyCol = SearchDemoLib()
         Dim keys = found.Select(Function(k) sFindSubKeyName(k.Key).ToUpper()).ToList()
         Assert.Equal({WowClsidRef, ClsidRef, InterfaceRef, "TypeLib\" & LibGuid}.Select(Function(k) k.ToUpper()), keys)
 
@@ -80,6 +83,14 @@ Public Class ComServerToolTests
     End Sub
 
     <Fact>
+    Sub SearchSkipsAMissingViewNodeAndFindsReferencesWithoutName()
+        Registry.ClassesRoot.DeleteSubKeyTree("Wow6432Node\Interface")
+        Registry.ClassesRoot.OpenSubKey(ClsidRef, True).DeleteValue("")
+        Dim found As RegistrySubKeyCol = SearchDemoLib()
+        Assert.Equal({WowClsidRef, ClsidRef, InterfaceRef, "TypeLib\" & LibGuid}.Select(Function(k) k.ToUpper()), found.Select(Function(k) sFindSubKeyName(k.Key).ToUpper()))
+    End Sub
+
+    <Fact>
     Sub AutoDelDeletesTheFilteredLibraryWithItsReferences()
         Dim autoDel As New ConsoleAutoDel()
         autoDel.Filter = "DemoLib"
@@ -87,6 +98,17 @@ Public Class ComServerToolTests
 
         Assert.False(Exists(ClsidRef) Or Exists(InterfaceRef) Or Exists(WowClsidRef) Or Exists("TypeLib\" & LibGuid))
         Assert.True(Exists(OtherLib))
+    End Sub
+
+    <Fact>
+    Sub AutoDelSkipsAMissingViewNodeAndDeletesReferencesWithoutName()
+        Registry.ClassesRoot.DeleteSubKeyTree("Wow6432Node\Interface")
+        Registry.ClassesRoot.OpenSubKey(ClsidRef, True).DeleteValue("")
+        Dim autoDel As New ConsoleAutoDel()
+        autoDel.Filter = "DemoLib"
+        autoDel.Main()
+
+        Assert.False(Exists(ClsidRef) Or Exists(InterfaceRef) Or Exists(WowClsidRef) Or Exists("TypeLib\" & LibGuid))
     End Sub
 
     <Fact>
@@ -120,6 +142,19 @@ Public Class ComServerToolTests
         Assert.Equal("os_win32", info.BuildFor)
         Assert.Equal("{99999999-2222-3333-4444-555555555555}", info.GUID)
         Assert.Equal("2.1", info.GblVersion)
+    End Sub
+
+    <Fact>
+    Sub FileInfoNamesTheNtWindows32Target()
+        Dim sFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "ComServer.Tests-nt32.dll")
+        Dim abFile() As Byte = IO.File.ReadAllBytes(GetType(frmAusgabe).Assembly.Location)
+        ' dwFileOS follows the VS_FIXEDFILEINFO signature at +32: VOS_NT (&H40000) + VOS__WINDOWS32 (4).
+        For i As Integer = 0 To abFile.Length - 36 Step 4
+            If BitConverter.ToUInt32(abFile, i) = &HFEEF04BDUI Then BitConverter.GetBytes(&H40004).CopyTo(abFile, i + 32)
+        Next
+        IO.File.WriteAllBytes(sFile, abFile)
+
+        Assert.Equal("os_nt_win32", New COMFileInfo(sFile).BuildFor)
     End Sub
 
     <Fact>
