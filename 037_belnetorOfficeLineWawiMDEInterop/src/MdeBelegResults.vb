@@ -28,11 +28,11 @@ Public Class MdeBelegResults
     End Function
 
     ''' <summary>
-    ''' All three enumerator entry points hand out the engine's own enumerator. For Each therefore
-    ''' yields the engine's items unwrapped, unlike Item, which wraps each result in MdeBelegResult.
+    ''' All three enumerator entry points end in the base enumerator. For Each therefore yields
+    ''' each result wrapped in MdeBelegResult, as Item does.
     ''' </summary>
     Public Function GetEnumerator1() As System.Collections.IEnumerator Implements belteBex.MdeBelegResults.GetEnumerator
-        Return _realObject.GetEnumerator
+        Return MyBase.GetEnumerator()
     End Function
 
     Private Function GetEnumeratorIEnumerable() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
