@@ -87,7 +87,7 @@ Namespace belnetor.OfficeLine.Wawi.UI.Basic.Interop
         ''' </summary>
         ''' <returns>Anzahl. Minimum = 0 (Leere Liste)</returns>
         Function Count() As Integer Implements drareLia.abaUIProtokoll.Count
-            Return _realObject.Count
+            Return GetRealList.Count
         End Function
 
         ''' <summary>
