@@ -27,7 +27,7 @@ Public Class MdeBelege
        End Sub
 
        Function Count() As Integer Implements belteBex.MdeBelege.Count
-           Return _realObject.Count
+           Return GetRealList.Count
        End Function
 
        ReadOnly Property Item(Index As Integer) As belteBex.MdeBeleg Implements belteBex.MdeBelege.Item
