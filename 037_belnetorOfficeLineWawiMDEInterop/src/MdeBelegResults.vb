@@ -46,7 +46,7 @@ Public Class MdeBelegResults
 
     Public ReadOnly Property Count() As Integer Implements belteBex.MdeBelegResults.Count
         Get
-            Return _realObject.Count
+            Return GetRealList.Count
         End Get
     End Property
 
