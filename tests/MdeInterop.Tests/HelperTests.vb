@@ -94,4 +94,14 @@ Public Class HelperTests
         Assert.Equal(1, CInt(Wert("SELECT COUNT(*) FROM abaMdeProtokoll WHERE FehlerText = @p0", "Empfänger fehlt" & vbCrLf & "Artikel gesperrt")))
     End Sub
 
+    <Fact>
+    Public Sub ProtocolEntryIsFoundAndRemovedByTheKeyItWasAddedWith()
+        Dim protokoll As New belnetor.OfficeLine.Wawi.MDE.Interop.MdeProtokoll()
+        protokoll.Add("MDE01", 7, "1001", "Lieferschein", "VL", "", 0D, 0D, 0, 0, "D10000", "", 2026S, Date.Today, 0, "", "VVL", "", "erster", "A")
+        protokoll.Add("MDE01", 7, "1002", "Lieferschein", "VL", "", 0D, 0D, 0, 0, "D10000", "", 2026S, Date.Today, 0, "", "VVL", "", "zweiter", "B")
+        Assert.Equal("zweiter", protokoll.ItemByKey("B").sFehlerText)
+        protokoll.RemoveByKey("A")
+        Assert.Equal("zweiter", Assert.Single(protokoll.Cast(Of belteBex.MdeProtokollItem)()).sFehlerText)
+    End Sub
+
 End Class

@@ -55,6 +55,14 @@ Public Class ReleaseFilterTests
     End Sub
 
     <Fact>
+    Public Sub ReleasedDocumentsAreWalkedAsFacadeDocuments()
+        Dim conv = Converter()
+        Beleg(1001, "MDE01", "VL", "D10000", "", "A100")
+        Assert.True(conv.GetRealObject().BelegeFreigeben("", belteBex.MDE_BELEGFREIGABE_POS_MODES.MDE_BELEGFREIGABE_POS_ALLE, "", True, "MDE01"))
+        Assert.Equal({"1001"}, conv.oPrintMdeBelege.Cast(Of belteBex.MdeBeleg)().Select(Function(b) b.sMdeBelID))
+    End Sub
+
+    <Fact>
     Public Sub RefusedLicenceStopsTheReleaseAndNothingIsBuilt()
         Dim conv = Converter()
         Beleg(1001, "MDE01", "VL", "D10000", "", "A100")
