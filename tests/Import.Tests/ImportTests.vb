@@ -233,6 +233,22 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub LogItemIsDetachedFromItsLogByNothing()
+        Dim item = New abaUIProtokoll().oAddInfo("1", "Info")
+        item.oParent = Nothing
+        Assert.Equal(0, item.oParent.Count())
+    End Sub
+
+    <Fact>
+    Public Sub StringIsRemovedByA16BitIndexAsComClientsPassIt()
+        Dim werte As New abaUIStringCollection()
+        werte.Add("a")
+        werte.Add("b")
+        werte.Remove(0S)
+        Assert.Equal("b", Assert.Single(werte.Cast(Of abaUIStringCollectionItem)()).value)
+    End Sub
+
+    <Fact>
     Public Sub SalesPlanFiguresAreImportedIntoThePlanWithTheDefinitionsDecimalSign()
         Dim plan As New AbsPlan(_db.Mandant) With {.Bezeichnung = "Test"}
         plan.Werte.Add(New AbsPlanWert With {.Artikelnummer = "A1", .Periode = New Date(2027, 1, 1), .Menge = 5D})
