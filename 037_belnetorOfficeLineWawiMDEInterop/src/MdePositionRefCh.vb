@@ -234,16 +234,16 @@ Public Function bLoad(ByVal machId As String, _
                      ByVal aenderungsNummer As Integer) As Boolean Implements belteBex.MdePositionRefCh.bLoad
     Sagede.Core.Tools.COMInteropHelper.HandleString(machId)
     Sagede.Core.Tools.COMInteropHelper.HandleString(belegID)
-    Dim res As Long
+    Dim belegIDAsLong As Long
     ' belegID crosses COM as text, the same form sMdeBelID returns, and is parsed to a 64-bit
     ' value before Load. Empty, non-numeric or out-of-range text throws ArgumentException and
     ' nothing is loaded. "4711" becomes 4711, and " 42 " and "-3" also parse.
-    If Long.TryParse(belegID, res) = False Then
+    If Long.TryParse(belegID, belegIDAsLong) = False Then
         Throw New ArgumentException("belegID")
     End If
     ' The Integer arguments must keep the real Load's order, because swapping two of them
     ' still compiles.
-    Return Me._realObject.Load(machId, sessionID, res, belPosID, mdeBelPosChID, referenzBelPosId, referenzBelPosStId, lSaveMode, aenderungsNummer)
+    Return Me._realObject.Load(machId, sessionID, belegIDAsLong, belPosID, mdeBelPosChID, referenzBelPosId, referenzBelPosStId, lSaveMode, aenderungsNummer)
 
 End Function
 

@@ -278,16 +278,16 @@ Public Class MdePositionRefPal
                           ByVal aenderungsNummer As Integer) As Boolean Implements belteBex.MdePositionRefPal.bLoad
         Sagede.Core.Tools.COMInteropHelper.HandleString(machId)
         Sagede.Core.Tools.COMInteropHelper.HandleString(belegID)
-        Dim res As Long
+        Dim belegIDAsLong As Long
         ' belegID is parsed as a 64-bit value. Empty, non-numeric or out-of-range text throws
         ' ArgumentException before Load runs, and "4711" becomes 4711, the same form sMdeBelID
         ' returns.
-        If Long.TryParse(belegID, res) = False Then
+        If Long.TryParse(belegID, belegIDAsLong) = False Then
             Throw New ArgumentException("belegID")
         End If
         ' The Integer arguments must keep the real Load's order, because swapping two of them
         ' still compiles.
-        Return Me._realObject.Load(machId, sessionID, res, belPosID, mdeBelPosPalID, referenzBelPosId, referenzBelPosStId, lSaveMode, aenderungsNummer)
+        Return Me._realObject.Load(machId, sessionID, belegIDAsLong, belPosID, mdeBelPosPalID, referenzBelPosId, referenzBelPosStId, lSaveMode, aenderungsNummer)
     End Function
 
     Public Sub Clear() Implements belteBex.MdePositionRefPal.Clear

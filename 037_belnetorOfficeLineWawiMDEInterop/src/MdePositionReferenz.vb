@@ -469,15 +469,15 @@ Public Class MdePositionReferenz
                           ByVal aenderungsNummer As Integer) As Boolean Implements belteBex.MdePositionReferenz.bLoad
         Sagede.Core.Tools.COMInteropHelper.HandleString(machId)
         Sagede.Core.Tools.COMInteropHelper.HandleString(belegID)
-        Dim res As Long
+        Dim belegIDAsLong As Long
         ' belegID is parsed as a 64-bit value, the same form sMdeBelID returns. Empty, non-numeric
         ' or out-of-range text throws ArgumentException before Load runs, and "4711" becomes 4711.
-        If Long.TryParse(belegID, res) = False Then
+        If Long.TryParse(belegID, belegIDAsLong) = False Then
             Throw New ArgumentException("belegID")
         End If
         ' The Integer arguments must keep the real Load's order, because swapping two of them
         ' still compiles.
-        Return Me._realObject.Load(machId, sessionID, res, belPosID, referenzBelPosId, referenzBelPosStId, lSaveMode, aenderungsNummer)
+        Return Me._realObject.Load(machId, sessionID, belegIDAsLong, belPosID, referenzBelPosId, referenzBelPosStId, lSaveMode, aenderungsNummer)
     End Function
 
     Public Function bSave(ByVal lSaveMode As belteBex.MDE_SAVE_MODE, ByVal aenderungsNummer As Integer) As Boolean Implements belteBex.MdePositionReferenz.bSave

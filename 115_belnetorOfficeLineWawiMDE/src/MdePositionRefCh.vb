@@ -34,10 +34,10 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         End Function
 
         ''' <summary>The batch row by the keys of its position and its number; False (and an error) when there is none.</summary>
-        Public Function Load(machId As String, sessionID As Integer, res As Object, belPosID As Integer, mdeBelPosChID As Integer, referenzBelPosId As Integer, referenzBelPosStId As Integer, lSaveMode As MdeEnum.MDE_SAVE_MODE, aenderungsNummer As Integer) As Boolean
+        Public Function Load(machId As String, sessionID As Integer, belegIDAsLong As Object, belPosID As Integer, mdeBelPosChID As Integer, referenzBelPosId As Integer, referenzBelPosStId As Integer, lSaveMode As MdeEnum.MDE_SAVE_MODE, aenderungsNummer As Integer) As Boolean
             MachineID = machId
             Me.sessionId = sessionID
-            MdeBelID = CLng(res)
+            MdeBelID = CLng(belegIDAsLong)
             MdeBelPosId = belPosID
             Me.MdeBelPosChID = mdeBelPosChID
             Me.AenderungsNummer = aenderungsNummer

@@ -42,10 +42,10 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             Return If(String.IsNullOrEmpty(nve), Nothing, CObj(CLng(nve)))
         End Function
 
-        Public Function Load(machId As String, sessionID As Integer, res As Object, belPosID As Integer, mdeBelPosPalID As Integer, referenzBelPosId As Integer, referenzBelPosStId As Integer, lSaveMode As MdeEnum.MDE_SAVE_MODE, aenderungsNummer As Integer) As Boolean
+        Public Function Load(machId As String, sessionID As Integer, belegIDAsLong As Object, belPosID As Integer, mdeBelPosPalID As Integer, referenzBelPosId As Integer, referenzBelPosStId As Integer, lSaveMode As MdeEnum.MDE_SAVE_MODE, aenderungsNummer As Integer) As Boolean
             MachineID = machId
             Me.sessionId = sessionID
-            MdeBelID = CLng(res)
+            MdeBelID = CLng(belegIDAsLong)
             MdeBelPosId = belPosID
             Me.MdeBelPosPalID = mdeBelPosPalID
             Me.AenderungsNummer = aenderungsNummer

@@ -52,10 +52,10 @@ Namespace belnetor.OfficeLine.Wawi.MDE
             If Not r.IsDBNull("ReferenzBelPosStID") Then ReferenzBelPosStId = r.GetInt32("ReferenzBelPosStID")
         End Sub
 
-        Public Function Load(machId As String, sessionID As Integer, res As Object, belPosID As Integer, referenzBelPosId As Integer, referenzBelPosStId As Integer, lSaveMode As MdeEnum.MDE_SAVE_MODE, aenderungsNummer As Integer) As Boolean
+        Public Function Load(machId As String, sessionID As Integer, belegIDAsLong As Object, belPosID As Integer, referenzBelPosId As Integer, referenzBelPosStId As Integer, lSaveMode As MdeEnum.MDE_SAVE_MODE, aenderungsNummer As Integer) As Boolean
             MachineID = machId
             Me.SessionId = sessionID
-            MdeBelID = CLng(res)
+            MdeBelID = CLng(belegIDAsLong)
             MdeBelPosId = belPosID
             Me.ReferenzBelPosId = referenzBelPosId
             Me.AenderungsNummer = aenderungsNummer
