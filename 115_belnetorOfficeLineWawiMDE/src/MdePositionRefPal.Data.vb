@@ -125,10 +125,10 @@ Namespace belnetor.OfficeLine.Wawi.MDE
         End Sub
 
         ''' <summary>True when the recorded values (those CopyValues copies with onlyInfos) are the same.</summary>
-        Public Function Equal(posRefCh As MdePositionRefPal) As Boolean
-            Return posRefCh IsNot Nothing AndAlso Versandeinheit = posRefCh.Versandeinheit AndAlso Belegjahr = posRefCh.Belegjahr AndAlso StID = posRefCh.StID AndAlso
-                ReferenzStID = posRefCh.ReferenzStID AndAlso Menge = posRefCh.Menge AndAlso MengeBasis = posRefCh.MengeBasis AndAlso
-                GescanntMitVersandeinheit = posRefCh.GescanntMitVersandeinheit AndAlso GescanntMitBelegJahr = posRefCh.GescanntMitBelegJahr
+        Public Function Equal(posRefPal As MdePositionRefPal) As Boolean
+            Return posRefPal IsNot Nothing AndAlso Versandeinheit = posRefPal.Versandeinheit AndAlso Belegjahr = posRefPal.Belegjahr AndAlso StID = posRefPal.StID AndAlso
+                ReferenzStID = posRefPal.ReferenzStID AndAlso Menge = posRefPal.Menge AndAlso MengeBasis = posRefPal.MengeBasis AndAlso
+                GescanntMitVersandeinheit = posRefPal.GescanntMitVersandeinheit AndAlso GescanntMitBelegJahr = posRefPal.GescanntMitBelegJahr
         End Function
 
         ''' <summary>Puts the pallet under the reference: its keys become the reference's.</summary>
