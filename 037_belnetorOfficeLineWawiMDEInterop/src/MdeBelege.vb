@@ -90,7 +90,7 @@ Public Class MdeBelege
        End Sub
 
 	Public Function GetRealObject() As belnetor.OfficeLine.Wawi.MDE.MdeBelege
-		Return (CType(_realObject, belnetor.OfficeLine.Wawi.MDE.MdeBelege))
+		Return _realObject
 	End Function
 
        Private _realObject As belnetor.OfficeLine.Wawi.MDE.MdeBelege

@@ -226,10 +226,7 @@ Public Class MdeProtokoll
 
     Protected Overrides ReadOnly Property GetRealList() As System.Collections.Generic.IList(Of belnetor.OfficeLine.Wawi.MDE.MdeProtokollItem)
         Get
-            ' DirectCast needs the business collection to implement IList(Of
-            ' MdeProtokollItem). Otherwise this raises InvalidCastException when the base
-            ' class asks for the list.
-            Return DirectCast(_realObject, System.Collections.Generic.IList(Of belnetor.OfficeLine.Wawi.MDE.MdeProtokollItem))
+            Return _realObject
         End Get
     End Property
 #End Region
