@@ -166,14 +166,12 @@ Public Class MdeBuildAbfBelege
             If _realObject.QuellPaletten Is Nothing Then
                 Return Nothing
             Else
-                Dim ret As Object
                 Dim params(0) As Object
 
                 params(0) = _realObject.QuellPaletten
                 ' The palette wrapper type is named only by this string, so the compiler never
                 ' checks it. A wrong assembly or type name fails only when the property is read.
-                ret = belnetor.OfficeLine.Integration.ObjectFactory.Create("belnetor.OfficeLine.Wawi.RENROZO.Paletten.Interop, belnetor.OfficeLine.Wawi.RENROZO.Paletten.Interop.abaPaletten", params)
-                Return ret
+                Return belnetor.OfficeLine.Integration.ObjectFactory.Create("belnetor.OfficeLine.Wawi.RENROZO.Paletten.Interop, belnetor.OfficeLine.Wawi.RENROZO.Paletten.Interop.abaPaletten", params)
             End If
         End Get
     End Property

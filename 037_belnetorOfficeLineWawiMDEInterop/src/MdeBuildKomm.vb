@@ -152,8 +152,7 @@ Public Class MdeBuildKomm
     Public ReadOnly Property oKomBeleg() As Object Implements belteBex.MdeBuildKomm.oKomBeleg
         Get
             Dim strPaletten As String = "belnetor.OfficeLine.Wawi.RENROZO.Paletten.Interop, belnetor.OfficeLine.Wawi.RENROZO.Paletten.Interop.abaKomBeleg"
-            Dim oPaletten As Object = belnetor.OfficeLine.Integration.ObjectFactory.Create(strPaletten, _realObject.KomBeleg)
-            Return oPaletten
+            Return belnetor.OfficeLine.Integration.ObjectFactory.Create(strPaletten, _realObject.KomBeleg)
         End Get
     End Property
     Public ReadOnly Property oQuellPaletten() As Object Implements belteBex.MdeBuildKomm.oQuellPaletten

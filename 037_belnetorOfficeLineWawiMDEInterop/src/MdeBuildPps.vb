@@ -246,8 +246,7 @@ Public Class MdeBuildPps
 
         Next
 
-        Dim pRueckmeldungen As Object = New Sagede.OfficeLine.Pps.RueckmeldungEngine.Interop90.RueckmeldungCollection(lColl)
-        Return pRueckmeldungen
+        Return New Sagede.OfficeLine.Pps.RueckmeldungEngine.Interop90.RueckmeldungCollection(lColl)
       Catch ex As Exception
         Throw
       End Try

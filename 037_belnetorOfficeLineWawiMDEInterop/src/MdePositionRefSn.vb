@@ -136,8 +136,7 @@ Get
 ' conversion.
 If _realObject.ToSeriennummernEintrag Is Nothing Then Return Nothing
 
-Dim convertedObj As New Sagede.OfficeLine.Wawi.LagerEngine.Interop90.SeriennummernEintrag(_realObject.ToSeriennummernEintrag)
-Return convertedObj
+Return New Sagede.OfficeLine.Wawi.LagerEngine.Interop90.SeriennummernEintrag(_realObject.ToSeriennummernEintrag)
 End Get
 End Property
 
