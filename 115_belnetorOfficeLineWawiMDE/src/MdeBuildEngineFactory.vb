@@ -30,7 +30,7 @@ Namespace belnetor.OfficeLine.Wawi.MDE
                 e.Lizenz = b.Initialize(oMan, nBelegjahr, oMdeBeleg, fehler, bAutoVerarbeiten)
                 e.Setzen(b, b.MdeProtokoll, AddressOf b.MdeBelegVorbereiten, Function() b.InitBeleg(Nothing), AddressOf b.AddPosition, Function(s) b.SaveBeleg(s, True),
                          Function() b.Rueckmeldungen.Select(Function(x) Ergebnis(CStr(CType(x.Item, Sagede.OfficeLine.Pps.RueckmeldungEngine.Rueckmeldung).Handle), MdeEnum.MdeResultTyp.Rueckmeldung)))
-            ElseIf art.PalInPalWirkung <> 0 Then
+            ElseIf art.PalInPalWirkung <> MdeEnum.MDE_MODES_PAL_IN_PAL_WIRKUNG.MDE_PAL_IN_PAL_KEINE Then
                 Dim b As New MdeBuildPalInPal()
                 e.Lizenz = b.Initialize(oMan, nBelegjahr, oMdeBeleg, fehler, bAutoVerarbeiten)
                 e.Setzen(b, b.MdeProtokoll, Function() MdeBuildBase.Vorbereiten(oMdeBeleg, fehler), Function() b.bInitBeleg(Nothing), Function(p) True, Function(s) b.SavePaletten(True, s),
