@@ -50,8 +50,8 @@ Public Class ZusatzkostenBereichItemDataprovider
     Public Sub DeleteItem(ByVal man As OLSysIInterop90.Mandant, ByVal id As Integer) Implements zalreTec.abaZkBereichItemDP.DeleteItem
         ' man must be the platform's interop Mandant; the data layer works on the engine
         ' object it holds.
-        Dim man_ As Sagede.OfficeLine.Engine.Mandant = DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject
-        NSDataAcss.ZusatzkostenBereichItemData.Delete(man_, id)
+        Dim mandantEngine As Sagede.OfficeLine.Engine.Mandant = DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject
+        NSDataAcss.ZusatzkostenBereichItemData.Delete(mandantEngine, id)
     End Sub
 
     ''' <summary>
@@ -59,8 +59,8 @@ Public Class ZusatzkostenBereichItemDataprovider
     ''' Is Nothing.
     ''' </summary>
     Public Function LoadItem(ByVal man As OLSysIInterop90.Mandant, ByVal id As Integer) As zalreTec.abaZkBereichItem Implements zalreTec.abaZkBereichItemDP.LoadItem
-        Dim man_ As Sagede.OfficeLine.Engine.Mandant = DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject
-        Dim bereichItem As NSEntit.ZusatzkostenBereichItem = NSDataAcss.ZusatzkostenBereichItemData.Get(man_, id)
+        Dim mandantEngine As Sagede.OfficeLine.Engine.Mandant = DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject
+        Dim bereichItem As NSEntit.ZusatzkostenBereichItem = NSDataAcss.ZusatzkostenBereichItemData.Get(mandantEngine, id)
         If (bereichItem Is Nothing) Then
             Return Nothing
         Else
@@ -73,8 +73,8 @@ Public Class ZusatzkostenBereichItemDataprovider
     ''' the interface fails the DirectCast.
     ''' </summary>
     Public Sub SaveItem(ByVal man As OLSysIInterop90.Mandant, ByVal item As zalreTec.abaZkBereichItem) Implements zalreTec.abaZkBereichItemDP.SaveItem
-        Dim man_ As Sagede.OfficeLine.Engine.Mandant = DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject
-        NSDataAcss.ZusatzkostenBereichItemData.Save(man_, DirectCast(item, ZusatzkostenBereichItem).GetRealObject())
+        Dim mandantEngine As Sagede.OfficeLine.Engine.Mandant = DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject
+        NSDataAcss.ZusatzkostenBereichItemData.Save(mandantEngine, DirectCast(item, ZusatzkostenBereichItem).GetRealObject())
     End Sub
 
 #End Region

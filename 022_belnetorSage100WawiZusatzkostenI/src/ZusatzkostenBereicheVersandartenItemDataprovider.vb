@@ -48,16 +48,16 @@ Public Class ZusatzkostenBereicheVersandartenItemDataprovider
 
     Public Sub DeleteItem(ByVal man As OLSysIInterop90.Mandant, ByVal id As Integer) Implements zalreTec.abaZkBerVersArtItDP.DeleteItem
         ' man must be the platform's interop Mandant.
-        Dim man_ As Sagede.OfficeLine.Engine.Mandant = DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject
-        NSDataAcss.ZusatzkostenBereicheVersandartenItemData.Delete(man_, id)
+        Dim mandantEngine As Sagede.OfficeLine.Engine.Mandant = DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject
+        NSDataAcss.ZusatzkostenBereicheVersandartenItemData.Delete(mandantEngine, id)
     End Sub
 
     ''' <summary>
     ''' Returns Nothing when the data layer finds no item for the id.
     ''' </summary>
     Public Function LoadItem(ByVal man As OLSysIInterop90.Mandant, ByVal id As Integer) As zalreTec.abaZkBerVersArtItem Implements zalreTec.abaZkBerVersArtItDP.LoadItem
-        Dim man_ As Sagede.OfficeLine.Engine.Mandant = DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject
-        Dim typeItem As NSEntit.ZusatzkostenBereicheVersandartenItem = NSDataAcss.ZusatzkostenBereicheVersandartenItemData.Get(man_, id)
+        Dim mandantEngine As Sagede.OfficeLine.Engine.Mandant = DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject
+        Dim typeItem As NSEntit.ZusatzkostenBereicheVersandartenItem = NSDataAcss.ZusatzkostenBereicheVersandartenItemData.Get(mandantEngine, id)
         If (typeItem Is Nothing) Then
             Return Nothing
         Else
@@ -70,8 +70,8 @@ Public Class ZusatzkostenBereicheVersandartenItemDataprovider
     ''' fail the DirectCast.
     ''' </summary>
     Public Sub SaveItem(ByVal man As OLSysIInterop90.Mandant, ByVal item As zalreTec.abaZkBerVersArtItem) Implements zalreTec.abaZkBerVersArtItDP.SaveItem
-        Dim man_ As Sagede.OfficeLine.Engine.Mandant = DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject
-        NSDataAcss.ZusatzkostenBereicheVersandartenItemData.Save(man_, DirectCast(item, ZusatzkostenBereicheVersandartenItem).GetRealObject())
+        Dim mandantEngine As Sagede.OfficeLine.Engine.Mandant = DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject
+        NSDataAcss.ZusatzkostenBereicheVersandartenItemData.Save(mandantEngine, DirectCast(item, ZusatzkostenBereicheVersandartenItem).GetRealObject())
     End Sub
 
 #End Region

@@ -41,23 +41,23 @@ Imports Sagede.OfficeLine.Engine
     Public Sub DeleteKontoArtikelItem(man As OLSysIInterop90.Mandant, id As Integer) Implements zalreTec._abaZkKtoArtikelItDP.DeleteKontoArtikelItem
         ' The company must be the platform's Interop90.Mandant; any other implementation of
         ' the interface raises InvalidCastException.
-        Dim mandant2 As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
-        DataAccess.ZusatzkostenKontoArtikelItemData.Delete(mandant2, id)
+        Dim mandantEngine As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
+        DataAccess.ZusatzkostenKontoArtikelItemData.Delete(mandantEngine, id)
     End Sub
 
     Public Function LoadKontoArtikelItem(man As OLSysIInterop90.Mandant, id As Integer) As zalreTec.abaZkKtoArtikelItem Implements zalreTec._abaZkKtoArtikelItDP.LoadKontoArtikelItem
-        Dim mandant2 As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
-        Dim returnObj As Entities.ZusatzkostenKontoArtikelItem = DataAccess.ZusatzkostenKontoArtikelItemData.Get(mandant2, id)
+        Dim mandantEngine As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
+        Dim returnObj As Entities.ZusatzkostenKontoArtikelItem = DataAccess.ZusatzkostenKontoArtikelItemData.Get(mandantEngine, id)
         ' A missing record comes back to COM as Nothing, not as an empty item.
         If returnObj Is Nothing Then Return Nothing
         Return New ZusatzkostenKontoArtikelItem(returnObj)
     End Function
 
     Public Sub SaveKontoArtikelItem(man As OLSysIInterop90.Mandant, kontoArtikelItem As zalreTec.abaZkKtoArtikelItem) Implements zalreTec._abaZkKtoArtikelItDP.SaveKontoArtikelItem
-        Dim mandant2 As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
+        Dim mandantEngine As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
         ' Only items created by this library's ZusatzkostenKontoArtikelItem class can be
         ' saved; other implementations fail the cast.
-        DataAccess.ZusatzkostenKontoArtikelItemData.Save(mandant2, CType(kontoArtikelItem, ZusatzkostenKontoArtikelItem).GetRealObject)
+        DataAccess.ZusatzkostenKontoArtikelItemData.Save(mandantEngine, CType(kontoArtikelItem, ZusatzkostenKontoArtikelItem).GetRealObject)
     End Sub
 
 #End Region

@@ -40,23 +40,23 @@ Imports Sagede.OfficeLine.Engine
     Public Sub DeleteKontoItem(man As OLSysIInterop90.Mandant, id As Integer) Implements zalreTec._abaZkKtoItemDP.DeleteKontoItem
         ' Raises InvalidCastException unless the client passes the platform's own
         ' Interop90.Mandant.
-        Dim mandant2 As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
-        DataAccess.ZusatzkostenKontoItemData.Delete(mandant2, id)
+        Dim mandantEngine As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
+        DataAccess.ZusatzkostenKontoItemData.Delete(mandantEngine, id)
     End Sub
 
     Public Function LoadKontoItem(man As OLSysIInterop90.Mandant, id As Integer) As zalreTec.abaZkKtoItem Implements zalreTec._abaZkKtoItemDP.LoadKontoItem
-        Dim mandant2 As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
-        Dim returnObj As Entities.ZusatzkostenKontoItem = DataAccess.ZusatzkostenKontoItemData.Get(mandant2, id)
+        Dim mandantEngine As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
+        Dim returnObj As Entities.ZusatzkostenKontoItem = DataAccess.ZusatzkostenKontoItemData.Get(mandantEngine, id)
         ' Returns Nothing to COM when no record is found.
         If returnObj Is Nothing Then Return Nothing
         Return New ZusatzkostenKontoItem(returnObj)
     End Function
 
     Public Sub SaveKontoItem(man As OLSysIInterop90.Mandant, kontoItem As zalreTec.abaZkKtoItem) Implements zalreTec._abaZkKtoItemDP.SaveKontoItem
-        Dim mandant2 As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
+        Dim mandantEngine As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
         ' The item must be a ZusatzkostenKontoItem from this library; a foreign implementation
         ' fails the cast.
-        DataAccess.ZusatzkostenKontoItemData.Save(mandant2, CType(kontoItem, ZusatzkostenKontoItem).GetRealObject)
+        DataAccess.ZusatzkostenKontoItemData.Save(mandantEngine, CType(kontoItem, ZusatzkostenKontoItem).GetRealObject)
     End Sub
 
 #End Region

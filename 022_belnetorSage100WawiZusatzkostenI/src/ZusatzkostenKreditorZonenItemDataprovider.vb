@@ -46,8 +46,8 @@ Imports Sagede.OfficeLine.Engine
         ' Only the platform's Interop90.Mandant passes this cast. A different implementation
         ' of the Mandant interface raises InvalidCastException, and Nothing fails on
         ' GetRealObject.
-        Dim mandant2 As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
-        DataAccess.ZusatzkostenKreditorZonenItemData.Delete(mandant2, id)
+        Dim mandantEngine As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
+        DataAccess.ZusatzkostenKreditorZonenItemData.Delete(mandantEngine, id)
     End Sub
 
     ''' <summary>
@@ -57,8 +57,8 @@ Imports Sagede.OfficeLine.Engine
     ''' <param name="id">Id</param>
     ''' <returns>ZusatzkostenKreditorZonenItem</returns>
     Public Function LoadItem(man As OLSysIInterop90.Mandant, id As Integer) As zalreTec.abaZkKredZonenItem Implements zalreTec._abaZkKredZonenDProv.LoadItem
-        Dim mandant2 As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
-        Dim returnObj As Entities.ZusatzkostenKreditorZonenItem = DataAccess.ZusatzkostenKreditorZonenItemData.Get(mandant2, id)
+        Dim mandantEngine As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
+        Dim returnObj As Entities.ZusatzkostenKreditorZonenItem = DataAccess.ZusatzkostenKreditorZonenItemData.Get(mandantEngine, id)
         ' Callers must check for Nothing; no empty item is created for a missing id.
         If returnObj Is Nothing Then Return Nothing
         Return New ZusatzkostenKreditorZonenItem(returnObj)
@@ -70,10 +70,10 @@ Imports Sagede.OfficeLine.Engine
     ''' <param name="man">Mandantenobjekt</param>
     ''' <param name="item">ZusatzkostenKreditorZonenItem</param>
     Public Sub SaveItem(man As OLSysIInterop90.Mandant, item As zalreTec.abaZkKredZonenItem) Implements zalreTec._abaZkKredZonenDProv.SaveItem
-        Dim mandant2 As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
+        Dim mandantEngine As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
         ' Saving requires an item created by this library; the cast rejects other
         ' implementations of abaZkKredZonenItem.
-        DataAccess.ZusatzkostenKreditorZonenItemData.Save(mandant2, CType(item, ZusatzkostenKreditorZonenItem).GetRealObject)
+        DataAccess.ZusatzkostenKreditorZonenItemData.Save(mandantEngine, CType(item, ZusatzkostenKreditorZonenItem).GetRealObject)
     End Sub
 
 #End Region

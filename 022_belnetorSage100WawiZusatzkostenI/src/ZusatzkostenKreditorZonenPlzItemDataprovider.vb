@@ -45,8 +45,8 @@ Imports Sagede.OfficeLine.Engine
     Public Sub DeleteItem(man As OLSysIInterop90.Mandant, id As Integer) Implements zalreTec._abaZkKredZonenPlzDP.DeleteItem
         ' The cast succeeds only for the platform's Interop90.Mandant; other implementations
         ' raise InvalidCastException.
-        Dim mandant2 As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
-        DataAccess.ZusatzkostenKreditorZonenPlzItemData.Delete(mandant2, id)
+        Dim mandantEngine As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
+        DataAccess.ZusatzkostenKreditorZonenPlzItemData.Delete(mandantEngine, id)
     End Sub
 
     ''' <summary>
@@ -56,8 +56,8 @@ Imports Sagede.OfficeLine.Engine
     ''' <param name="id">Id</param>
     ''' <returns>ZusatzkostenKreditorZonenPlzItm</returns>
     Public Function LoadItem(man As OLSysIInterop90.Mandant, id As Integer) As zalreTec.abaZkKredZonenPlzItm Implements zalreTec._abaZkKredZonenPlzDP.LoadItem
-        Dim mandant2 As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
-        Dim returnObj As Entities.ZusatzkostenKreditorZonenPlzItem = DataAccess.ZusatzkostenKreditorZonenPlzItemData.Get(mandant2, id)
+        Dim mandantEngine As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
+        Dim returnObj As Entities.ZusatzkostenKreditorZonenPlzItem = DataAccess.ZusatzkostenKreditorZonenPlzItemData.Get(mandantEngine, id)
         ' A missing range is returned as Nothing, so COM callers must test the result.
         If returnObj Is Nothing Then Return Nothing
         Return New ZusatzkostenKreditorZonenPlzItem(returnObj)
@@ -69,10 +69,10 @@ Imports Sagede.OfficeLine.Engine
     ''' <param name="man">Mandantenobjekt</param>
     ''' <param name="item">ZusatzkostenKreditorZonenPlzItm</param>
     Public Sub SaveItem(man As OLSysIInterop90.Mandant, item As zalreTec.abaZkKredZonenPlzItm) Implements zalreTec._abaZkKredZonenPlzDP.SaveItem
-        Dim mandant2 As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
+        Dim mandantEngine As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
         ' Accepts only items created by this library's ZusatzkostenKreditorZonenPlzItem. Other
         ' implementations fail the cast, and Nothing fails on GetRealObject.
-        DataAccess.ZusatzkostenKreditorZonenPlzItemData.Save(mandant2, CType(item, ZusatzkostenKreditorZonenPlzItem).GetRealObject)
+        DataAccess.ZusatzkostenKreditorZonenPlzItemData.Save(mandantEngine, CType(item, ZusatzkostenKreditorZonenPlzItem).GetRealObject)
     End Sub
 
 #End Region

@@ -47,8 +47,8 @@ Imports Sagede.OfficeLine.Engine
     Public Sub DeleteItem(man As OLSysIInterop90.Mandant, id As Integer) Implements zalreTec._abaZkKredZonenPrLDP.DeleteItem
         ' Only the platform's Interop90.Mandant survives this cast; other implementations
         ' raise InvalidCastException.
-        Dim mandant2 As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
-        DataAccess.ZusatzkostenKreditorZonenPreislistenItemData.Delete(mandant2, id)
+        Dim mandantEngine As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
+        DataAccess.ZusatzkostenKreditorZonenPreislistenItemData.Delete(mandantEngine, id)
     End Sub
 
     ''' <summary>
@@ -58,8 +58,8 @@ Imports Sagede.OfficeLine.Engine
     ''' <param name="id">Id</param>
     ''' <returns>ZusatzkostenKreditorZonenPrLItm</returns>
     Public Function LoadItem(man As OLSysIInterop90.Mandant, id As Integer) As zalreTec.abaZkKredZonenPrLItm Implements zalreTec._abaZkKredZonenPrLDP.LoadItem
-        Dim mandant2 As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
-        Dim returnObj As Entities.ZusatzkostenKreditorZonenPreislistenItem = DataAccess.ZusatzkostenKreditorZonenPreislistenItemData.Get(mandant2, id)
+        Dim mandantEngine As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
+        Dim returnObj As Entities.ZusatzkostenKreditorZonenPreislistenItem = DataAccess.ZusatzkostenKreditorZonenPreislistenItemData.Get(mandantEngine, id)
         ' Returns Nothing for an unknown id instead of an empty price list.
         If returnObj Is Nothing Then Return Nothing
         Return New ZusatzkostenKreditorZonenPreislistenItem(returnObj)
@@ -71,10 +71,10 @@ Imports Sagede.OfficeLine.Engine
     ''' <param name="man">Mandantenobjekt</param>
     ''' <param name="item">ZusatzkostenKreditorZonenPrLItm</param>
     Public Sub SaveItem(man As OLSysIInterop90.Mandant, item As zalreTec.abaZkKredZonenPrLItm) Implements zalreTec._abaZkKredZonenPrLDP.SaveItem
-        Dim mandant2 As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
+        Dim mandantEngine As Engine.Mandant = CType(man, Interop90.Mandant).GetRealObject
         ' Saving requires an item created by this library's
         ' ZusatzkostenKreditorZonenPreislistenItem; other implementations fail the cast.
-        DataAccess.ZusatzkostenKreditorZonenPreislistenItemData.Save(mandant2, CType(item, ZusatzkostenKreditorZonenPreislistenItem).GetRealObject)
+        DataAccess.ZusatzkostenKreditorZonenPreislistenItemData.Save(mandantEngine, CType(item, ZusatzkostenKreditorZonenPreislistenItem).GetRealObject)
     End Sub
 
     ''' <summary>

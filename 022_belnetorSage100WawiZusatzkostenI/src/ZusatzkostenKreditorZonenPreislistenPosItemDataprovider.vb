@@ -44,16 +44,16 @@ Public Class ZusatzkostenKreditorZonenPreislistenPosItemDataprovider
     End Function
 
     Public Sub DeleteItem(man As Mandant, id As System.Int32) Implements abaZkKredZnPrLPosDP.DeleteItem
-        Dim tempMan As Sagede.OfficeLine.Engine.Mandant = CType(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject
+        Dim mandantEngine As Sagede.OfficeLine.Engine.Mandant = CType(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject
 
-        ZusatzkostenKreditorZonenPreislistenPosItemData.Delete(tempMan, id)
+        ZusatzkostenKreditorZonenPreislistenPosItemData.Delete(mandantEngine, id)
     End Sub
 
     Public Function LoadItem(man As Mandant, id As System.Int32) As abaZkKredZnPrLPosItm Implements abaZkKredZnPrLPosDP.LoadItem
-        Dim tempMan As Sagede.OfficeLine.Engine.Mandant = CType(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject
+        Dim mandantEngine As Sagede.OfficeLine.Engine.Mandant = CType(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject
 
         Dim temp As Entities.ZusatzkostenKreditorZonenPreislistenPosItem
-        temp = CType(ZusatzkostenKreditorZonenPreislistenPosItemData.Get(tempMan, id), Entities.ZusatzkostenKreditorZonenPreislistenPosItem)
+        temp = CType(ZusatzkostenKreditorZonenPreislistenPosItemData.Get(mandantEngine, id), Entities.ZusatzkostenKreditorZonenPreislistenPosItem)
 
         ' An id with no stored entry gives Nothing to the COM caller instead of a wrapper around
         ' Nothing.
@@ -64,11 +64,11 @@ Public Class ZusatzkostenKreditorZonenPreislistenPosItemDataprovider
     End Function
 
     Public Sub SaveItem(man As Mandant, item As abaZkKredZnPrLPosItm) Implements abaZkKredZnPrLPosDP.SaveItem
-        Dim tempMan As Sagede.OfficeLine.Engine.Mandant = CType(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject
+        Dim mandantEngine As Sagede.OfficeLine.Engine.Mandant = CType(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject
 
         ' item must be this assembly's wrapper class; any other implementation of the interface
         ' makes CType throw InvalidCastException.
-        ZusatzkostenKreditorZonenPreislistenPosItemData.Save(tempMan, CType(item, ZusatzkostenKreditorZonenPreislistenPosItem).GetRealObject)
+        ZusatzkostenKreditorZonenPreislistenPosItemData.Save(mandantEngine, CType(item, ZusatzkostenKreditorZonenPreislistenPosItem).GetRealObject)
     End Sub
 
 End Class
