@@ -39,9 +39,9 @@ Public Class [IFaKostenmanager]
     End Sub
 
     Public Sub Initialize(ByVal oMan As OLSysIInterop90.Mandant) Implements _IFaKostenManager.Initialize
-        Dim lManObj As Sagede.OfficeLine.Engine.Mandant = (DirectCast(oMan, Sagede.OfficeLine.Interop90.Mandant)).GetRealObject
+        Dim mandantEngine As Sagede.OfficeLine.Engine.Mandant = (DirectCast(oMan, Sagede.OfficeLine.Interop90.Mandant)).GetRealObject
         ' The same engine Mandant feeds both the manager and its KostenConfig.
-        _realobject = New AuftragKostenManager(lManObj, New Configuration.KostenConfig(lManObj), Nothing)
+        _realobject = New AuftragKostenManager(mandantEngine, New Configuration.KostenConfig(mandantEngine), Nothing)
     End Sub
 
     Public ReadOnly Property AuftrageKosten As abaIChargenKostenA90.IAuftragKostenCol Implements _IFaKostenManager.AuftrageKosten
