@@ -126,17 +126,17 @@ Public Class BehaviorConfig
 
     Public Sub CreateFromBelPos(ByVal oMan As OLSysIInterop90.Mandant, ByVal oBelPos As OLAbfIBeleg90.AbfBelegPosition) Implements lorroNix.BehaviorConfig.CreateFromBelPos
         Dim eType As TrackingEventType
-        Dim _realBelegPosition = DirectCast(oBelPos, Sagede.OfficeLine.Wawi.BelegEngine.Interop90.AbfBelegPosition).GetRealObject
+        Dim realBelegPosition = DirectCast(oBelPos, Sagede.OfficeLine.Wawi.BelegEngine.Interop90.AbfBelegPosition).GetRealObject
         ' Only Erfassungsart 4100 selects the Inventur event type. Every other value is treated as
         ' Senderbeleg.
-        If _realBelegPosition.Erfassungsart = 4100 Then
+        If realBelegPosition.Erfassungsart = 4100 Then
             eType = TrackingEventType.Inventur
         Else
             eType = TrackingEventType.Senderbeleg
         End If
 
         ' The Kennzeichen comes from the position's parent document, not from the position itself.
-        _realObject = BehaviourConfigurationDataProvider.Create(DirectCast(oMan, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, eType, _realBelegPosition.Parent.Kennzeichen, Nothing, "")
+        _realObject = BehaviourConfigurationDataProvider.Create(DirectCast(oMan, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, eType, realBelegPosition.Parent.Kennzeichen, Nothing, "")
     End Sub
 
     Public Sub CreateFromLagerBuchung(ByVal oMan As OLSysIInterop90.Mandant, ByVal oLagerBuchung As OLAbfILager90.clsAbfLagerplatzBuchung) Implements lorroNix.BehaviorConfig.CreateFromLagerBuchung
@@ -179,8 +179,8 @@ Public Class BehaviorConfig
 
     Public Sub CreateFromBeleg(man As OLSysIInterop90.Mandant, oBeleg As OLAbfIBeleg90.AbfBeleg) Implements lorroNix.BehaviorConfig.CreateFromBeleg
         Dim eventType As TrackingEventType
-        Dim _realBeleg = DirectCast(oBeleg, Sagede.OfficeLine.Wawi.BelegEngine.Interop90.AbfBeleg).GetRealObject
-        If _realBeleg.Erfassungsart = 4100 Then
+        Dim realBeleg = DirectCast(oBeleg, Sagede.OfficeLine.Wawi.BelegEngine.Interop90.AbfBeleg).GetRealObject
+        If realBeleg.Erfassungsart = 4100 Then
             eventType = TrackingEventType.Inventur
         Else
             eventType = TrackingEventType.Senderbeleg
@@ -188,7 +188,7 @@ Public Class BehaviorConfig
 
         ' Same 4100 rule as CreateFromBelPos, but the key is the Kennzeichen of the document
         ' passed in.
-        _realObject = BehaviourConfigurationDataProvider.Create(DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, eventType, _realBeleg.Kennzeichen, Nothing, "")
+        _realObject = BehaviourConfigurationDataProvider.Create(DirectCast(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, eventType, realBeleg.Kennzeichen, Nothing, "")
     End Sub
 
     Public Sub CreateFromFfRueckmeldungPos(oMan As OLSysIInterop90.Mandant, oFfRueckmeldungPos As OLPpsIFaFf90.FfRueckmeldungPos) Implements lorroNix.BehaviorConfig.CreateFromFfRueckmeldungPos
