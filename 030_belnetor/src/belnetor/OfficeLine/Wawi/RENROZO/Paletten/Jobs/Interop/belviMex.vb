@@ -355,15 +355,15 @@ Implements IPalRueckmeldungen
     ''' wrapper.
     ''' </summary>
     Public Overloads Function oAddPalettenRueckmeldung() As belviMex.IPalRueckmeldung Implements belviMex.IPalRueckmeldungen.oAddPalettenRueckmeldung
-        Dim functionReturnValue As PalettenRueckmeldung = Nothing
+        Dim result As PalettenRueckmeldung = Nothing
         Dim oPalRueckmeldung As belnetor.OfficeLine.Wawi.RENROZO.Paletten.Jobs.PalettenRueckmeldung
         oPalRueckmeldung = _realCollection.oAddPalettenRueckmeldung()
         If oPalRueckmeldung Is Nothing Then
-            functionReturnValue = Nothing
+            result = Nothing
         Else
-            functionReturnValue = New PalettenRueckmeldung(oPalRueckmeldung)
+            result = New PalettenRueckmeldung(oPalRueckmeldung)
         End If
-        Return functionReturnValue
+        Return result
     End Function
 
     Public Overloads Sub RueckmeldungenVerarbeiten2(ByVal lFaBelId As System.Int32) Implements belviMex.IPalRueckmeldungen.RueckmeldungenVerarbeiten2
