@@ -53,7 +53,7 @@ Public Class ZusatzkostenKreditorZonenPreislistenPosItemDataprovider
         Dim mandantEngine As Sagede.OfficeLine.Engine.Mandant = CType(man, Sagede.OfficeLine.Interop90.Mandant).GetRealObject
 
         Dim temp As Entities.ZusatzkostenKreditorZonenPreislistenPosItem
-        temp = CType(ZusatzkostenKreditorZonenPreislistenPosItemData.Get(mandantEngine, id), Entities.ZusatzkostenKreditorZonenPreislistenPosItem)
+        temp = ZusatzkostenKreditorZonenPreislistenPosItemData.Get(mandantEngine, id)
 
         ' An id with no stored entry gives Nothing to the COM caller instead of a wrapper around
         ' Nothing.

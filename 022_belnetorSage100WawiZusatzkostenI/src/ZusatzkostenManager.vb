@@ -56,7 +56,7 @@ Public Class ZusatzkostenManager
         Return _realObject.ValidateKreditoren(
            DirectCast(oMan, Sagede.OfficeLine.Interop90.Mandant).GetRealObject,
            DirectCast(oBeleg, Sagede.OfficeLine.Wawi.BelegEngine.Interop90.AbfBeleg).GetRealObject,
-           CBool(bPlatzhalterZulaessig),
+           bPlatzhalterZulaessig,
            DirectCast(oErrors, Sagede.OfficeLine.Interop90.ErrorCollection).GetRealObject)
     End Function
 
