@@ -536,7 +536,7 @@ Public Class EtikettenJob
     '****************************************veranlassung
 
     Public Function bRead(ByVal jobID As Integer) As Boolean Implements _EtikettenJob.bRead
-        Return CBool(_realObject.Read(jobID))
+        Return _realObject.Read(jobID)
     End Function
 
     ''' <summary>
@@ -558,7 +558,7 @@ Public Class EtikettenJob
         ' String arguments from COM go through COMInteropHelper.HandleString before the engine
         ' sees them.
         COMInteropHelper.HandleString(artikelnummer)
-        Return CBool(_realObject.SetArtikel(artikelnummer, auspraegungId))
+        Return _realObject.SetArtikel(artikelnummer, auspraegungId)
     End Function
 
     Public Function bSetLadungstraeger(ByVal oLadungstraeger As lorroNix.jallaRexPos) As Boolean Implements _EtikettenJob.bSetLadungstraeger
@@ -566,32 +566,32 @@ Public Class EtikettenJob
             ' CType(Nothing, Ladungstraeger) gives the Nothing a type, so the compiler picks the
             ' overload that takes a carrier object. A bare Nothing would be ambiguous with the
             ' String overload that bSetLadungstraeger2 uses.
-            Return CBool(_realObject.SetLadungstraeger(CType(Nothing, belnetor.OfficeLine.Wawi.RENROZO.Paletten.Ladungstraeger)))
+            Return _realObject.SetLadungstraeger(CType(Nothing, belnetor.OfficeLine.Wawi.RENROZO.Paletten.Ladungstraeger))
         Else
             ' Only objects of the Interop.jallaRexPos wrapper class can be unwrapped. Any
             ' other implementation of the COM interface throws InvalidCastException here.
-            Return CBool(_realObject.SetLadungstraeger(CType(oLadungstraeger, belnetor.OfficeLine.Wawi.RENROZO.Paletten.Interop.jallaRexPos).GetRealObject()))
+            Return _realObject.SetLadungstraeger(CType(oLadungstraeger, belnetor.OfficeLine.Wawi.RENROZO.Paletten.Interop.jallaRexPos).GetRealObject())
         End If
     End Function
 
     Public Function bSetLadungstraeger2(ByVal sLadungstraeger As String) As Boolean Implements _EtikettenJob.bSetLadungstraeger2
         COMInteropHelper.HandleString(sLadungstraeger)
-        Return CBool(_realObject.SetLadungstraeger(sLadungstraeger))
+        Return _realObject.SetLadungstraeger(sLadungstraeger)
     End Function
 
     Public Function bSetLagentrenner(ByVal colLagentrenner As lorroNix.jallaRexCol) As Boolean Implements _EtikettenJob.bSetLagentrenner
         If colLagentrenner Is Nothing Then
             ' As in bSetLadungstraeger, the typed Nothing selects the collection overload of
             ' SetLagentrenner rather than the String overload.
-            Return CBool(_realObject.SetLagentrenner(CType(Nothing, belnetor.OfficeLine.Wawi.RENROZO.Paletten.LadungstraegerCollection)))
+            Return _realObject.SetLagentrenner(CType(Nothing, belnetor.OfficeLine.Wawi.RENROZO.Paletten.LadungstraegerCollection))
         Else
-            Return CBool(_realObject.SetLagentrenner(CType(colLagentrenner, belnetor.OfficeLine.Wawi.RENROZO.Paletten.Interop.jallaRexCol).GetRealObject()))
+            Return _realObject.SetLagentrenner(CType(colLagentrenner, belnetor.OfficeLine.Wawi.RENROZO.Paletten.Interop.jallaRexCol).GetRealObject())
         End If
     End Function
 
     Public Function bSetLagentrenner2(ByVal sLagentrenner As String) As Boolean Implements _EtikettenJob.bSetLagentrenner2
         COMInteropHelper.HandleString(sLagentrenner)
-        Return CBool(_realObject.SetLagentrenner(sLagentrenner))
+        Return _realObject.SetLagentrenner(sLagentrenner)
     End Function
 
     '****************************************Cleanup
@@ -599,17 +599,17 @@ Public Class EtikettenJob
         _realObject.Clear()
     End Sub
     Public Function bSetAdresse(ByVal adr As Integer, ByVal kunde As Boolean) As Boolean Implements _EtikettenJob.bSetAdresse
-        Return CBool(_realObject.SetAdresse(adr, kunde))
+        Return _realObject.SetAdresse(adr, kunde)
     End Function
 
     Public Function bSetKunde(ByVal kto As String) As Boolean Implements _EtikettenJob.bSetKunde
         COMInteropHelper.HandleString(kto)
-        Return CBool(_realObject.SetKunde(kto))
+        Return _realObject.SetKunde(kto)
     End Function
 
     Public Function bSetLieferant(ByVal kto As String) As Boolean Implements _EtikettenJob.bSetLieferant
         COMInteropHelper.HandleString(kto)
-        Return CBool(_realObject.SetLieferant(kto))
+        Return _realObject.SetLieferant(kto)
     End Function
 
     '****************************************PublicMethods
@@ -677,7 +677,7 @@ Public Class EtikettenJob
     Public Function bSave2Stammdaten(ByVal bericht As String, ByVal printer As String, ByVal anzahl As Integer, ByVal istVk As Boolean) As Boolean Implements _EtikettenJob.bSave2Stammdaten
         COMInteropHelper.HandleString(bericht)
         COMInteropHelper.HandleString(printer)
-        Return CBool(_realObject.Save2Stammdaten(bericht, printer, anzahl, istVk))
+        Return _realObject.Save2Stammdaten(bericht, printer, anzahl, istVk)
     End Function
 
     '************************************************************************************ Verwaltung
@@ -708,12 +708,12 @@ Public Class EtikettenJob
         End If
 
         COMInteropHelper.HandleString(artikel)
-        Return CBool(_realObject.InitJobForAdmin(artikel,
-                                                 auspraegungId,
-                                                 lAdminMode,
-                                                 realBeleg,
-                                                 realPos,
-                                                 realLagerPos))
+        Return _realObject.InitJobForAdmin(artikel,
+                                           auspraegungId,
+                                           lAdminMode,
+                                           realBeleg,
+                                           realPos,
+                                           realLagerPos)
     End Function
     Public Sub RefreshKundenArtikel(ByVal vk As Boolean, _
                                     ByVal artikel As String, _

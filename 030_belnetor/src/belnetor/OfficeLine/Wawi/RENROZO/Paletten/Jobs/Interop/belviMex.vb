@@ -148,7 +148,7 @@ Implements IPalettenKeys
     ''' The index goes unchanged to the base RemoveAt.
     ''' </summary>
     Public Overloads Sub Remove(ByVal index As System.Int32) Implements belviMex.IPalettenKeys.Remove
-        MyBase.RemoveAt(CInt(index))
+        MyBase.RemoveAt(index)
     End Sub
 
 
@@ -261,7 +261,7 @@ Implements IPalRueckmeldungen
     End Sub
 
     Public Overloads Sub Remove(ByVal index As System.Int32) Implements belviMex.IPalRueckmeldungen.Remove
-        MyBase.RemoveAt(CInt(index))
+        MyBase.RemoveAt(index)
     End Sub
 
     ''' <summary>
