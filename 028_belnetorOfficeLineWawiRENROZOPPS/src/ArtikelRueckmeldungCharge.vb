@@ -54,7 +54,6 @@ Public Class ArtikelRueckmeldungCharge
         End Get
     End Property
 
-    '-----15348
     Public ReadOnly Property Basismengeneinheit As String Implements ArtikelRueckmeldungCh.Basismengeneinheit
         Get
             Return _realObject.Basismengeneinheit

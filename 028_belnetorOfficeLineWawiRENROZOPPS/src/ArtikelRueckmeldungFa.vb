@@ -39,7 +39,7 @@ Public Class ArtikelRueckmeldungFa
         Return _realObject
     End Function
 
-#Region "9087 Artikel-Rückmeldung aus Fertigungsauftragsverwaltung heraus"
+#Region "Artikel-Rückmeldung aus Fertigungsauftragsverwaltung heraus"
 
     ''' <summary>
     ''' AuswahlManuell and MengeRM are the only writable members. Everything else reads straight
@@ -61,7 +61,6 @@ Public Class ArtikelRueckmeldungFa
         End Get
     End Property
 
-    '-----15348
     Public ReadOnly Property Istmenge() As Decimal Implements brileVo.ArtikelRueckmeldungFa.Istmenge
         Get
             ' VB names are case-insensitive, so Istmenge and IstMenge refer to the same member
@@ -85,7 +84,6 @@ Public Class ArtikelRueckmeldungFa
         _realObject = New belnetor.OfficeLine.Wawi.RENROZO.PPS.ArtikelRueckmeldungFa(CType(Parent, ArtikelRueckmeldung).GetRealObject, FaBelID)
     End Sub
 
-    '-----15460
     Public Property MengeRM() As Decimal Implements brileVo.ArtikelRueckmeldungFa.MengeRM
         Get
             Return _realObject.MengeRM
@@ -112,7 +110,7 @@ Public Class ArtikelRueckmeldungFa
 #End Region
 
 
-#Region "16209 Multi Level BOM Explosions"
+#Region "Multi Level BOM Explosions"
 
     Public ReadOnly Property Artikelnummer As String Implements brileVo.ArtikelRueckmeldungFa.Artikelnummer
         Get

@@ -93,7 +93,6 @@ Public Class ArtikelRueckmeldungFaCol
     End Sub
 
 
-    '----- 15460
     Public Function GesamtmengeRM() As Decimal Implements brileVo.ArtikelRueckmeldungFaCol.GesamtmengeRM
         ' The total is computed by the wrapped list over its current items.
         Return _realObject.GesamtmengeRM()
