@@ -43,8 +43,7 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.PPS.Grobplan.Interop
         Private ReadOnly Property Item(Index As Date) As selveZo.GrobplanIntervall Implements _GrobplanIntervallCol.Item
             Get
                 Dim obj As Grobplan.GrobplanIntervall = _realObject(Index)
-                Dim proxy As GrobplanIntervall = New GrobplanIntervall(obj)
-                Return proxy
+                Return New GrobplanIntervall(obj)
             End Get
         End Property
 

@@ -152,16 +152,14 @@ Public Class MengenUmrechnung
         Get
             ' CDec converts whatever numeric type the helper returns. A value outside the Decimal
             ' range throws OverflowException here.
-            Dim umrechnungsfaktor As Decimal = CDec(_realObject.UmrechnungsfaktorGrobplan)
-            Return umrechnungsfaktor
+            Return CDec(_realObject.UmrechnungsfaktorGrobplan)
         End Get
     End Property
 
     Public ReadOnly Property UmrechnungsfaktorLmeGrobplan() As Decimal _
          Implements selveZo.MengenUmrechnung.UmrechnungsfaktorLmeGrobplan
         Get
-            Dim umrechnungsfaktor As Decimal = CDec(_realObject.UmrechnungsfaktorLmeGrobplan)
-            Return umrechnungsfaktor
+            Return CDec(_realObject.UmrechnungsfaktorLmeGrobplan)
         End Get
     End Property
 
