@@ -74,9 +74,7 @@ Namespace belnetor.OfficeLine.Wawi.UI.Basic.Interop
                 ' with Is Nothing before reading the preview.
                 Return Nothing
             Else
-                Dim returnWrapperCollection As New abaUIStringCollection(returnStringCollection)
-
-                Return returnWrapperCollection
+                Return New abaUIStringCollection(returnStringCollection)
             End If
         End Function
 
