@@ -276,11 +276,9 @@ Public Class ConsoleAutoDel
     Function sFindSubKeyName(sSubKeyPath As String) As String
         Dim iStartPoint As Integer
         Dim iMaxLength As Integer   'beschreibt die Stringmaxlänge
-        Dim sReturnPath As String
         iStartPoint = sSubKeyPath.IndexOf("\") + 1
         iMaxLength = sSubKeyPath.Length - iStartPoint   'Länge des Strings
-        sReturnPath = sSubKeyPath.Substring(iStartPoint, iMaxLength)
-        Return sReturnPath
+        Return sSubKeyPath.Substring(iStartPoint, iMaxLength)
     End Function
 
 #End Region

@@ -41,11 +41,8 @@ Module basFunctions
 
         Dim iStart As Integer = sSubKeyPath.IndexOf("\") + 1
         Dim iLength As Integer = sSubKeyPath.Length - iStart
-        Dim s As String
 
-        s = sSubKeyPath.Substring(iStart, iLength)
-
-        Return s
+        Return sSubKeyPath.Substring(iStart, iLength)
 
     End Function
 
