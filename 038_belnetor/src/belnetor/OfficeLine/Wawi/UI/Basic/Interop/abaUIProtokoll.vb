@@ -249,7 +249,7 @@ Namespace belnetor.OfficeLine.Wawi.UI.Basic.Interop
         Public ReadOnly Property oItem(ByVal Index As Integer) As drareLia.abaUIProtokollItem Implements drareLia.abaUIProtokoll.oItem
             Get
                 ' The COM side is one-based. Index 1 reads element 0 of the wrapped log.
-                Return New abaUIProtokollItem(_realObject.Item(CType(Index - 1, Integer)))
+                Return New abaUIProtokollItem(_realObject.Item(Index - 1))
             End Get
         End Property
 
