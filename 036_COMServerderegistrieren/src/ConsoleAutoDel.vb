@@ -169,7 +169,7 @@ Public Class ConsoleAutoDel
                     End Select
                     Dim RegistrySubKey As New RegistrySubKey   'DataObject erstellen
                     ' Added after its references, so the TypeLib key itself is deleted last.
-                    RegistrySubKey.Key = "HKEY_CLASSES_ROOT\" + TypeLibEntry.Path.ToString
+                    RegistrySubKey.Key = "HKEY_CLASSES_ROOT\" + TypeLibEntry.Path
                     RegistrySubKey.GUID = TypeLibEntry.GUID
                     RegistrySubKey.Id = RegSubKeyCol.Count
                     RegistrySubKey.IsSelected = True    'auf true setzen
@@ -246,7 +246,7 @@ Public Class ConsoleAutoDel
                         regLABEL = reg.OpenSubKey(String.Format("{0}", sTypeLibGUID))
                         Dim RegistrySubKey As New RegistrySubKey   'DataObject erstellen
                         RegistrySubKey.Key = Replace(regObj.Name, "\" + searchNode, "", Compare:=CompareMethod.Text)
-                        RegistrySubKey.GUID = sTypeLibGUID.ToString
+                        RegistrySubKey.GUID = sTypeLibGUID
                         RegistrySubKey.Id = RegSubKeyCol.Count
                         sb.AppendLine(regObj.Name)
                         If regLABEL IsNot Nothing Then

@@ -41,7 +41,7 @@ Module basRegistryFunctions
                     Dim RegistrySubKey As New RegistrySubKey   'DataObject erstellen
                     ' The TypeLib key is added after its references, so deletion removes the
                     ' referencing entries first.
-                    RegistrySubKey.Key = "HKEY_CLASSES_ROOT\" + TypeLibEntry.Path.ToString
+                    RegistrySubKey.Key = "HKEY_CLASSES_ROOT\" + TypeLibEntry.Path
                     RegistrySubKey.GUID = TypeLibEntry.GUID
                     ' Id is the count before Add, so Ids run 0, 1, 2, ... and keep CollectionKey
                     ' unique when GUID and Path repeat.
@@ -130,7 +130,7 @@ Module basRegistryFunctions
                         ' Example: "HKEY_CLASSES_ROOT\CLSID\{X}\TypeLib" becomes
                         ' "HKEY_CLASSES_ROOT\CLSID\{X}".
                         RegistrySubKey.Key = Replace(regObj.Name, "\" + searchNode, "", Compare:=CompareMethod.Text)
-                        RegistrySubKey.GUID = sTypeLibGUID.ToString
+                        RegistrySubKey.GUID = sTypeLibGUID
                         RegistrySubKey.Id = RegSubKeyCol.Count
                         sb.AppendLine(regObj.Name)
 
