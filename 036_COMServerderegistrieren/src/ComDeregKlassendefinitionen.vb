@@ -91,24 +91,24 @@ Public Class TypeLibEntry
         Dim regUNTER As Microsoft.Win32.RegistryKey
         Dim tnCOM As New TreeNode(tnName)
         Dim numValues As Integer
-        Dim str As String
-        Dim arr() As String
+        Dim sSubKeyName As String
+        Dim arrValueNames() As String
         'Erstellen des Registrytrees
-        For Each str In reg.GetSubKeyNames
-            regUNTER = reg.OpenSubKey(str)
+        For Each sSubKeyName In reg.GetSubKeyNames
+            regUNTER = reg.OpenSubKey(sSubKeyName)
             numValues = regUNTER.ValueCount
-            arr = regUNTER.GetValueNames
+            arrValueNames = regUNTER.GetValueNames
             ' A subkey with no values becomes a node named after the key. With one value, the
             ' default value is shown as "key = value" and a named one as "key [name] = value".
             ' Either way the node recurses into the subkey.
             Select Case numValues
                 Case 0
-                    tnCOM.Nodes.Add(getTreeNodeRekursiv(regUNTER, str))
+                    tnCOM.Nodes.Add(getTreeNodeRekursiv(regUNTER, sSubKeyName))
                 Case 1
-                    If arr(0) = "" Then
-                        tnCOM.Nodes.Add(getTreeNodeRekursiv(regUNTER, str & " = " & regUNTER.GetValue("")))
+                    If arrValueNames(0) = "" Then
+                        tnCOM.Nodes.Add(getTreeNodeRekursiv(regUNTER, sSubKeyName & " = " & regUNTER.GetValue("")))
                     Else
-                        tnCOM.Nodes.Add(getTreeNodeRekursiv(regUNTER, str & " [" & arr(0) & "] = " & regUNTER.GetValue(arr(0))))
+                        tnCOM.Nodes.Add(getTreeNodeRekursiv(regUNTER, sSubKeyName & " [" & arrValueNames(0) & "] = " & regUNTER.GetValue(arrValueNames(0))))
                     End If
                 Case Else
                     Dim i As Integer
@@ -116,16 +116,16 @@ Public Class TypeLibEntry
                     ' the last value carries the subkey's children. Example: values "" and "x"
                     ' give the leaf "0 [<no name>] = ..." and the node "0 [x] = ...".
                     For i = 0 To numValues - 2
-                        If arr(i) = "" Then
-                            tnCOM.Nodes.Add(str & " [<no name>] = " & regUNTER.GetValue(arr(i)))
+                        If arrValueNames(i) = "" Then
+                            tnCOM.Nodes.Add(sSubKeyName & " [<no name>] = " & regUNTER.GetValue(arrValueNames(i)))
                         Else
-                            tnCOM.Nodes.Add(str & " [" & arr(i) & "] = " & regUNTER.GetValue(arr(i)))
+                            tnCOM.Nodes.Add(sSubKeyName & " [" & arrValueNames(i) & "] = " & regUNTER.GetValue(arrValueNames(i)))
                         End If
                     Next i
-                    If arr(numValues - 1) = "" Then
-                        tnCOM.Nodes.Add(getTreeNodeRekursiv(regUNTER, str & " [<no name>] = " & regUNTER.GetValue(arr(numValues - 1))))
+                    If arrValueNames(numValues - 1) = "" Then
+                        tnCOM.Nodes.Add(getTreeNodeRekursiv(regUNTER, sSubKeyName & " [<no name>] = " & regUNTER.GetValue(arrValueNames(numValues - 1))))
                     Else
-                        tnCOM.Nodes.Add(getTreeNodeRekursiv(regUNTER, str & " [" & arr(numValues - 1) & "] = " & regUNTER.GetValue(arr(numValues - 1))))
+                        tnCOM.Nodes.Add(getTreeNodeRekursiv(regUNTER, sSubKeyName & " [" & arrValueNames(numValues - 1) & "] = " & regUNTER.GetValue(arrValueNames(numValues - 1))))
 
                     End If
             End Select
@@ -133,22 +133,22 @@ Public Class TypeLibEntry
         Return tnCOM
     End Function
     Public Overrides Function ToString() As String
-        Dim _regkeyRoot As Microsoft.Win32.RegistryKey
-        Dim _path As String
-        Dim _sName As String = ""
-        _path = "TypeLib\" & sGUID & "\" & sVersion
-        _regkeyRoot = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(_path)
-        If _regkeyRoot IsNot Nothing Then
+        Dim regkeyRoot As Microsoft.Win32.RegistryKey
+        Dim sPath As String
+        Dim sName As String = ""
+        sPath = "TypeLib\" & sGUID & "\" & sVersion
+        regkeyRoot = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(sPath)
+        If regkeyRoot IsNot Nothing Then
 
-            _sName = _regkeyRoot.GetValue("")
-            _regkeyRoot.Close()
+            sName = regkeyRoot.GetValue("")
+            regkeyRoot.Close()
         End If
         ' In VB, an empty string also equals Nothing here, so a missing key and an empty default
         ' value both fall back to the GUID.
-        If _sName = Nothing Then
-            _sName = sGUID & " <no name>"
+        If sName = Nothing Then
+            sName = sGUID & " <no name>"
         End If
-        Return (_sName & " (Ver " & sVersion & ")")
+        Return (sName & " (Ver " & sVersion & ")")
     End Function
 End Class
 Public Class TypeLibEntryCol

@@ -35,13 +35,13 @@ Public Class ConsoleAutoDel
         Console.WriteLine("Suche TypeLibraries...")
         Console.WriteLine()
         ' Used as a flag: it becomes 1 once any library matches the filter.
-        Dim i As Integer    'LVL für die Bearbeitung des Limit's
+        Dim iFound As Integer    'LVL für die Bearbeitung des Limit's
         Dim lstTypeLibEntryCol As New TypeLibEntryCol
         lstTypeLibEntryCol = getTypeLibraries4Console()  'Methode - Auslesen und Löschen--------------------------------
         'Filter auswerten
         'Collection durchlaufen und mit Filter checken
 
-        i = 0
+        iFound = 0
 
         For Each TypeLibEntry As TypeLibEntry In lstTypeLibEntryCol
             ' Case-sensitive substring match on the entry's text. An empty Filter selects every
@@ -49,11 +49,11 @@ Public Class ConsoleAutoDel
             If TypeLibEntry.ToString.Contains(Filter) Then
                 TypeLibEntry.IsSelected = True
                 Console.WriteLine("{0}", TypeLibEntry.ToString())
-                i = 1
+                iFound = 1
             End If
         Next
-        'Ergebnis i auswerten
-        If i <= 0 Then
+        'Ergebnis iFound auswerten
+        If iFound <= 0 Then
             Console.WriteLine("Keine TypLibraries vorhanden. Programm wird beendet.")
             ' Pause so the message can be read before the window closes.
             Thread.Sleep(3000)
@@ -112,11 +112,11 @@ Public Class ConsoleAutoDel
         Dim regObj As RegistryKey
 
         'Key, Name
-        For Each sname1 As String In key.GetSubKeyNames()
-            regObj = key.OpenSubKey(sname1)
+        For Each sTlbGuid As String In key.GetSubKeyNames()
+            regObj = key.OpenSubKey(sTlbGuid)
 
-            For Each sname2 As String In regObj.GetSubKeyNames()
-                TypeLibEntry = New TypeLibEntry(sname1, sname2)
+            For Each sTlbVersion As String In regObj.GetSubKeyNames()
+                TypeLibEntry = New TypeLibEntry(sTlbGuid, sTlbVersion)
                 'Wenn die Treffermeldung - Nein - ausgelöst wird, muss diese unterdrückt werden
                 If ColTypeLibEntry.Contains(TypeLibEntry) = False Then
                     ColTypeLibEntry.Add(TypeLibEntry)

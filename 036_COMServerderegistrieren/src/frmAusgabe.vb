@@ -389,11 +389,11 @@ Public Class frmAusgabe
         lblSTSStatus.Text = "Durchsuche: '" & rK.Name & "'"
         Application.DoEvents()
 
-        For Each rKSubKey1 In rK.GetSubKeyNames
-            Dim rKSubKey = rK.OpenSubKey(rKSubKey1)
+        For Each sTlbGuid In rK.GetSubKeyNames
+            Dim rKSubKey = rK.OpenSubKey(sTlbGuid)
 
-            For Each rKSubKey2 In rKSubKey.GetSubKeyNames
-                tmpNewEntry = New TypeLibEntry(rKSubKey1, rKSubKey2)
+            For Each sTlbVersion In rKSubKey.GetSubKeyNames
+                tmpNewEntry = New TypeLibEntry(sTlbGuid, sTlbVersion)
                 ' Entries that Contains reports as already present are skipped, so a version is
                 ' listed once.
                 If goLstTypeLibraryCol.Contains(tmpNewEntry) = False Then
@@ -499,10 +499,10 @@ Public Class frmAusgabe
         ' If no reference search has run yet, it runs here so the confirmation count reflects the
         ' keys found.
         If lstDel.Items.Count = 0 Then
-            Dim tmpColectionOfIncrustedRegKeys As New RegistrySubKeyCol
+            Dim tmpRegistrySubKeyCol As New RegistrySubKeyCol
 
-            tmpColectionOfIncrustedRegKeys = callSearchReferenzes_NEW(molstTypeLibEntryCol, checkOsArchitecture())
-            RefreshlstReferences(tmpColectionOfIncrustedRegKeys)
+            tmpRegistrySubKeyCol = callSearchReferenzes_NEW(molstTypeLibEntryCol, checkOsArchitecture())
+            RefreshlstReferences(tmpRegistrySubKeyCol)
 
         End If
 
