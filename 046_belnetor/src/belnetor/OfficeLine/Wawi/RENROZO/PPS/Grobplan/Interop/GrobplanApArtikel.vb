@@ -130,8 +130,8 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.PPS.Grobplan.Interop
         ReadOnly Property ItemByKey(sArtikelnummer As String, lAuspraegungId As Integer) As GrobplApArtikel Implements _GrobplApArtikelCol.ItemByKey
             Get
                 Sagede.Core.Tools.COMInteropHelper.HandleString(sArtikelnummer)
-                Dim a = _realObject.ItemByKey(sArtikelnummer, lAuspraegungId)
-                Return If(a Is Nothing, Nothing, New GrobplanApArtikel(a))
+                Dim realArtikel = _realObject.ItemByKey(sArtikelnummer, lAuspraegungId)
+                Return If(realArtikel Is Nothing, Nothing, New GrobplanApArtikel(realArtikel))
             End Get
         End Property
         Function MakeKey(sArtikelnummer As String, lAuspraegungId As Integer) As String Implements _GrobplApArtikelCol.MakeKey

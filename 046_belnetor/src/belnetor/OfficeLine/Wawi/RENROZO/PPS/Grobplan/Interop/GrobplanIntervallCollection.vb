@@ -42,8 +42,8 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.PPS.Grobplan.Interop
         ''' </summary>
         Private ReadOnly Property Item(Index As Date) As selveZo.GrobplanIntervall Implements _GrobplanIntervallCol.Item
             Get
-                Dim obj As Grobplan.GrobplanIntervall = _realObject(Index)
-                Return New GrobplanIntervall(obj)
+                Dim realIntervall As Grobplan.GrobplanIntervall = _realObject(Index)
+                Return New GrobplanIntervall(realIntervall)
             End Get
         End Property
 

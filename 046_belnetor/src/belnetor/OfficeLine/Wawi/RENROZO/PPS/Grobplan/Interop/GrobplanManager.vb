@@ -95,8 +95,8 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.PPS.Grobplan.Interop
         Sub SynchronizeFaVerschiebungen(grobplanFaVerschiebungen As GrobplFaVerschiebungCol) Implements _GrobplManager.SynchronizeFaVerschiebungen
             ' Only a collection created by this assembly passes the DirectCast. Any other
             ' implementation of GrobplFaVerschiebungCol throws InvalidCastException.
-            Dim obj As Grobplan.GrobplanFaVerschiebungCollection = DirectCast(grobplanFaVerschiebungen, GrobplanFaVerschiebungCollection).GetRealObject
-            _realObject.SynchronizeFaVerschiebungen(obj)
+            Dim realFaVerschiebungen As Grobplan.GrobplanFaVerschiebungCollection = DirectCast(grobplanFaVerschiebungen, GrobplanFaVerschiebungCollection).GetRealObject
+            _realObject.SynchronizeFaVerschiebungen(realFaVerschiebungen)
         End Sub
 
         ReadOnly Property FarblDarstellungArbeitsplatzgruppeSumme As Integer Implements _GrobplManager.FarblDarstellungArbeitsplatzgruppeSumme
