@@ -1348,7 +1348,7 @@ Public Class abaWiederBelege
       Next
     End If
 
-    Dim menge As Decimal = 0
+    Dim summeMeng5 As Decimal = 0
     Dim summeMeng1 As Decimal = 0
     Dim summeMeng2 As Decimal = 0
     Dim summeMeng3 As Decimal = 0
@@ -1379,10 +1379,10 @@ Public Class abaWiederBelege
         End If
         summeMeng4 = summeMeng4 + vPosRef.Menge
       ElseIf vPosRef.ReferenzEbene5 <> 0 Then
-        If menge + vPosRef.Menge > pos.Menge Then
-          vPosRef.Menge = pos.Menge - menge
+        If summeMeng5 + vPosRef.Menge > pos.Menge Then
+          vPosRef.Menge = pos.Menge - summeMeng5
         End If
-        menge = menge + vPosRef.Menge
+        summeMeng5 = summeMeng5 + vPosRef.Menge
       End If
     Next
   End Sub
