@@ -56,9 +56,8 @@ Public Class EDI_IO120col
 
     Protected Overrides ReadOnly Property GetRealEnumerator() As System.Collections.IEnumerator
         Get
-            ' This throws InvalidCastException unless the real collection derives from List(Of
-            ' EDI_IO120). It yields real records, not wrappers.
-            Return DirectCast(_realObject, System.Collections.Generic.List(Of belnetor.OfficeLine.Wawi.Edifact.IO.EDI_IO120)).GetEnumerator()
+            ' The enumerator yields real records, not wrappers.
+            Return _realObject.GetEnumerator()
         End Get
     End Property
 

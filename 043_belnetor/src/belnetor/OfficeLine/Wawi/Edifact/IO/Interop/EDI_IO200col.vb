@@ -56,9 +56,8 @@ Public Class EDI_IO200Col
 
     Protected Overrides ReadOnly Property GetRealEnumerator() As System.Collections.IEnumerator
         Get
-            ' This throws InvalidCastException unless the real collection derives from List(Of
-            ' EDI_IO200). It yields real items, not wrappers.
-            Return DirectCast(_realObject, System.Collections.Generic.List(Of belnetor.OfficeLine.Wawi.Edifact.IO.EDI_IO200)).GetEnumerator()
+            ' The enumerator yields real items, not wrappers.
+            Return _realObject.GetEnumerator()
         End Get
     End Property
 
