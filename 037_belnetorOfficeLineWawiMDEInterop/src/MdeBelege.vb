@@ -39,13 +39,8 @@ Public Class MdeBelege
        End Property
 
        Public Function GetEnumerator1() As System.Collections.IEnumerator Implements belteBex.MdeBelege.GetEnumerator
-           ' This enumerator yields MdeBeleg wrappers around the underlying documents, as Item
-           ' does.
-           Dim wrappers As New System.Collections.Generic.List(Of belteBex.MdeBeleg)
-           For Each realBeleg As belnetor.OfficeLine.Wawi.MDE.MdeBeleg In _realObject
-               wrappers.Add(New MdeBeleg(realBeleg))
-           Next
-           Return wrappers.GetEnumerator
+           ' The base enumerator wraps each underlying document in MdeBeleg, as Item does.
+           Return MyBase.GetEnumerator()
        End Function
 
        Private Function System_Collections_IEnumerable_GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
