@@ -115,7 +115,7 @@ Public Class ExportHelper
         Dim oStateInfo As Sagede.OfficeLine.[Shared].ApplicationStateInfo = Nothing
         If (Not oErrors Is Nothing) Then oStateInfo = CType(oErrors, Sagede.OfficeLine.Interop90.ErrorCollection).GetRealObject
         ' Called on the type, so _realObject plays no part here either.
-        Return Paletten.ExportHelper.TransporteinheitExport(CType(oMan, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, sTransporteinheit, True, lExportBelegID, sExportDateiname, lPlatzID, "", bCultureInvariant, oStateInfo, Nothing)
+        Return Paletten.ExportHelper.TransporteinheitExport(CType(oMan, Sagede.OfficeLine.Interop90.Mandant).GetRealObject, sTransporteinheit, True, lExportBelegID, sExportDateiname, lPlatzID, sLagerkennung, bCultureInvariant, oStateInfo, Nothing)
     End Function
 
     ''' <summary>

@@ -80,10 +80,10 @@ Namespace belnetor.OfficeLine.Wawi.RENROZO.Paletten
             End If
         End Sub
 
-        ''' <summary>Exports the active pallets on the transport unit (only on the bin when given), closing it when schliessen.</summary>
+        ''' <summary>Exports the active pallets on the transport unit (only on the bin and in the storage when given), closing it when schliessen.</summary>
         Public Shared Function TransporteinheitExport(mandant As Mandant, transporteinheit As String, schliessen As Boolean, ByRef exportBelegId As Integer, ByRef exportDateiname As String, platzId As Integer, lagerkennung As String, cultureInvariant As Boolean, errors As ApplicationStateInfo, verursacher As Object) As Boolean
             Dim keys As New List(Of Tuple(Of String, Short))
-            Using r = Cmd(mandant, "SELECT Versandeinheit, Belegjahr FROM abaPaletten WHERE Mandant = @Mandant AND Transporteinheit = @p0 AND Aktiv <> 0" & If(platzId <> 0, " AND LagerplatzID = @p1", "") & " ORDER BY Versandeinheit", transporteinheit, platzId).ExecuteReader()
+            Using r = Cmd(mandant, "SELECT Versandeinheit, Belegjahr FROM abaPaletten WHERE Mandant = @Mandant AND Transporteinheit = @p0 AND Aktiv <> 0" & If(platzId <> 0, " AND LagerplatzID = @p1", "") & If(lagerkennung <> "", " AND LagerplatzID IN (SELECT PlatzID FROM KHKLagerplaetze WHERE Mandant = @Mandant AND Lagerkennung = @p2)", "") & " ORDER BY Versandeinheit", transporteinheit, platzId, lagerkennung).ExecuteReader()
                 While r.Read()
                     keys.Add(Tuple.Create(Nve(r("Versandeinheit")), r.GetInt16("Belegjahr")))
                 End While

@@ -152,4 +152,27 @@ Public Class PalettenTests
         Assert.Equal(0, daten.GetPalettenFromBelegPosition(_f.Man, oPos).Count)
     End Sub
 
+    <Fact>
+    Public Sub Export_einer_Transporteinheit_nimmt_nur_die_Paletten_des_Lagers()
+        _f.Ausfuehren("INSERT INTO KHKLagerplaetze (Mandant, PlatzID, Lagerkennung) VALUES (1, 51, 'L1'), (1, 52, 'L2')")
+        Dim manager = NeuerManager()
+        Dim imLager = manager.GetNewPalette("", 0)
+        imLager.oAddPosition("A-100", 0).SetMenge(12D, 0)
+        imLager.sTransporteinheit = "LKW-51"
+        imLager.lLagerPlatzID = 51
+        Dim anderesLager = manager.GetNewPalette("", 0)
+        anderesLager.oAddPosition("B-200", 0).SetMenge(24D, 0)
+        anderesLager.sTransporteinheit = "LKW-51"
+        anderesLager.lLagerPlatzID = 52
+        manager.ExecuteAfterOL()
+        Assert.Equal(0, manager.oErrors.Count)
+
+        Dim export = _f.Erzeugen(Of lorroNix.ExportHelper)("lorroNix.ExportHelper")
+        Dim datei As String = ""
+        Assert.True(export.TransporteinheitExport(_f.Man, "LKW-51", 0, datei, 0, "L1"))
+        Dim zeilen = IO.File.ReadAllLines(datei)
+        Assert.Equal(2, zeilen.Length)
+        Assert.StartsWith(imLager.sVersandeinheit & ";", zeilen(1))
+    End Sub
+
 End Class
