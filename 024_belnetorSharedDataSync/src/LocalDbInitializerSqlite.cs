@@ -73,20 +73,20 @@ namespace belnetor.Shared.Data.Sync
         }
 
         /// <summary>
-        /// Writes each table with one statement per row, and rewrites the bookmark after every
-        /// table.
+        /// Writes each table with one statement per row, after the bookmark taken before the
+        /// first table is read.
         /// </summary>
         void SyncLocalDb(IDbConnection sourceConn, IDbTransaction sourceTrans, IDbConnection destConn, IDbTransaction destTrans, SyncVersionTemplate template, DynamicParameters parameters)
         {
+            //write bookmark
+            SyncBookmark(sourceConn, sourceTrans, destConn, destTrans, template.AppVersion);
+
             //Sync table to file
             foreach (var table in template.Tables)
             {
                 var inserts = SyncTemplateData.GetInserts(sourceConn, sourceTrans, template, table);
                 foreach (var insert in inserts)
                     destConn.Execute(insert, parameters, destTrans);
-
-                //write bookmark
-                SyncBookmark(sourceConn, sourceTrans, destConn, destTrans, template.AppVersion);
             }
         }
         /// <summary>
@@ -95,6 +95,10 @@ namespace belnetor.Shared.Data.Sync
         /// </summary>
         void SyncLocalDbValues(IDbConnection sourceConn, IDbTransaction sourceTrans, IDbConnection destConn, IDbTransaction destTrans, SyncVersionTemplate template, Dictionary<string, object> parameters)
         {
+            // Written once, before the tables are read, so rows changed while they are being read
+            // get a later version and the next sync still fetches them.
+            SyncBookmark(sourceConn, sourceTrans, destConn, destTrans, template.AppVersion);
+
             //Sync table to file
             foreach (var table in template.Tables)
             {
@@ -110,9 +114,6 @@ namespace belnetor.Shared.Data.Sync
 
                 destConn.Execute(sql.ToString(), parameters, destTrans);
             }
-            // Written once, after all tables, so the saved version also covers rows inserted while
-            // they were being read.
-            SyncBookmark(sourceConn, sourceTrans, destConn, destTrans, template.AppVersion);
         }
 
         void SyncBookmark(IDbConnection sourceConn, IDbTransaction sourceTrans, IDbConnection destConn, IDbTransaction destTrans, string version)

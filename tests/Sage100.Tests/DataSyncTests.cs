@@ -1,6 +1,9 @@
 using System;
+using System.Data;
 using System.Data.SqlClient;
 using System.IO;
+using System.Runtime.Remoting.Messaging;
+using System.Runtime.Remoting.Proxies;
 using belnetor.Shared.Data.Sync;
 using Microsoft.Data.Sqlite;
 using Xunit;
@@ -47,6 +50,67 @@ INSERT INTO abaSyncTablesColumnsTemplate (AppId, TableName, ColumnName) VALUES (
                 Assert.Equal(0L, Scalar(lite, "select count(*) from pragma_table_info('abaTestArtikel') where name = 'Intern'"));
                 Assert.Equal(1L, Scalar(lite, "select count(*) from sqlite_master where type = 'index' and name = 'IX_abaTestArtikel_Bez'"));
                 Assert.True(long.Parse((string)Scalar(lite, "select Value from abaSyncBookmark where Property = '1.0'")) > 0);
+            }
+        }
+
+        [Fact]
+        public void CreateDbBookmarkLeavesARowChangedWhileTheTablesAreReadToTheNextSync()
+        {
+            var db = fx.CreateDatabase();
+            fx.Run(db, @"CREATE TABLE abaTestArtikel (Mandant smallint NOT NULL, Artikelnummer nvarchar(20) NOT NULL, Preis decimal(18,2) NULL, Timestamp rowversion, PRIMARY KEY (Mandant, Artikelnummer))
+GO
+INSERT INTO abaTestArtikel (Mandant, Artikelnummer, Preis) VALUES (1, 'A1', 1.5);
+INSERT INTO abaSyncVersionTemplate (AppId, AppName, AppVersion) VALUES (7, 'mde', '1.0');
+INSERT INTO abaSyncTablesTemplate (AppId, TableName, TableJoin, FilterOffline) VALUES (7, 'abaTestArtikel', NULL, NULL);
+INSERT INTO abaSyncTablesColumnsTemplate (AppId, TableName, ColumnName) VALUES (7, 'abaTestArtikel', 'Mandant'), (7, 'abaTestArtikel', 'Artikelnummer'), (7, 'abaTestArtikel', 'Preis');");
+            var dir = Path.Combine(Path.GetTempPath(), "sync-" + Guid.NewGuid().ToString("N"));
+
+            string file;
+            using (var conn = new SqlConnection(fx.Server.ConnectionString(db)))
+                file = new LocalDbInitializerJob().CreateDb(ChangeAfterRead.Wrap(conn, () => fx.Run(db, "UPDATE abaTestArtikel SET Preis = 2 WHERE Artikelnummer = 'A1'")),
+                    "init", "mde", "1.0", DatabaseEngine.Sqlite, false, dir);
+
+            string bookmark;
+            using (var lite = new SqliteConnection("Data Source=" + file))
+            {
+                lite.Open();
+                Assert.Equal(1.5, Scalar(lite, "select Preis from abaTestArtikel"));
+                bookmark = (string)Scalar(lite, "select Value from abaSyncBookmark where Property = '1.0'");
+            }
+            // the next sync fetches the rows newer than the bookmark
+            using (var c = new SqlConnection(fx.Server.ConnectionString(db)))
+            using (var cmd = new SqlCommand("SELECT count(*) FROM abaTestArtikel WHERE convert(bigint, Timestamp) > " + long.Parse(bookmark), c))
+            {
+                c.Open();
+                Assert.Equal(1, Convert.ToInt32(cmd.ExecuteScalar()));
+            }
+        }
+
+        /// <summary>
+        /// Hands each call on to the connection and its commands, and changes a row once a table's rows are read.
+        /// </summary>
+        class ChangeAfterRead : RealProxy
+        {
+            readonly object target;
+            readonly Action change;
+
+            ChangeAfterRead(Type type, object target, Action change) : base(type)
+            {
+                this.target = target;
+                this.change = change;
+            }
+
+            public static IDbConnection Wrap(IDbConnection conn, Action change) => (IDbConnection)new ChangeAfterRead(typeof(IDbConnection), conn, change).GetTransparentProxy();
+
+            public override IMessage Invoke(IMessage msg)
+            {
+                var call = (IMethodCallMessage)msg;
+                var result = call.MethodBase.Invoke(target, call.Args);
+                if (result is IDbCommand cmd)
+                    result = new ChangeAfterRead(typeof(IDbCommand), cmd, change).GetTransparentProxy();
+                else if (call.MethodName == "Dispose" && target is IDbCommand read && read.CommandText == "abaProcSyncGetInsertsValues")
+                    change();
+                return new ReturnMessage(result, call.Args, call.ArgCount, call.LogicalCallContext, call);
             }
         }
 
