@@ -105,9 +105,6 @@ namespace belnetor.Waage.Host {
 
             var dto = convertReply2Dto(waage, waageReply);
 
-            //send as broadcast. all get NewWaageState
-            _contextHolder.WaageHubClient.All.NewWaageState(dto);
-
             //send to group. goup get NewWaageState
             _contextHolder.WaageHubClient.Group(groupName).NewWaageState(dto);
 

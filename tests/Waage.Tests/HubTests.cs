@@ -65,6 +65,25 @@ namespace Waage.Tests
         }
 
         [Fact]
+        public void Subscriber_receives_only_its_own_scales_weights()
+        {
+            var client = WaageFixture.Client;
+            using (var a = new Abonnent(1))
+            using (var b = new Abonnent(2))
+            {
+                WaageFixture.Waage1.Gewicht = 2.125m;
+                a.WaitFor(2.125m);
+                JObject s;
+                while (b.States.TryTake(out s))
+                    Assert.False(!(bool)s["error"] && (int)s["readweightReply"]["waageId"] == 1, "state of another scale");
+
+                a.Hub.Invoke("UnsubscribeWaageStream").Wait();
+                b.Hub.Invoke("UnsubscribeWaageStream").Wait();
+                Thread.Sleep(600);
+            }
+        }
+
+        [Fact]
         public void Scale_is_read_until_the_last_subscriber_leaves()
         {
             var client = WaageFixture.Client;
