@@ -23,6 +23,7 @@ namespace belnetor.Waage.Host {
             var groupName = $"{conn.Name}:{conn.ManId}:{request.waageId}";
 
             _contextHolder.WaageHubClient = Clients;
+            await Groups.Remove(Context.ConnectionId, _publisher.GetClientGroup(Context.ConnectionId));
             _publisher.AttachClient(Context.ConnectionId, conn.Name, conn.ManId, request.waageId);
             await Groups.Add(Context.ConnectionId, groupName);
 

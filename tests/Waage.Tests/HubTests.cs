@@ -84,6 +84,27 @@ namespace Waage.Tests
         }
 
         [Fact]
+        public void Subscriber_that_switches_scales_no_longer_receives_the_first()
+        {
+            var client = WaageFixture.Client;
+            using (var a = new Abonnent(1))
+            using (var b = new Abonnent(1))
+            {
+                b.Hub.Invoke("SubscribeWaageStream", new { connectionName = "waage", waageId = 2, machineId = "MDE01" }).Wait();
+                JObject s;
+                while (b.States.TryTake(out s)) { }
+                WaageFixture.Waage1.Gewicht = 4.375m;
+                a.WaitFor(4.375m);
+                while (b.States.TryTake(out s))
+                    Assert.False(!(bool)s["error"] && (int)s["readweightReply"]["waageId"] == 1, "state of the scale left");
+
+                a.Hub.Invoke("UnsubscribeWaageStream").Wait();
+                b.Hub.Invoke("UnsubscribeWaageStream").Wait();
+                Thread.Sleep(600);
+            }
+        }
+
+        [Fact]
         public void Scale_is_read_until_the_last_subscriber_leaves()
         {
             var client = WaageFixture.Client;
