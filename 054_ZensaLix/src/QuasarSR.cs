@@ -37,8 +37,8 @@ namespace ZensaLix
 
         private object _isBusy = new object();
         /// <summary>
-        /// Stored by AntennaSelected and used as the base byte by SetOutputPinHigh, which sets and
-        /// clears its bits.
+        /// The byte last sent with the "420801" command: AntennaSelected stores the antenna code it
+        /// sent (antenna - 1), and SetOutputPinHigh sets and clears its bits.
         /// </summary>
         private byte _currentAntenna = 1;
 
@@ -151,9 +151,8 @@ namespace ZensaLix
                 catch (Exception e) { _devicehandle.CloseConnection(); throw new InvalidOperationException("Could not initialize reader object", e); }
             }
 
-            // SetOutputPinHigh(1, false) clears bit 0 of _currentAntenna and turns the initial 1
-            // into 0; this line restores 1.
-            _currentAntenna = 0x01;
+            // All pins low is the code "00", antenna 1.
+            _currentAntenna = 0x00;
         }
 
         ///<Summary>Constructor, reading the hardware data and setting up necessary variables</Summary>
@@ -200,7 +199,7 @@ namespace ZensaLix
                 catch (Exception e) { _devicehandle.CloseConnection(); throw new InvalidOperationException("Could not create reader object", e); }
             }
 
-            _currentAntenna = 0x01;
+            _currentAntenna = 0x00;
         }
 
         ///<summary>Destructor</summary>
@@ -318,7 +317,7 @@ namespace ZensaLix
         /// <returns>Number of the antenna in use</returns>
         public int AntennaSelected()
         {
-            return _currentAntenna;
+            return _currentAntenna + 1;
         }
 
         /// <summary>
@@ -350,9 +349,9 @@ namespace ZensaLix
                 if (_returnvalue != "426116")
                     throw new InvalidOperationException("Setting antenna failed!");
 
-                // Stored as given (1 to 16), not as the value that was sent.
-                _currentAntenna = (byte)setting;
-                return _currentAntenna;
+                // Stored as the value that was sent, the base byte of SetOutputPinHigh.
+                _currentAntenna = (byte)(setting - 1);
+                return _currentAntenna + 1;
             }
             finally
             {

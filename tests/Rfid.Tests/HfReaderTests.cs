@@ -122,6 +122,23 @@ namespace Rfid.Tests
         }
 
         [Theory]
+        [InlineData("QuasarSR")]
+        public void Output_pin_set_after_an_antenna_changes_only_its_own_line(string readerClass)
+        {
+            var reader = Open(readerClass);
+            using ((IDisposable)reader)
+            {
+                Assert.Equal(1, reader.AntennaSelected());
+                reader.AntennaSelected(1);
+                reader.SetOutputPinHigh(2, true);
+                // the lines register: antenna 1 is "00", pin 2 adds 0x02
+                reader.ReaderDirectSend("20220801");
+                Assert.Equal("2202", reader.ReaderDirectRead());
+                Assert.Equal(3, reader.AntennaSelected());
+            }
+        }
+
+        [Theory]
         [InlineData("QuasarMR1")]
         [InlineData("QuasarMX")]
         [InlineData("QR15")]
