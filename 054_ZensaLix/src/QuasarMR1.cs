@@ -60,8 +60,8 @@ public class QuasarMR1 : IDisposable, IRfidReader
     /// </summary>
     private object _isBusy = new object();
     /// <summary>
-    /// Holds the byte last sent with the "420801" command. AntennaSelected stores the 1-based
-    /// antenna number here, and SetOutputPinHigh sets or clears pin bits in this same byte.
+    /// Holds the byte last sent with the "420801" command. AntennaSelected stores the code it
+    /// sent (antenna - 1) here, and SetOutputPinHigh sets or clears pin bits in this same byte.
     /// </summary>
     private Byte _currentAntenna = 1;
     internal DeviceInfos DeviceInfo;
@@ -124,10 +124,10 @@ public class QuasarMR1 : IDisposable, IRfidReader
             for (int io = 0; io < 4; io++)
             {
                 // Clearing pin 1 clears bit 0, so after this loop _currentAntenna is 0 and every
-                // command sent "00". The next line sets it back to 1.
+                // command sent "00", the code of antenna 1.
                 SetOutputPinHigh(io + 1, false);
             }
-            _currentAntenna = 1;
+            _currentAntenna = 0;
         }
         catch (System.Exception e)
         {
@@ -192,7 +192,7 @@ public class QuasarMR1 : IDisposable, IRfidReader
             {
                 SetOutputPinHigh(io + 1, false);
             }
-            _currentAntenna = 1;
+            _currentAntenna = 0;
         }
         catch (System.Exception e)
         {
@@ -321,7 +321,7 @@ public class QuasarMR1 : IDisposable, IRfidReader
     /// <returns>Returns the number of the selected antenna</returns>
     public int AntennaSelected()
     {
-        return this._currentAntenna;
+        return this._currentAntenna + 1;
     }
 
 
@@ -340,7 +340,7 @@ public class QuasarMR1 : IDisposable, IRfidReader
             try
             {
                 // The reader numbers antennas from 0, so antenna 1 is sent as "00" and antenna 16
-                // as "0F". _currentAntenna keeps the 1-based number.
+                // as "0F". _currentAntenna keeps the byte sent.
                 this._devicehandle.send("\r2" + (this._RF_Flag ? "8" : "0") + "420801" + (setting - 1).ToString("X2") + _computeCRC("2" + (this._RF_Flag ? "8" : "0") + "420801" + (setting - 1).ToString("X2")) + "\r");
             }
             catch (System.Exception e)
@@ -368,8 +368,8 @@ public class QuasarMR1 : IDisposable, IRfidReader
             {
                 throw new System.InvalidOperationException("Setting antenna failed!");
             }
-            this._currentAntenna = (byte)setting;
-            return (int)this._currentAntenna;
+            this._currentAntenna = (byte)(setting - 1);
+            return (int)this._currentAntenna + 1;
         }
         finally
         {

@@ -122,6 +122,7 @@ namespace Rfid.Tests
         }
 
         [Theory]
+        [InlineData("QuasarMR1")]
         [InlineData("QuasarSR")]
         public void Output_pin_set_after_an_antenna_changes_only_its_own_line(string readerClass)
         {
