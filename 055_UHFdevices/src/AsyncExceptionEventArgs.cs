@@ -29,13 +29,9 @@ namespace UHFdevices
     {
         // define internal variables
 
-        internal static string _masktype = "EPC";
-        /// <summary>
-        /// The three fields are static, so every SelectionMask instance shares one mask type, mask
-        /// and offset; constructing a second mask overwrites the first.
-        /// </summary>
-        internal static string _maskstring = "";
-        internal static uint _offset = 0;
+        internal string _masktype = "EPC";
+        internal string _maskstring = "";
+        internal uint _offset = 0;
 
         /// <summary>The constructor of the selectionmask class</summary>
         /// <param name="masktype">the memory location to apply the mask to (EPC, USR, RES, TID, OFF)</param>

@@ -41,6 +41,16 @@ namespace Rfid.Tests
         }
 
         [Fact]
+        public void Inventory_uses_the_mask_that_was_set_though_another_exists()
+        {
+            var mask = new SelectionMask("EPC", "3008", 0);
+            var other = new SelectionMask("EPC", "FFFF", 0);
+            _reader.SetMask(mask);
+            _reader.EPCRead(false, false);
+            Assert.Equal(Epc, _reader.FetchNextTagRead().EPC);
+        }
+
+        [Fact]
         public void Continuous_inventory_reads_until_cancelled()
         {
             var read = new System.Threading.ManualResetEventSlim();
