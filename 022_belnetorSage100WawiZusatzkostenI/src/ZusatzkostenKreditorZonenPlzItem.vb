@@ -105,14 +105,14 @@ Imports Sagede.Core.Tools
         End Set
     End Property
 
-    ''' <summary>
-    ''' Unlike sPlzVon, this has no setter, so COM clients can read the upper bound but never
-    ''' set it.
-    ''' </summary>
-    Public ReadOnly Property sPlzBis() As String Implements zalreTec._abaZkKredZonenPlzItm.sPlzBis
+    Public Property sPlzBis() As String Implements zalreTec._abaZkKredZonenPlzItm.sPlzBis
         Get
             Return _realObject.PlzBis
         End Get
+        Set(ByVal Value As String)
+            COMInteropHelper.HandleString(Value)
+            _realObject.PlzBis = Value
+        End Set
     End Property
 
     Public Property sMemo() As String Implements zalreTec._abaZkKredZonenPlzItm.sMemo

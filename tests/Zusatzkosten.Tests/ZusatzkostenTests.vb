@@ -212,6 +212,20 @@ Public Class ZusatzkostenTests
     End Sub
 
     <Fact>
+    Public Sub PostcodeRangeSetByAComClientIsSavedWithItsUpperBound()
+        ' Late bound, as a COM client sets it.
+        Dim plz As Object = New Facade.ZusatzkostenKreditorZonenPlzItem()
+        plz.Initialize(1)
+        plz.lZonenID = 3
+        plz.sLand = "D"
+        plz.sPlzVon = "70000"
+        plz.sPlzBis = "79999"
+        Dim dp As New Facade.ZusatzkostenKreditorZonenPlzItemDataprovider()
+        dp.SaveItem(_man, plz)
+        Assert.Equal("79999", dp.LoadItem(_man, plz.lID).sPlzBis)
+    End Sub
+
+    <Fact>
     Public Sub CostChargedFromAnInvoiceToAGoodsReceiptIsReadBackAndLocksAreExclusive()
         Dim rechnung = _db.NeuerBeleg({80D, 1D, 0D})
         Dim wareneingang = _db.NeuerBeleg({100D, 1D, 0D}, {100D, 1D, 0D})

@@ -448,7 +448,7 @@ Namespace Global.zalreTec
         Property lZonenID() As Integer
         Property sLand() As String
         Property sPlzVon() As String
-        ReadOnly Property sPlzBis() As String
+        Property sPlzBis() As String
         Property sMemo() As String
         ReadOnly Property nMandantId() As Short
     End Interface
