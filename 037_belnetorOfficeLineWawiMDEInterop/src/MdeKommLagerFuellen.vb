@@ -363,10 +363,11 @@ Public Class MdeKommLagerFuellen
       Return (_realObject.FreigabeStatusZulaessigModusZiellager = 12)
     End Get
     Set(ByVal value As Boolean)
-      ' Only True writes 12. Assigning False leaves the current mode untouched, so a previous
-      ' True keeps reading as True.
+      ' True writes 12; False clears the mode, so it reads as False again.
       If value Then
         _realObject.FreigabeStatusZulaessigModusZiellager = 12
+      Else
+        _realObject.FreigabeStatusZulaessigModusZiellager = Nothing
       End If
     End Set
   End Property

@@ -103,6 +103,16 @@ Public Class KommLagerTests
         Assert.Equal(3, job.oErrors.Count)
     End Sub
 
+    <Fact>
+    Public Sub IgnoringUnreleasedBatchesInTheTargetStoreCanBeSwitchedOffAgain()
+        Dim job = Fuellen()
+        job.bIgnoreNichtFreigegebeneChargenInZiellager = True
+        job.bIgnoreNichtFreigegebeneChargenInZiellager = False
+
+        Assert.False(job.bIgnoreNichtFreigegebeneChargenInZiellager)
+        Assert.Null(Fuellung.FreigabeStatusZulaessigModusZiellager)
+    End Sub
+
     Private Function Umlagern(mitDispo As Boolean) As MdeUmlagerungsBelege
         Ausfuehren("INSERT INTO abaMDEBelegarten (Kennzeichen, Bezeichnung, IstLagerUmbuchung) VALUES ('UL', 'Umlagerung', -1)")
         Lager("20:WE 21:WE 30:HL 31:HL", "A100@20=40", "A100@21=15", "B200@21=5", "A100@31=10", "C300@30=3")
