@@ -25,7 +25,7 @@ namespace WiederBelegeMacro.Tests
             _db = db;
         }
 
-        private void Template(int belId, int intervall, string next, string ende)
+        private void Template(int belId, int intervall, object next, string ende)
         {
             _db.Execute("WiederBelege", "INSERT INTO abaVkBelegeDatum (Mandant, BelegID, BelegArt, BelegDatum, IntervallIndex, Detail1, Periode, Vertragsbeginn, EndeDatum, naechstesBelegdatum, Ausgabetext) " +
                 "VALUES (1, @p0, 'VFR', '2027-01-01', @p1, 1, 1, '2027-01-01', @p2, @p3, 'alt')", belId, intervall, ende, next);
@@ -56,6 +56,13 @@ namespace WiederBelegeMacro.Tests
             Assert.Equal(new object[] { new DateTime(2027, 1, 15), new DateTime(2027, 2, 15), "Februar 2027" }, SetNextPrintDate(1));
             Template(2, 1, "2027-01-04", "2027-12-31");
             Assert.Equal(new object[] { new DateTime(2027, 1, 4), new DateTime(2027, 1, 11), "KW 2" }, SetNextPrintDate(2));
+        }
+
+        [Fact]
+        public void TemplateWithoutNextDateStartsAtItsFirstDate()
+        {
+            Template(4, 2, DBNull.Value, "2027-12-31");
+            Assert.Equal(new object[] { DBNull.Value, new DateTime(2027, 1, 1), "Januar 2027" }, SetNextPrintDate(4));
         }
 
         [Fact]

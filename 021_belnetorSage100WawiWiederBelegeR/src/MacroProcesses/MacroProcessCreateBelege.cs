@@ -158,12 +158,12 @@ namespace belnetor.Sage100.Wawi.WiederBelege.RealTimeData.MacroProcesses
                         DateTime EndeDatum = ConversionHelper.ToDateTime(dr["EndeDatum"]);
                         abaEnum.ZEIT_BEGIN Periode = (abaEnum.ZEIT_BEGIN)ConversionHelper.ToInt16(dr["Periode"]);
 
-                        // An invalid stored due date becomes null, so the following .Value throws
-                        // InvalidOperationException and the catch below logs and rethrows.
+                        // An invalid stored due date becomes null, so NULL is written back as the
+                        // last date; GetPrintDate then gets no date and returns the series' first date.
                         if (!DateTimeHelper.IsValidDate(lastExecuteDate))
                             lastExecuteDate = null;
 
-                        DateTime nextDate = wbManager.GetPrintDate(mandant, erfassungsart, false, lastExecuteDate.Value, INTERVALL_INDEX, belid, DETAIL1, DETAIL2, DETAIL3, Vertragsbeginn, Vertragsende, EndeDatum, null, info);
+                        DateTime nextDate = wbManager.GetPrintDate(mandant, erfassungsart, false, lastExecuteDate.GetValueOrDefault(), INTERVALL_INDEX, belid, DETAIL1, DETAIL2, DETAIL3, Vertragsbeginn, Vertragsende, EndeDatum, null, info);
 
                         // When the calculated date equals the current one the series is treated as
                         // finished: the next date and text are cleared to NULL and empty.
