@@ -302,8 +302,8 @@ namespace belnetor.Sage100.Wawi.RENROZO.Paletten.Jobs
                     charge.MaschinenNr = appItem.MaschinenNr;
                     charge.FaBelId = appItem.ProdAuftragNr;
                     charge.SchichtID = schichtId;
-                    charge.Artikel = appItem.Artikelnummer;
-                    charge.AuspraegungId = appItem.AuspraegungID;
+                    charge.Artikel = artikel.Artikelnummer;
+                    charge.AuspraegungId = auspraegungId;
                     charge.Langtext = ".";
                     appItem.UserDefinedFields.CopyTo(charge.UserDefinedFields);
                     palCharge.UserDefinedFields.CopyTo(charge.UserDefinedFields);

@@ -94,6 +94,23 @@ INSERT INTO abaPalEtiApplikatorPaletten (Mandant, Versandeinheit, MaschinenNr, A
         }
 
         [Fact]
+        public void ApplicatorFilesTheBatchOfAnEanRecordUnderItsArticle()
+        {
+            var db = CreatePalettenDatabase();
+            fx.Run(db, @"INSERT INTO abaPalEtiApplikatorPaletten (Mandant, Versandeinheit, MaschinenNr, Artikelnummer, PlatzID, Herstellungsdatum, ProdAuftragNr, Menge) VALUES (1, 0, 'M1', '4001234567890', 7, '2026-12-14', 55, 20);
+INSERT INTO abaPalEtiApplikatorPalettenChargen (Mandant, ApplikatorID, Charge, Verfallsdatum) VALUES (1, 1, 'CH2', '2027-06-30');");
+            using (var man = fx.OpenMandant(db))
+            {
+                new ApplicatorJob(man).Execute();
+                using (var c = Open(db))
+                {
+                    Assert.Equal(1, c.ExecuteScalar<int>("select count(*) from KHKChargen where Artikel = 'A100' and AuspraegungID = 0 and Charge = 'CH2'"));
+                    Assert.Equal(1, c.ExecuteScalar<int>("select count(*) from KHKChargen"));
+                }
+            }
+        }
+
+        [Fact]
         public void ScannedPalletOfAnUnknownOrderIsMarkedFailedAndNotRetried()
         {
             var db = CreatePalettenDatabase();
