@@ -3301,7 +3301,7 @@ namespace belnetor.MDE.Device.App
                 {
                     if (bprpal.Menge > 0)
                     {
-                        BelegPositionReferenzPal bpal = bpr1.AddPaletteRefPos(0, bprpal.Versandeinheit, bprpal.StID, ReferenzBelPosID, bprpal.Menge, bprpal.MengeBasis, bprpal.ReferenzBelPosStID, true);
+                        BelegPositionReferenzPal bpal = bpr1.AddPaletteRefPos(0, bprpal.Versandeinheit, bprpal.StID, bprpal.ReferenzStID, bprpal.Menge, bprpal.MengeBasis, bprpal.ReferenzBelPosStID, true);
 
                         for (int iv = 0; iv < bprpal.PalettenReferenzCollisList.Count; iv++)
                         {

@@ -169,8 +169,7 @@ namespace belnetor.MDE.Device.App
 
         /// <summary>
         /// Adds quantities to a pallet that may be saved and matches on the MDE pallet ID, shipping
-        /// unit, stage ID and ReferenzBelPosID compared with ReferenzStID. Otherwise a new pallet
-        /// is created and returned.
+        /// unit, stage ID and referenced stage ID. Otherwise a new pallet is created and returned.
         /// </summary>
         internal BelegPositionReferenzPal AddPaletteRefPos(Int32 MdeBelPosPalID, Int64 NVE, Int32 StID, Int32 ReferenzStID, Decimal menge, Decimal mengeBasis, Int32 referenzBelPosStID, Boolean saveZulassig)
         {            
@@ -181,7 +180,7 @@ namespace belnetor.MDE.Device.App
                 mBelPosPalObj = BelPosReferenzPalettenList[i];
                 // Menge and MengeBasis are both raised, so a match must carry both quantities in
                 // the same unit, for example 2 and 24.
-                if (mBelPosPalObj.SaveZulassig && mBelPosPalObj.MdeBelPosPalID == MdeBelPosPalID && mBelPosPalObj.Versandeinheit == NVE && mBelPosPalObj.StID == StID && mBelPosPalObj.ReferenzBelPosID == ReferenzStID)                                        
+                if (mBelPosPalObj.SaveZulassig && mBelPosPalObj.MdeBelPosPalID == MdeBelPosPalID && mBelPosPalObj.Versandeinheit == NVE && mBelPosPalObj.StID == StID && mBelPosPalObj.ReferenzStID == ReferenzStID)                                        
                 {
                     mBelPosPalObj.Menge += menge;
                     mBelPosPalObj.MengeBasis += mengeBasis;

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Data.SqlClient;
 using System.IO;
 using System.Reflection;
@@ -83,6 +84,36 @@ namespace MdeDevice.Tests
                 Assert.Equal(5001, charge.USER_FaBelID);
                 db.CloseConnection();
                 SqlConnection.ClearAllPools();
+            }
+        }
+
+        [Fact]
+        public void AQuantityAddedToTheSamePalletOfAReferencedPositionRaisesThatPallet()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+            {
+                Konfigurator konfigurator = new Konfigurator();
+                konfigurator.DataBasePath = folder.CreateDatabase("mde.sdf", "Local.sql");
+                DBManager db = new DBManager(konfigurator);
+                db.OpenConnectionCE();
+                Mandant mandant = new Mandant(1, 2026, db);
+                Beleg beleg = (Beleg)FormatterServices.GetUninitializedObject(typeof(Beleg));
+                beleg.Belegart = (Belegart)FormatterServices.GetUninitializedObject(typeof(Belegart));
+                beleg.BelPosList = new List<BelegPosition>();
+                BelegPosition position = new BelegPosition(beleg, db, mandant, new Tools(db, 1));
+                BelegPositionReferenz referenz = new BelegPositionReferenz(db, position, mandant);
+                // the position refers to position 7 of the target document
+                referenz.InitBelegPosition(new Structurs.BelegPositionRefStructur { ReferenzBelPosID = 7 });
+
+                // 2 cartons of 12 on stage 1 of the pallet, whose stage 3 is referenced, then 2 cartons more
+                referenz.AddPaletteRefPos(0, 340012340000000015, 1, 3, 2, 24, 0, true);
+                BelegPositionReferenzPal pal = referenz.AddPaletteRefPos(0, 340012340000000015, 1, 3, 2, 24, 0, true);
+
+                Assert.Single(referenz.BelPosReferenzPalettenList);
+                Assert.Equal(4, pal.Menge);
+                Assert.Equal(48, pal.MengeBasis);
+                Assert.Equal(3, pal.ReferenzStID);
+                db.CloseConnection();
             }
         }
 
