@@ -538,8 +538,8 @@ namespace belnetor.MDE.Device.App
             if (_dtReservierungenChargen.Rows.Count == 0) { return; }
             if (_pos == null) { return; }
 
-            // fMengeRes and fMengeResZuBelId are not reset per batch here, so amounts accumulate
-            // across the loop. The BelID variant resets only fMengeResZuBelId.
+            // fMengeRes and fMengeResZuBelId are reset per batch in the loop, so each batch is
+            // tested against its own reservations only.
             decimal fMengeResZuBelId = 0;
             decimal fMengeRes = 0;
             // Only the first reference's batch list is checked, so the position must have at least
@@ -556,6 +556,8 @@ namespace belnetor.MDE.Device.App
             {
                 inpCharge = chargenListe[i].Charge;
                 fScanMenge = chargenListe[i].Menge;
+                fMengeRes = 0;
+                fMengeResZuBelId = 0;
                 fMengeChargeBasis = _session.aktuellerBeleg.GetMengeBasis2Carge(_pos.Artikelnummer, _pos.AuspraegungID, inpCharge);
                 artChargeGef = false;
                 for (int b = 0; b < _dtReservierungenChargen.Rows.Count; b++)

@@ -172,16 +172,17 @@ namespace SqlServerStandIn
             o.Count(nocount ? -1 : r.rows.Count, true);
         }
 
-        // SUM/MIN/MAX/AVG(column) of a decimal or money column is decimal/money in SQL Server; SQLite declares no type for an
-        // aggregate, so the column's declared type is read from the same query with the bare column in the aggregate's place.
+        // SUM/MIN/MAX/AVG(column) of a decimal or money column is decimal/money in SQL Server, and so is the aggregate of a
+        // product whose first factor is such a column (decimal * smallint is decimal); SQLite declares no type for an
+        // aggregate, so the column's declared type is read from the same query with the bare (first) column in the aggregate's place.
         void AggregateHints(List<Node> seq, int start, List<List<Node>> items, List<Column> hints)
         {
             var agg = items.Take(hints.Count).Select(i => i.Count >= 2 && i[1].Paren && new[] { "sum", "min", "max", "avg" }.Contains(i[0].T.Text.ToLowerInvariant())
-                && i[1].Kids.Count > 0 && i[1].Kids.All(n => !n.Group && (n.T.IsName || n.Is(".")))).ToList();
+                && i[1].Kids.Count > 0 && !i[1].Kids[0].Is("*") && i[1].Kids.All(n => !n.Group && (n.T.IsName || n.Is(".") || n.Is("*")))).ToList();
             if (!agg.Contains(true)) return;
             var probe = new List<Node>(seq);
             probe.RemoveRange(start, Join(items).Count);
-            probe.InsertRange(start, Join(items.Select((i, k) => k < agg.Count && agg[k] ? i[1].Kids : i).ToList()));
+            probe.InsertRange(start, Join(items.Select((i, k) => k < agg.Count && agg[k] ? i[1].Kids.TakeWhile(n => !n.Is("*")).ToList() : i).ToList()));
             // a compound SELECT declares no column types: its first member is probed
             int member = probe.FindIndex(start, n => n.Is("union") || n.Is("except") || n.Is("intersect"));
             if (member > 0) probe.RemoveRange(member, probe.Count - member);

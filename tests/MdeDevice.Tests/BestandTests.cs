@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
 using System.IO;
@@ -120,6 +121,50 @@ namespace MdeDevice.Tests
                     Assert.False(restlaufzeit.CheckChargeRestlaufzeit("CH-10"));
                     Assert.True(restlaufzeit.CheckChargeRestlaufzeit("CH-60"));
                 }, rows);
+        }
+
+        /// <summary>Batch CH-01 (stock 10) is reserved 8 by an order, CH-02 (stock 4) 2 by another; each reservation leaves room for 1 more.</summary>
+        const string Reservierungen = " CREATE TABLE abaReservierungen (Mandant smallint, Artikelnummer varchar(20), AuspraegungID int, Charge varchar(50), BelID int, VorPosID int, MengeBasis decimal(18, 4), MengeLager decimal(18, 4), ReservierungWirkung smallint, IstGeloescht smallint, [Type] int)"
+            + " INSERT INTO abaReservierungen (Mandant, Artikelnummer, AuspraegungID, Charge, BelID, VorPosID, MengeBasis, MengeLager, ReservierungWirkung, IstGeloescht, [Type]) VALUES (1, 'B200', 0, 'CH-01', 501, 901, 8, 8, 1, 0, 0), (1, 'B200', 0, 'CH-02', 502, 902, 2, 2, 1, 0, 0)";
+
+        /// <summary>A position of B200 taking 1 of CH-01 and 1 of CH-02, in a sales document or another one, checked against the reservations of its batches.</summary>
+        static List<string> FlaggedBatches(DBManager db, Tools tools, bool vkBeleg)
+        {
+            Mandant mandant = new Mandant(1, 2026, db);
+            Beleg beleg = (Beleg)FormatterServices.GetUninitializedObject(typeof(Beleg));
+            beleg.Belegart = (Belegart)FormatterServices.GetUninitializedObject(typeof(Belegart));
+            beleg.Belegart.Kennzeichen = "LI";
+            beleg.Belegart.IstVKBeleg = vkBeleg;
+            typeof(Belegart).GetField("_eigenschaften", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(beleg.Belegart, new Eigenschaften(db, 1));
+            typeof(Belegart).GetField("_htEigenschaften", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(beleg.Belegart, new System.Collections.Hashtable());
+            beleg.BelPosList = new List<BelegPosition>();
+            belnetor.MDE.Device.App.Session session = new belnetor.MDE.Device.App.Session(db, mandant, null, tools);
+            session.aktuellerBeleg = beleg;
+            BelegPosition pos = new BelegPosition(beleg, db, mandant, tools);
+            pos.Artikelnummer = "B200";
+            pos.Artikel = new Artikel(db, tools, 1, false);
+            pos.SaveZulassig = true;
+            BelegPositionReferenz referenz = new BelegPositionReferenz(db, pos, mandant);
+            referenz.InitBelegPosition(new Structurs.BelegPositionRefStructur());
+            referenz.NewBelPosRefCh(0, 0, "CH-01", 1, default(DateTime), Enumerations.FreigabeStatus.Freigegeben, 0, true);
+            referenz.NewBelPosRefCh(0, 0, "CH-02", 1, default(DateTime), Enumerations.FreigabeStatus.Freigegeben, 0, true);
+            pos.BelPosReferenzListe.Add(referenz);
+            beleg.BelPosList.Add(pos);
+
+            Reservierung reservierung = new Reservierung(session, pos, true);
+            reservierung.InitBestand();
+            Assert.True(reservierung.IsInitialize);
+            bool reservierteMenge, gesamteReservierteMenge;
+            List<string> chargen;
+            reservierung.CheckReservierungenMengeChargen(out reservierteMenge, out gesamteReservierteMenge, out chargen);
+            return chargen;
+        }
+
+        [Fact]
+        public void EachBatchOfASalesPositionIsCheckedAgainstItsOwnReservations()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+                Run(folder, (db, tools) => Assert.Empty(FlaggedBatches(db, tools, true)), Rows + Reservierungen);
         }
 
         [Fact]
