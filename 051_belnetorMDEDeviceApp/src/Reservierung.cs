@@ -676,6 +676,7 @@ namespace belnetor.MDE.Device.App
                 inpCharge = chargenListe[i].Charge;
                 decimal fScanMenge = chargenListe[i].Menge;
                 fMengeResZuBelId = 0;
+                fMengeRes = 0;
                 fMengeChargeBasis = _session.aktuellerBeleg.GetMengeBasis2Carge(_pos.Artikelnummer, _pos.AuspraegungID, inpCharge);
                 artChargeGef = false;
                 for (int b = 0; b < _dtReservierungenChargen.Rows.Count; b++)

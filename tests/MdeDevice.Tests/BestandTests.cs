@@ -168,6 +168,13 @@ namespace MdeDevice.Tests
         }
 
         [Fact]
+        public void EachBatchOfAPositionOfAnotherDocumentIsCheckedAgainstItsOwnReservations()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+                Run(folder, (db, tools) => Assert.Empty(FlaggedBatches(db, tools, false)), Rows + Reservierungen);
+        }
+
+        [Fact]
         public void ABinReadAgainThroughTheSameObjectStaysThatBin()
         {
             using (DeviceFolder folder = new DeviceFolder())
