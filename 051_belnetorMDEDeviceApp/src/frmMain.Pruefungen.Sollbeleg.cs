@@ -929,17 +929,15 @@ namespace belnetor.MDE.Device.App
             if (!_autoSync) return;
             if (pal.IstMischpalette()) return;
 
-            // The fragments are joined without spaces before "AND", so the text runs straight into
-            // the previous value.
             string query = "SELECT RessourceNummer FROM KHKPpsFaBelegePositionen " +
                             "WHERE BelID = " + _session.aktuellerBeleg.ChargeWareneinsatz.FABelID.ToString() +
-                            "AND Mandant = " + _mandantId.ToString() +
-                            "AND RessourceNummer = " + Tools.Str2Sql(pal.MasterPosition.Artikelnummer);
+                            " AND Mandant = " + _mandantId.ToString() +
+                            " AND RessourceNummer = " + Tools.Str2Sql(pal.MasterPosition.Artikelnummer);
 
             string artikelnummervonRessource = string.Empty;
             bool artikelInRessourceVorhanden = false;
             bool onlineConnectionExist = true;
-            DataSet dsFaBelRessPos = _dbManager.GetDataSetFromPublisher(query, "");
+            DataSet dsFaBelRessPos = _dbManager.GetDataSetFromPublisher(query, "KHKPpsFaBelegePositionen");
 
             // A null result is treated as the connection being unavailable. If the user answers
             // Yes, auto sync is switched off for later checks, and the position is kept.

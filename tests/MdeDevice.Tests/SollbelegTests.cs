@@ -2,6 +2,7 @@ using System;
 using System.Data;
 using System.Data.SqlClient;
 using System.IO;
+using System.Reflection;
 using System.Runtime.Serialization;
 using belnetor.MDE.Device.App;
 using SqlServerStandIn;
@@ -55,6 +56,30 @@ namespace MdeDevice.Tests
             DBManager db = new DBManager(konfigurator);
             db.OpenConnectionCE();
             return db;
+        }
+
+        /// <summary>Gives messages their stored answers (id, then 1 OK, 2 Yes, 3 No) so no box opens; without ids the texts are read again.</summary>
+        internal static void Answers(params int[] idAnswer)
+        {
+            DataTable texts = null, answers = null;
+            if (idAnswer.Length > 0)
+            {
+                texts = new DataTable("abaSysMessages");
+                texts.Columns.Add("ID", typeof(int));
+                texts.Columns.Add("Language");
+                texts.Columns.Add("Message");
+                answers = new DataTable("abaMdeBelegartenMessages");
+                answers.Columns.Add("ID", typeof(int));
+                answers.Columns.Add("Property", typeof(int));
+                answers.Columns.Add("Belegkennzeichen");
+                for (int i = 0; i < idAnswer.Length; i += 2)
+                {
+                    texts.Rows.Add(idAnswer[i], Constanten.DefaultSprache, "");
+                    answers.Rows.Add(idAnswer[i], idAnswer[i + 1], "*");
+                }
+            }
+            Messages.SetSysMessages(texts);
+            Messages.SetBelegartenMessages(answers);
         }
 
         internal static SollBeleg NewSollBeleg(DBManager db)
@@ -152,6 +177,55 @@ namespace MdeDevice.Tests
                 Assert.True(empfaenger.IsInitialize);
                 Assert.Equal("4012345000009", empfaenger.EmpfaengerILN);
                 db.CloseConnection();
+                SqlConnection.ClearAllPools();
+            }
+        }
+
+        [Fact]
+        public void InBatchMaterialConsumptionASingleArticlePalletOfAResourceOfTheOrderIsCheckedOnTheServer()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+            using (Server server = Server.Start(0, Path.Combine(folder.Path, "data")))
+            {
+                string cs = ServerProcedureTests.Database(server, "Tables/KHKPpsFaBelegePositionen.sql");
+                Exec(cs, "INSERT INTO KHKPpsFaBelegePositionen (Mandant, BelID, BelPosID, RessourceTyp, RessourceNummer) VALUES (1, 5001, 1, 'AR', 'A100')");
+                Konfigurator konfigurator = new Konfigurator();
+                konfigurator.Server = "127.0.0.1," + server.Port;
+                konfigurator.ServerDatabase = "MDE";
+                konfigurator.ServerLogin = "sa";
+                konfigurator.Settings.Online = true;
+                DBManager db = new DBManager(konfigurator);
+                Mandant mandant = new Mandant(1, 2026, db);
+                Tools tools = new Tools(db, 1);
+                belnetor.MDE.Device.App.Session session = (belnetor.MDE.Device.App.Session)FormatterServices.GetUninitializedObject(typeof(belnetor.MDE.Device.App.Session));
+                session.aktuellerBeleg = (Beleg)FormatterServices.GetUninitializedObject(typeof(Beleg));
+                session.aktuellerBeleg.Belegart = (Belegart)FormatterServices.GetUninitializedObject(typeof(Belegart));
+                session.aktuellerBeleg.Belegart.IstChargenWareneinsatz = true;
+                session.aktuellerBeleg.ChargeWareneinsatz = (ChargenWareneinsatz)FormatterServices.GetUninitializedObject(typeof(ChargenWareneinsatz));
+                session.aktuellerBeleg.ChargeWareneinsatz.FABelID = 5001;
+                Palette pal = new Palette(mandant, db, tools, session);
+                typeof(Palette).GetField("_isInitialize", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(pal, true);
+                PalettePos palPos = new PalettePos(db, tools, 1, 2026);
+                palPos.Artikelnummer = "A100";
+                pal.PalettePosList.Add(palPos);
+                frmMain form = (frmMain)FormatterServices.GetUninitializedObject(typeof(frmMain));
+                foreach (var field in new object[][] { new object[] { "_session", session }, new object[] { "_dbManager", db }, new object[] { "_mandantId", (short)1 }, new object[] { "_autoSync", true },
+                    new object[] { "_aktuelleBelegPosition", FormatterServices.GetUninitializedObject(typeof(BelegPosition)) } })
+                    typeof(frmMain).GetField((string)field[0], BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, field[1]);
+
+                // a failed query would ask whether to work without the server (5151: Yes)
+                Answers(5276, 3, 5151, 2, 5185, 3);
+                try
+                {
+                    typeof(frmMain).GetMethod("chekPaletteInPPSResourceListe", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { pal });
+                }
+                finally
+                {
+                    Answers();
+                }
+
+                Assert.True((bool)typeof(frmMain).GetField("_autoSync", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form));
+                Assert.NotNull(typeof(frmMain).GetField("_aktuelleBelegPosition", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form));
                 SqlConnection.ClearAllPools();
             }
         }
