@@ -2724,7 +2724,7 @@ namespace belnetor.MDE.Device.App
                         else if (dr.Table.Columns.Contains("PlatzID"))
                             lagerplatzId = dr.IsNull("PlatzID") ? 0 : (int)dr["PlatzID"];
 
-                        int status = dr.IsNull("abaFreigabeStatus") ? 0 : (int)dr["abaFreigabeStatus"];
+                        int status = dr.IsNull("abaFreigabeStatus") ? 0 : (short)dr["abaFreigabeStatus"];
                         Enumerations.FreigabeStatus stat = (Enumerations.FreigabeStatus)status;
 
 
