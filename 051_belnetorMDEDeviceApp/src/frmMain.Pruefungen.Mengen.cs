@@ -371,8 +371,8 @@ namespace belnetor.MDE.Device.App
                 {
                     belPos.Artikel.GetLagerBestandChargen(0, _mandant.MandantID, belPos.Artikelnummer, belPos.AuspraegungID);
                     chargeBestandAusVorhandenExist = true;
-                    dtBestandChaPosAltestesVerfalsdatum = belPos.Artikel.ArtikelLagerplatzbestaendeChargen;
                 }
+                dtBestandChaPosAltestesVerfalsdatum = belPos.Artikel.ArtikelLagerplatzbestaendeChargen;
             }
             else if (_session.aktuellerBeleg.Belegart.MitPruefungAeltestesVerfallsdatum == Enumerations.PruefungMitAeltestesVerfallsdatum.JaAusPalettenBestand
                  || _session.aktuellerBeleg.Belegart.MitPruefungAeltestesVerfallsdatum == Enumerations.PruefungMitAeltestesVerfallsdatum.NeinWennChargenBestandNichtExistAusPalettenBestand)
@@ -389,8 +389,7 @@ namespace belnetor.MDE.Device.App
                 }
             }
 
-            // When no stock table was obtained, the check passes. This also covers batch modes
-            // where stock was already cached, because the table stays null in that case.
+            // When no stock table was obtained, the check passes.
             if (dtBestandChaPosAltestesVerfalsdatum == null)
             {
                 return ret;

@@ -175,6 +175,55 @@ namespace MdeDevice.Tests
         }
 
         [Fact]
+        public void TheOldestExpiryCheckAlsoUsesBatchStockAlreadyLoadedForTheArticle()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+                Run(folder, (db, tools) =>
+                {
+                    Mandant mandant = new Mandant(1, 2026, db);
+                    Beleg beleg = (Beleg)FormatterServices.GetUninitializedObject(typeof(Beleg));
+                    beleg.Belegart = (Belegart)FormatterServices.GetUninitializedObject(typeof(Belegart));
+                    beleg.Belegart.Kennzeichen = "EN";
+                    typeof(Belegart).GetField("_eigenschaften", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(beleg.Belegart, new Eigenschaften(db, 1));
+                    // older batch: ask, the answer Yes keeps the position
+                    beleg.Belegart.MitPruefungAeltestesVerfallsdatum = (short)Enumerations.PruefungMitAeltestesVerfallsdatum.UnterBestandAusChargenBestandJaAusPalettenBestandNein;
+                    BelegPosition pos = new BelegPosition(beleg, db, mandant, tools);
+                    typeof(BelegPosition).GetField("IsInitialize", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(pos, true);
+                    pos.Typ = Enumerations.PositionTyp.Artikel;
+                    pos.Artikelnummer = "B200";
+                    pos.Artikel = new Artikel(db, tools, 1, false);
+                    pos.Artikel.ReadArtikelKHKByArtikelNummer("B200");
+                    BelegPositionReferenz referenz = new BelegPositionReferenz(db, pos, mandant);
+                    referenz.BelPosReferenzChListe = new System.Collections.Generic.List<BelegPositionReferenzCh>();
+                    BelegPositionReferenzCh ch = new BelegPositionReferenzCh(db);
+                    ch.Charge = "CH-02";
+                    ch.Verfallsdatum = new DateTime(2027, 9, 30);
+                    referenz.BelPosReferenzChListe.Add(ch);
+                    pos.BelPosReferenzListe.Add(referenz);
+                    // the batch stock was loaded before, e.g. by the first scan of the article
+                    pos.Artikel.GetLagerBestandChargen(0);
+                    belnetor.MDE.Device.App.Session session = (belnetor.MDE.Device.App.Session)FormatterServices.GetUninitializedObject(typeof(belnetor.MDE.Device.App.Session));
+                    session.aktuellerBeleg = beleg;
+                    frmMain form = (frmMain)FormatterServices.GetUninitializedObject(typeof(frmMain));
+                    foreach (var field in new object[][] { new object[] { "_session", session }, new object[] { "_dbManager", db }, new object[] { "_tools", tools }, new object[] { "_mandant", mandant },
+                        new object[] { "_autoSync", true }, new object[] { "_aktuelleBelegPosition", pos } })
+                        typeof(frmMain).GetField((string)field[0], BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, field[1]);
+
+                    SollbelegTests.Answers(5262, 2);
+                    try
+                    {
+                        // CH-01 expires before CH-02
+                        Assert.False((bool)typeof(frmMain).GetMethod("checkAltersteVerfalsdatum", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { pos }));
+                    }
+                    finally
+                    {
+                        SollbelegTests.Answers();
+                    }
+                    Assert.NotNull(typeof(frmMain).GetField("_aktuelleBelegPosition", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form));
+                });
+        }
+
+        [Fact]
         public void ABinReadAgainThroughTheSameObjectStaysThatBin()
         {
             using (DeviceFolder folder = new DeviceFolder())
