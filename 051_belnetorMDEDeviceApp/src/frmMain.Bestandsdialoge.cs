@@ -838,8 +838,8 @@ namespace belnetor.MDE.Device.App
             }
 
             // The paletten mode is saved and switched off so that erzeugeBelegPosition creates a
-            // plain article position. It is restored further down. Every early return before that
-            // point leaves the mode off.
+            // plain article position. It is restored further down, and on the early return when
+            // the article cannot be read.
             bool isPalettenMode = this.IsPalettenMode();
             if (this.IsPalettenMode())
             {
@@ -914,6 +914,7 @@ namespace belnetor.MDE.Device.App
                 if (! _aktuelleBelegPositionSoll.Artikel.IsInitialize)
                 {
                     Messages.ZeigeMeldung(5066, _aktuelleBelegPositionSoll.Artikelnummer + ":" + _aktuelleBelegPositionSoll.AuspraegungID.ToString());
+                    _konfigurator.Settings.PalettenMode = isPalettenMode;
                     this.btnPosAufloesenOnlineProduktion.Enabled = true;
                     return;
                 }

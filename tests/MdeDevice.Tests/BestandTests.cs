@@ -224,6 +224,43 @@ namespace MdeDevice.Tests
         }
 
         [Fact]
+        public void ResolvingATargetPositionWhoseArticleIsNotFoundLeavesPalletModeOn()
+        {
+            using (DeviceFolder folder = new DeviceFolder())
+                Run(folder, (db, tools) =>
+                {
+                    Mandant mandant = new Mandant(1, 2026, db);
+                    Beleg beleg = (Beleg)FormatterServices.GetUninitializedObject(typeof(Beleg));
+                    beleg.Belegart = (Belegart)FormatterServices.GetUninitializedObject(typeof(Belegart));
+                    beleg.Belegart.IstSollBeleg = true;
+                    beleg.Belegart.OnlineProduktionModus = (short)Enumerations.OnlineModus.ArbeitsauftragsPositionAufloesen;
+                    belnetor.MDE.Device.App.Session session = (belnetor.MDE.Device.App.Session)FormatterServices.GetUninitializedObject(typeof(belnetor.MDE.Device.App.Session));
+                    session.aktuellerBeleg = beleg;
+                    BelegPosition soll = new BelegPosition(beleg, db, mandant, tools);
+                    soll.Artikelnummer = "X999";
+                    soll.BelPosSubPosListe.Add(new BelegPosition(beleg, db, mandant, tools));
+                    db.Konfiguration.Settings.PalettenMode = true;
+                    frmMain form = (frmMain)FormatterServices.GetUninitializedObject(typeof(frmMain));
+                    foreach (var field in new object[][] { new object[] { "_session", session }, new object[] { "_dbManager", db }, new object[] { "_tools", tools }, new object[] { "_mandant", mandant },
+                        new object[] { "_mandantId", (short)1 }, new object[] { "_konfigurator", db.Konfiguration }, new object[] { "_aktuelleBelegPositionSoll", soll },
+                        new object[] { "btnPosAufloesenOnlineProduktion", new System.Windows.Forms.Button() }, new object[] { "lblPosStatustext", new System.Windows.Forms.Label() } })
+                        typeof(frmMain).GetField((string)field[0], BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, field[1]);
+
+                    SollbelegTests.Answers(5276, 3, 5139, 1, 5066, 1);
+                    try
+                    {
+                        typeof(frmMain).GetMethod("positionAufloesenSollBeleg", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, null);
+                    }
+                    finally
+                    {
+                        SollbelegTests.Answers();
+                    }
+                    Assert.False(soll.Artikel.IsInitialize);
+                    Assert.True(db.Konfiguration.Settings.PalettenMode);
+                });
+        }
+
+        [Fact]
         public void ABinReadAgainThroughTheSameObjectStaysThatBin()
         {
             using (DeviceFolder folder = new DeviceFolder())
