@@ -884,6 +884,7 @@ namespace belnetor.MDE.Device.App
             {
                 Messages.ZeigeMeldung(5120);
                 System.Windows.Forms.Application.Exit();
+                return;
             }
 
             if (this.txtAnmeldungDBPath.Text != string.Empty)
