@@ -204,21 +204,10 @@ namespace MdeDevice.Tests
                     pos.Artikel.GetLagerBestandChargen(0);
                     belnetor.MDE.Device.App.Session session = (belnetor.MDE.Device.App.Session)FormatterServices.GetUninitializedObject(typeof(belnetor.MDE.Device.App.Session));
                     session.aktuellerBeleg = beleg;
-                    frmMain form = (frmMain)FormatterServices.GetUninitializedObject(typeof(frmMain));
-                    foreach (var field in new object[][] { new object[] { "_session", session }, new object[] { "_dbManager", db }, new object[] { "_tools", tools }, new object[] { "_mandant", mandant },
-                        new object[] { "_autoSync", true }, new object[] { "_aktuelleBelegPosition", pos } })
-                        typeof(frmMain).GetField((string)field[0], BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, field[1]);
+                    frmMain form = SollbelegTests.Form("_session", session, "_dbManager", db, "_tools", tools, "_mandant", mandant, "_autoSync", true, "_aktuelleBelegPosition", pos);
 
-                    SollbelegTests.Answers(5262, 2);
-                    try
-                    {
-                        // CH-01 expires before CH-02
-                        Assert.False((bool)typeof(frmMain).GetMethod("checkAltersteVerfalsdatum", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { pos }));
-                    }
-                    finally
-                    {
-                        SollbelegTests.Answers();
-                    }
+                    // CH-01 expires before CH-02
+                    Assert.False((bool)SollbelegTests.Call(form, "checkAltersteVerfalsdatum", new object[] { pos }, 5262, 2));
                     Assert.NotNull(typeof(frmMain).GetField("_aktuelleBelegPosition", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form));
                 });
         }
@@ -240,21 +229,10 @@ namespace MdeDevice.Tests
                     soll.Artikelnummer = "X999";
                     soll.BelPosSubPosListe.Add(new BelegPosition(beleg, db, mandant, tools));
                     db.Konfiguration.Settings.PalettenMode = true;
-                    frmMain form = (frmMain)FormatterServices.GetUninitializedObject(typeof(frmMain));
-                    foreach (var field in new object[][] { new object[] { "_session", session }, new object[] { "_dbManager", db }, new object[] { "_tools", tools }, new object[] { "_mandant", mandant },
-                        new object[] { "_mandantId", (short)1 }, new object[] { "_konfigurator", db.Konfiguration }, new object[] { "_aktuelleBelegPositionSoll", soll },
-                        new object[] { "btnPosAufloesenOnlineProduktion", new System.Windows.Forms.Button() }, new object[] { "lblPosStatustext", new System.Windows.Forms.Label() } })
-                        typeof(frmMain).GetField((string)field[0], BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, field[1]);
+                    frmMain form = SollbelegTests.Form("_session", session, "_dbManager", db, "_tools", tools, "_mandant", mandant, "_mandantId", (short)1, "_konfigurator", db.Konfiguration,
+                        "_aktuelleBelegPositionSoll", soll, "btnPosAufloesenOnlineProduktion", new System.Windows.Forms.Button(), "lblPosStatustext", new System.Windows.Forms.Label());
 
-                    SollbelegTests.Answers(5276, 3, 5139, 1, 5066, 1);
-                    try
-                    {
-                        typeof(frmMain).GetMethod("positionAufloesenSollBeleg", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, null);
-                    }
-                    finally
-                    {
-                        SollbelegTests.Answers();
-                    }
+                    SollbelegTests.Call(form, "positionAufloesenSollBeleg", null, 5276, 3, 5139, 1, 5066, 1);
                     Assert.False(soll.Artikel.IsInitialize);
                     Assert.True(db.Konfiguration.Settings.PalettenMode);
                 });

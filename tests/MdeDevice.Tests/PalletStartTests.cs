@@ -42,9 +42,7 @@ namespace MdeDevice.Tests
                     belnetor.MDE.Device.App.Session session = new belnetor.MDE.Device.App.Session(db, mandant, belegarten, tools);
                     session.InitSession(1, belegarten.GetBelegart(kennzeichen), "Lager1", "DEV");
                     Assert.True(session.NeuerBeleg(0, string.Empty, (MDEGeraet)FormatterServices.GetUninitializedObject(typeof(MDEGeraet))));
-                    frmMain form = (frmMain)FormatterServices.GetUninitializedObject(typeof(frmMain));
-                    foreach (var field in new object[][] { new object[] { "_session", session }, new object[] { "_dbManager", db }, new object[] { "_tools", tools }, new object[] { "_mandant", mandant } })
-                        typeof(frmMain).GetField((string)field[0], BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, field[1]);
+                    frmMain form = SollbelegTests.Form("_session", session, "_dbManager", db, "_tools", tools, "_mandant", mandant);
 
                     typeof(frmMain).GetMethod("initPositionKommissionierungStart", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, null);
 

@@ -82,6 +82,29 @@ namespace MdeDevice.Tests
             Messages.SetBelegartenMessages(answers);
         }
 
+        /// <summary>A main form without its window, holding the given fields (name, value, name, value, …).</summary>
+        internal static frmMain Form(params object[] fields)
+        {
+            frmMain form = (frmMain)FormatterServices.GetUninitializedObject(typeof(frmMain));
+            for (int i = 0; i < fields.Length; i += 2)
+                typeof(frmMain).GetField((string)fields[i], BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, fields[i + 1]);
+            return form;
+        }
+
+        /// <summary>Calls a private method of the form while messages take the given answers (see <see cref="Answers"/>).</summary>
+        internal static object Call(frmMain form, string method, object[] args, params int[] answers)
+        {
+            Answers(answers);
+            try
+            {
+                return typeof(frmMain).GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, args);
+            }
+            finally
+            {
+                Answers();
+            }
+        }
+
         internal static SollBeleg NewSollBeleg(DBManager db)
         {
             Mandant mandant = new Mandant(1, 2026, db);
@@ -208,21 +231,11 @@ namespace MdeDevice.Tests
                 PalettePos palPos = new PalettePos(db, tools, 1, 2026);
                 palPos.Artikelnummer = "A100";
                 pal.PalettePosList.Add(palPos);
-                frmMain form = (frmMain)FormatterServices.GetUninitializedObject(typeof(frmMain));
-                foreach (var field in new object[][] { new object[] { "_session", session }, new object[] { "_dbManager", db }, new object[] { "_mandantId", (short)1 }, new object[] { "_autoSync", true },
-                    new object[] { "_aktuelleBelegPosition", FormatterServices.GetUninitializedObject(typeof(BelegPosition)) } })
-                    typeof(frmMain).GetField((string)field[0], BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, field[1]);
+                frmMain form = Form("_session", session, "_dbManager", db, "_mandantId", (short)1, "_autoSync", true,
+                    "_aktuelleBelegPosition", FormatterServices.GetUninitializedObject(typeof(BelegPosition)));
 
                 // a failed query would ask whether to work without the server (5151: Yes)
-                Answers(5276, 3, 5151, 2, 5185, 3);
-                try
-                {
-                    typeof(frmMain).GetMethod("chekPaletteInPPSResourceListe", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { pal });
-                }
-                finally
-                {
-                    Answers();
-                }
+                Call(form, "chekPaletteInPPSResourceListe", new object[] { pal }, 5276, 3, 5151, 2, 5185, 3);
 
                 Assert.True((bool)typeof(frmMain).GetField("_autoSync", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form));
                 Assert.NotNull(typeof(frmMain).GetField("_aktuelleBelegPosition", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form));
