@@ -309,9 +309,9 @@ Public Class frmAusgabe
     End Sub
 
     Private Sub chkSelectAll_CheckedChanged(sender As Object, e As EventArgs) Handles chkSelectAll.CheckedChanged
-        bSelectAll = True
+        bSelectAll = chkSelectAll.Checked
         For Each colTypeLibEntry As TypeLibEntry In molstTypeLibEntryCol
-            colTypeLibEntry.IsSelected = True
+            colTypeLibEntry.IsSelected = bSelectAll
 
         Next
 

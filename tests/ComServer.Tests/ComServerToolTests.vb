@@ -59,6 +59,27 @@ Public Class ComServerToolTests
         End Try
     End Sub
 
+    <Fact>
+    Sub UncheckingSelectAllClearsEveryEntryAndItemChecksRebuildTheTreeAgain()
+        Dim frm As New frmAusgabe()
+        frm.Show()
+        Application.DoEvents()
+        Try
+            frm.chkSelectAll.Checked = True
+            Assert.Equal(2, frm.ListViewTypeLib.CheckedItems.Count)
+            Assert.Equal(2, frm.treeTypeLibEntry.Nodes(0).Nodes.Count)
+
+            frm.chkSelectAll.Checked = False
+            Assert.Equal(0, frm.ListViewTypeLib.CheckedItems.Count)
+            Assert.Equal(0, frm.treeTypeLibEntry.Nodes(0).Nodes.Count)
+
+            frm.ListViewTypeLib.Items(1).Checked = True
+            Assert.Equal({LibGuid.ToLower()}, frm.treeTypeLibEntry.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+
     Shared Function SearchDemoLib() As RegistrySubKeyCol
         Dim col As TypeLibEntryCol = New ConsoleAutoDel().getTypeLibraries4Console()
         For Each entry As TypeLibEntry In col
