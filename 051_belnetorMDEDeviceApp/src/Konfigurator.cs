@@ -3160,7 +3160,7 @@ namespace belnetor.MDE.Device.App
 
                 // Support for german caracters
                 byte[] arr = System.Text.Encoding.Unicode.GetBytes(result);
-                result = System.Text.Encoding.ASCII.GetString(arr, 0, arr.Length);
+                result = System.Text.Encoding.Unicode.GetString(arr, 0, arr.Length);
 
             }
             finally
